@@ -1,0 +1,9 @@
+namespace SybeTia.CLib.Helpers
+{
+    /// <summary>
+    /// Holds no members.
+    /// </summary>
+    public class EnumHelper
+    {
+    }
+}

@@ -1,0 +1,9 @@
+namespace SybeTia.CLib.Models
+{
+    /// <summary>
+    /// Training entry with no fields beyond WebPost.
+    /// </summary>
+    public class Training : WebPost
+    {
+    }
+}

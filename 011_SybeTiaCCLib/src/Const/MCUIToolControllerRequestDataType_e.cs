@@ -1,0 +1,8 @@
+namespace SybeTia.CCLib.Const
+{
+    public enum MCUIToolControllerRequestDataType_e
+    {
+        Undefined = 0,
+        ChangeToolTab = 1,
+    }
+}
