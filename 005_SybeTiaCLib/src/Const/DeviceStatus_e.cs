@@ -29,6 +29,9 @@ namespace SybeTia.CLib.Const
 		UNDEFINED_2 = 32,
 		UNDEFINED_3 = 64,
 		OBSOLETE = 128,
-		UNDEFINED_4 = 256
+		UNDEFINED_4 = 256,
+		NeedLicense = 512,
+		CustomLicense = 1024,
+		FullLicensed = 2048
 	}
 }

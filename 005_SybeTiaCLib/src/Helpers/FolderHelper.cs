@@ -280,7 +280,7 @@ namespace SybeTia.CLib.Helpers
         /// </summary>
         public static async Task CopyFileAsync(string sourcePath, string destinationPath, CancellationToken cancellationToken = default)
         {
-            await using var sourceStream = new FileStream(
+            using var sourceStream = new FileStream(
                 sourcePath,
                 FileMode.Open,
                 FileAccess.Read,
@@ -288,7 +288,7 @@ namespace SybeTia.CLib.Helpers
                 bufferSize: 81920,
                 useAsync: true);
 
-            await using var destinationStream = new FileStream(
+            using var destinationStream = new FileStream(
                 destinationPath,
                 FileMode.Create,
                 FileAccess.Write,

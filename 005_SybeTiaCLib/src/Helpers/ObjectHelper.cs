@@ -63,7 +63,7 @@ namespace SybeTia.CLib.Helpers
 			return false;
 			}
 
-		public static T GetConvertedObject<T>(object source)
+		public static T GetConvertedObject<T>(this object source)
 			{
 				// The object is converted by a JSON round trip. Reference loops are skipped
 				// instead of throwing, and only members the serializer writes reach the result.
@@ -73,7 +73,7 @@ namespace SybeTia.CLib.Helpers
 				}));
 			}
 
-		public static object GetPropertyValue(object targetObject, string property)
+		public static object GetPropertyValue(this object targetObject, string property)
 		{
 			// This is a case-sensitive lookup of a public property. Null is returned both for a
 			// missing property and for a property whose value is null.

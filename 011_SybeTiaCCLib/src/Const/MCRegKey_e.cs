@@ -10,6 +10,7 @@ namespace SybeTia.CCLib.Const
         UUID, //Installation ID
         CurrentLocale, Session, InstallationPath, SupportFilePath,
         PendingIssue, Favorites, AutomaticUpdatesVerification, UpdateType, PendingInstallationPath,
-        LastIssuesEvaluationDates, LastCheckForUpdatesDate, LastCheckedDate, LastNotifiedDate, SnoozeUntilDate, DecoderCharSeparatorID
+        LastIssuesEvaluationDates, LastCheckForUpdatesDate, LastCheckedDate, LastNotifiedDate, SnoozeUntilDate, DecoderCharSeparatorID,
+        IsLastVersionSecurityUpdate
     }
 }

@@ -1,5 +1,4 @@
 using Microsoft.Win32;
-using SybeTia.CLib.Interface;
 using SybeTia.CLib.Models;
 using SolidWorks.Interop.sldworks;
 using System;

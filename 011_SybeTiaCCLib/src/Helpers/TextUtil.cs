@@ -2,7 +2,7 @@ using Microsoft.Win32;
 using Newtonsoft.Json;
 using System;
 using System.Collections.Generic;
-using static SybeTia.CCLib.Const;
+using SybeTia.CCLib.Const;
 using Control = System.Windows.Forms.Control;
 
 namespace SybeTia.CCLib.Helpers

@@ -1,7 +1,7 @@
 using Newtonsoft.Json;
 using System.Linq;
 using System.Threading.Tasks;
-using static SybeTia.CCLib.Const;
+using SybeTia.CCLib.Const;
 
 namespace SybeTia.CCLib.Helpers
 {

@@ -10,7 +10,7 @@ using NotificationCategories_e = SybeTia.CLib.Const.NotificationCategories_e;
 using NotificationImportance_e = SybeTia.CLib.Const.NotificationImportance_e;
 
 
-using static SybeTia.CCLib.Const;
+using SybeTia.CCLib.Const;
 
 namespace SybeTia.CCLib.Helpers
 {
@@ -180,7 +180,7 @@ namespace SybeTia.CCLib.Helpers
 
             // The "SybeTia" prefix is added only when running hosted, not stand-alone or unknown.
             // An example title is "SybeTia - <category title> - <title>".
-            if (CGenerals.CurrentBridgeType != MCAppInstanceType_e.StandAlone && CGenerals.CurrentBridgeType != MCAppInstanceType_e.Unknown)
+            if (CGenerals.CurrentBridgeType != MCAppInstanceType_e.StandAlone && CGenerals.CurrentBridgeType != MCAppInstanceType_e.None)
             {
                 titleArray.Add($"SybeTia");
             }

@@ -1,4 +1,3 @@
-using SybeTia.CLib.Local;
 using System;
 using System.Windows.Threading;
 

@@ -150,6 +150,23 @@ namespace SybeTia.CCLib.Helpers
             return Environment.UserName;
         }
 
+        /// <summary>
+        /// The account's full name; the user name when it can't be read.
+        /// </summary>
+        public static string GetFullUserName()
+        {
+            try
+            {
+                using var searcher = new ManagementObjectSearcher($"SELECT FullName FROM Win32_UserAccount WHERE Name='{GetUserName()}'");
+                foreach (var account in searcher.Get())
+                    if (account["FullName"] is string fullName && fullName.Length > 0) return fullName;
+            }
+            catch
+            {
+            }
+            return GetUserName();
+        }
+
 
     }
 }

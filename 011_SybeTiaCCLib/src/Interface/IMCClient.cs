@@ -1,6 +1,5 @@
 using SybeTia.CCLib.Const;
 using SybeTia.CCLib.Models;
-using SybeTia.CCLib.Services.Execute;
 using System.Threading.Tasks;
 
 namespace SybeTia.CCLib.Interface

@@ -1,5 +1,4 @@
 using SybeTia.CCLib.Models;
-using SybeTia.CCLib.Services.Execute;
 using System.Collections.Generic;
 using System.Threading.Tasks;
 

@@ -1,5 +1,4 @@
 using SybeTia.CCLib.Models;
-using SybeTia.CCLib.Services.Execute;
 using SybeTia.CLib.Models;
 using SolidWorks.Interop.sldworks;
 using System.Collections.Generic;

@@ -1,4 +1,3 @@
-using SybeTia.CCLib.Models.MCUI_Base;
 
 namespace SybeTia.CCLib.Interface
 {

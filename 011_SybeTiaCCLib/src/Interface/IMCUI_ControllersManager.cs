@@ -1,5 +1,4 @@
 using SybeTia.CCLib.Interface;
-using SybeTia.CCLib.Services;
 using SybeTia.CLib.Const;
 using System.Collections.Generic;
 

@@ -56,7 +56,7 @@ namespace SybeTia.CCLib.Models
         public void SetValidSections(int[] loadStatus, List<Section> sections)
         {
             // A blocked device keeps its status; access maps are left untouched.
-            if (Status == DeviceStatus_e.Blocked) return;
+            if (Status == DeviceStatus_e.BLOCKED) return;
             // Remembered so one change event can be raised at the end for the net result.
             var tmpStatus = Status;
             // Starts from NeedLicense; only valid data below can raise it.
@@ -100,7 +100,7 @@ namespace SybeTia.CCLib.Models
             }
             // Full licensing opens on the configuration list; any other status sends the user to
             // license management.
-            CGenerals.DefaultSection = Status == DeviceStatus_e.FullLicensed ? Sections_e.CONFIGS_MOBS_LIST : Sections_e.LICENSE_MGMT;
+            CGenerals.DefaultSection = Status == DeviceStatus_e.FullLicensed ? Sections_e.Tools : Sections_e.Licenses;
             // Raised again here because the setter already fired for the temporary NeedLicense
             // value.
             if (tmpStatus != Status && OnStatusChanged != null) OnStatusChanged(Status);
@@ -155,10 +155,10 @@ namespace SybeTia.CCLib.Models
 
             var solidcamlicense = SWSystemInfo.GetSOLIDCAMLicenses();
 
-            foreach (var license in siemenslicenses) Licenses.Add(new KeyValuePair<Products_e, string>(Products_e.Siemens, license));
-            foreach (var license in solidworkslicenses) Licenses.Add(new KeyValuePair<Products_e, string>(Products_e.SolidWorks, license));
-            foreach (var license in draftlicenses) Licenses.Add(new KeyValuePair<Products_e, string>(Products_e.Draftsight, license));
-            foreach (var license in solidcamlicense) Licenses.Add(new KeyValuePair<Products_e, string>(Products_e.Solidcam, license));
+            foreach (var license in siemenslicenses) Licenses.Add(new KeyValuePair<Products_e, string>(Products_e.SWOOD, license));
+            foreach (var license in solidworkslicenses) Licenses.Add(new KeyValuePair<Products_e, string>(Products_e.SOLIDWORKS, license));
+            foreach (var license in draftlicenses) Licenses.Add(new KeyValuePair<Products_e, string>(Products_e.DraftSight, license));
+            foreach (var license in solidcamlicense) Licenses.Add(new KeyValuePair<Products_e, string>(Products_e.SolidCAM, license));
 
         }
 

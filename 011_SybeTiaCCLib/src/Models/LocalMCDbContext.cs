@@ -5,7 +5,6 @@ using SybeTia.CCLib.Models;
 using SybeTia.CLib;
 using SybeTia.CLib.Const;
 using SybeTia.CLib.Helpers;
-using SybeTia.CLib.Interface;
 using SybeTia.CLib.Models;
 
 namespace SybeTia.CCLib.Models

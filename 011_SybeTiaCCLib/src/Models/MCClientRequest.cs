@@ -1,5 +1,4 @@
 using SybeTia.CCLib.Const;
-using SybeTia.CLib.Interface;
 using System;
 using System.Text.Json;
 using System.Text.Json.Nodes;

@@ -1,4 +1,3 @@
-using Microsoft.Win32;
 using SybeTia.CCLib.Const;
 using Newtonsoft.Json;
 using System.Windows.Forms;

@@ -17,7 +17,7 @@ namespace SybeTia.Decoder.Interfaces
         {
             // Each read builds a new helper, so cache it locally instead of reading PROP
             // repeatedly.
-            get { return new(this); }
+            get { return new((IMCD_SW_Doc)this); }
         }
 
 

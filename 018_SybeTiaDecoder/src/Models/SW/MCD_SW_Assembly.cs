@@ -11,7 +11,7 @@ namespace SybeTia.Decoder.Models.SW
     /// Assembly node; QUANTITY is its count within the parent and PARENT_TOTAL_QUANTITY the
     /// parent's total, multiplied by TOTAL_QUANTITY.
     /// </summary>
-    [MCDExtendedClass(MCDAllowedSWObjectInstanceBlock_e.ASSEMBLY)]
+    [MCDExtendedClass(MCDAllowedSWObjectInstanceBlock_e.Assembly)]
     public class MCD_SW_Assembly : IMCD_SW_Assembly
     {
         public MCD_SW_Assembly(ModelDoc2 modelDoc2, IMCD_SW_Assembly parentDoc, int ParentTotalQuantity = 1, int Quantity = 1)

@@ -11,7 +11,7 @@ namespace SybeTia.Decoder.Models.SW
     /// A cut-list folder of a part. Item number and quantity are computed once at construction and
     /// do not follow later model changes.
     /// </summary>
-    [MCDExtendedClass(MCDAllowedSWObjectInstanceBlock_e.CUTLIST)]
+    [MCDExtendedClass(MCDAllowedSWObjectInstanceBlock_e.CutList)]
     public class MCD_SW_CutList : IMCD_SW_CutList
     {
         public int ITEM_NUMBER { get; private set; }

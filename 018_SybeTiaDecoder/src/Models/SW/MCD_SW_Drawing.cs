@@ -10,7 +10,7 @@ namespace SybeTia.Decoder.Models.SW
     /// <summary>
     /// Drawing node; has no parent or quantities, and sheets point back to it.
     /// </summary>
-    [MCDExtendedClass(MCDAllowedSWObjectInstanceBlock_e.DRAWING)]
+    [MCDExtendedClass(MCDAllowedSWObjectInstanceBlock_e.Drawing)]
     public class MCD_SW_Drawing: IMCD_SW_Drawing
     {
         public MCD_SW_Drawing(ModelDoc2 modelDoc2)

@@ -10,7 +10,7 @@ namespace SybeTia.Decoder.Models.SW
     /// <summary>
     /// Part node; the given quantities feed TOTAL_QUANTITY, which cut lists inherit by default.
     /// </summary>
-    [MCDExtendedClass(MCDAllowedSWObjectInstanceBlock_e.PART)]
+    [MCDExtendedClass(MCDAllowedSWObjectInstanceBlock_e.Part)]
     public class MCD_SW_Part: IMCD_SW_Part
     {
 

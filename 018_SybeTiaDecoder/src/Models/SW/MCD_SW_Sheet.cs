@@ -10,7 +10,7 @@ namespace SybeTia.Decoder.Models.SW
     /// <summary>
     /// Sheet node; SwSheet is required, PARENTDOC may be null.
     /// </summary>
-    [MCDExtendedClass(MCDAllowedSWObjectInstanceBlock_e.SHEET)]
+    [MCDExtendedClass(MCDAllowedSWObjectInstanceBlock_e.Sheet)]
     public class MCD_SW_Sheet: IMCD_SW_Sheet
     {
         [Attributes.MCDIgnoreProperty]

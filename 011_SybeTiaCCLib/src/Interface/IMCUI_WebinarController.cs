@@ -1,0 +1,6 @@
+namespace SybeTia.CCLib.Interface
+{
+    public interface IMCUI_WebinarController : IMCUIStandardController
+    {
+    }
+}

@@ -1,0 +1,115 @@
+using SolidWorks.Interop.sldworks;
+using SybeTia.CCLib.Const;
+using SybeTia.CCLib.Helpers;
+using SybeTia.CCLib.Models;
+using SybeTia.CCLib.Models.solidworksapi;
+using SybeTia.CLib.Const;
+using SybeTia.CLib.Helpers;
+using SybeTia.CLib.Models;
+using Device = SybeTia.CCLib.Models.Device;
+using SybeTia.Decoder;
+using SybeTia.Decoder.Helper;
+using SybeTia.Decoder.Models;
+using Xunit;
+
+public class DecoderTests
+{
+    private static MCDInstance_Model ModelOf(ModelDoc2 doc)
+    {
+        var decoderDoc = MCD_ObjectHelper.GenerateDoc(doc);
+        return new MCDInstance_Model(new MCD_SW(new SWVersion(new SldWorks()), decoderDoc), decoderDoc);
+    }
+
+    [Fact]
+    public void ResolvesDocumentPropertyAndEmptiesUnknownCodes()
+    {
+        var part = new PartDoc("/tmp/parts/Bracket.SLDPRT");
+        part.Extension.CustomPropertyManager("").Add3("Material", 30, "Oak", 1);
+        var model = ModelOf(part);
+
+        Assert.Equal("Oak - Bracket.SLDPRT", MCD_ObjectHelper.Get_Decoded_Value("<SW:DOC:PROP:Material> - <SW:DOC:Title>", model));
+        Assert.Equal("[]", MCD_ObjectHelper.Get_Decoded_Value("[<SW:DOC:NOPE>]", model));
+        Assert.Throws<InvalidOperationException>(() => MCD_ObjectHelper.Get_Decoded_Value("<SW:DOC:Title", model));
+    }
+}
+
+public class CCLibTests
+{
+    [Fact]
+    public void RegManagerKeepsTypedValues()
+    {
+        RegManager.SetPropValue(MCRegKey_e.UpdateType, MCVersionType_e.Latest.ToString());
+        RegManager.SetPropValue(MCRegKey_e.Favorites, new[] { "A1", "B2" });
+
+        Assert.Equal(MCVersionType_e.Latest, RegManager.GetPropValue<MCVersionType_e>(MCRegKey_e.UpdateType));
+        Assert.Equal(new[] { "A1", "B2" }, RegManager.GetPropValue<string[]>(MCRegKey_e.Favorites));
+    }
+
+    [Fact]
+    public void InjectPropertyValuesReplacesEachKey()
+    {
+        var text = LocalesManager.InjectPropertyValues("Property CPNAME of VIEW_NAME deleted", new() { { "CPNAME", "Mass" }, { "VIEW_NAME", "Front" } });
+        Assert.Equal("Property Mass of Front deleted", text);
+    }
+
+    [Fact]
+    public void SetValidSectionsGrantsOnlyLicensedSections()
+    {
+        var device = new Device();
+        var loaded = new int[128];
+        loaded[(int)Products_e.SOLIDWORKS] = 7;  // prime: granted
+        loaded[(int)Products_e.SWOOD] = 9;       // not prime: refused
+        var sections = new List<Section>
+        {
+            new() { Id = Sections_e.Tools, RequiredLicenses = [Products_e.SOLIDWORKS] },
+            new() { Id = Sections_e.Licenses, RequiredLicenses = [Products_e.SWOOD] },
+            new() { Id = Sections_e.Help, RequiredLicenses = [] },
+        };
+
+        device.SetValidSections(loaded, sections);
+
+        Assert.True(device.SectionsAccess[Sections_e.Tools]);
+        Assert.False(device.SectionsAccess[Sections_e.Licenses]);
+        Assert.True(device.SectionsAccess[Sections_e.Help]);
+        Assert.Equal(DeviceStatus_e.FullLicensed, device.Status);
+        Assert.Equal(Sections_e.Tools, CGenerals.DefaultSection);
+    }
+
+    [Fact]
+    public void SetValidSectionsWithoutGrantsNeedsLicence()
+    {
+        var device = new Device();
+        device.SetValidSections(new int[128], [new() { Id = Sections_e.Tools, RequiredLicenses = [Products_e.SOLIDWORKS] }]);
+
+        Assert.False(device.SectionsAccess[Sections_e.Tools]);
+        Assert.Equal(DeviceStatus_e.CustomLicense, device.Status);
+        Assert.Equal(Sections_e.Licenses, CGenerals.DefaultSection);
+    }
+}
+
+public class CLibTests
+{
+    [Fact]
+    public void TrustedUrlValidatorAcceptsOwnHostsAndLoopbackOnly()
+    {
+        Assert.True(TrustedUrlValidator.IsTrusted("https://panel.sybetia.example/issue"));
+        Assert.True(TrustedUrlValidator.IsTrusted("http://127.0.0.1:5080/api"));
+        Assert.False(TrustedUrlValidator.IsTrusted("http://panel.sybetia.example/"));
+        Assert.False(TrustedUrlValidator.IsTrusted("https://xsybetia.example/"));
+        Assert.False(TrustedUrlValidator.IsTrusted("/relative/path"));
+    }
+
+    [Fact]
+    public void MergeCopiesChangedValuesAndForceCleanedNulls()
+    {
+        var target = new Issue { Title = "Old title", Description = "Old description text", RequesterName = "Ann", PhoneContact = "+351 1", RelatedProduct = Products_e.SOLIDWORKS, TaskOrTicketTitle = "kept" };
+        var source = new Issue { Title = "New title", Description = null!, RequesterName = "Bob", PhoneContact = "+351 1", RelatedProduct = Products_e.SOLIDWORKS, TaskOrTicketTitle = null! };
+
+        ObjectHelper.MergeDataToTarget(source, target);
+
+        Assert.Equal("New title", target.Title);
+        Assert.Equal("Bob", target.RequesterName);
+        Assert.Null(target.Description);          // [ForceClean]: a null clears it
+        Assert.Equal("kept", target.TaskOrTicketTitle); // no ForceClean: a null leaves it
+    }
+}
