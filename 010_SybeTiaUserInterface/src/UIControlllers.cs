@@ -69,34 +69,34 @@ namespace SybeTia.UserInterface
         }
 
         /// <summary>
-        /// POSTS goes to the blog controller, while POST_GENERATOR goes to the post controller. Any
+        /// Blog goes to the blog controller, while Posts goes to the post controller. Any
         /// other value returns null, and InitializeView then leaves the tab untouched.
         /// </summary>
         public object GetSectionController(Sections_e section)
         {
             switch (section)
             {
-                case Sections_e.TRAININGS:
+                case Sections_e.Training:
                     return _trainingController;
-                case Sections_e.SOLUTIONS:
+                case Sections_e.Solutions:
                     return _solutionController;
-                case Sections_e.POSTS:
+                case Sections_e.Blog:
                     return _blogController;
-                case Sections_e.WEBINARS:
+                case Sections_e.Webinars:
                     return _webinarController;
-                case Sections_e.SUPPORT:
+                case Sections_e.Support:
                     return _supportController;
-                case Sections_e.LICENSES:
+                case Sections_e.Licenses:
                     return _licenseController;
-                case Sections_e.TOOLS:
+                case Sections_e.Tools:
                     return _toolControlller;
-                case Sections_e.HELP:
+                case Sections_e.Help:
                     return _helpController;
-                case Sections_e.SETTINGS:
+                case Sections_e.Settings:
                     return _settingController;
-                case Sections_e.POST_GENERATOR:
+                case Sections_e.Posts:
                     return _postController;
-                case Sections_e.SOLIDCAM_BOT:
+                case Sections_e.SolidCAMChatBot:
                     return _solidCAMBotController;
                 default:
                     return null;
@@ -139,7 +139,7 @@ namespace SybeTia.UserInterface
                     // On failure the tab shows a text message naming the section instead of a
                     // view, and the exception text is logged under the UserInterface category.
                     string section_name = Enum.GetName(section);
-                    var log = SybeTia.CLib.Models.Log.FromContent($"Error while loading tab area: {APIex}", "UIController, section: " + section_name, CLib.Const.LogCategory_e.UserInterface);
+                    var log = SybeTia.CLib.Models.Log.FromContent($"Error while loading tab area: {APIex}", "UIController, section: " + section_name, CLib.Const.LogCategory_e.Error);
                     tabArea.Content = "Unable to load the controller. Please contact the system administrator at support@vendor.example \n" +
                     $"                    Section: ({section_name})";
                     MCContext.APPINSTANCE.CLIENT.Logger.RegisterNewLog(log);

@@ -1,5 +1,4 @@
 using SybeTia.CCLib;
-using SybeTia.CCLib.Controls;
 using SybeTia.CCLib.Helpers;
 using SybeTia.CCLib.Models;
 using SybeTia.CLib.Const;
@@ -63,7 +62,7 @@ namespace SybeTia.UserInterface
             }
             catch (Exception ex)
             {
-                await MCContext.APPINSTANCE.CLIENT.Logger.RegisterNewLog(new Log { Name = "MCUI-SECTIONCHANGE", Category = LogCategory_e.MCCLIENTAPP, Value = ex.ToString() });
+                await MCContext.APPINSTANCE.CLIENT.Logger.RegisterNewLog(new Log { Name = "MCUI-SECTIONCHANGE", Category = LogCategory_e.Error, Value = ex.ToString() });
             }
         }
 
@@ -81,7 +80,7 @@ namespace SybeTia.UserInterface
             }
             catch (Exception ex)
             {
-                await MCContext.APPINSTANCE.CLIENT.Logger.RegisterNewLog(new Log { Name = "MCUI-LOADINITIALSEC", Category = LogCategory_e.MCCLIENTAPP, Value = ex.ToString() });
+                await MCContext.APPINSTANCE.CLIENT.Logger.RegisterNewLog(new Log { Name = "MCUI-LOADINITIALSEC", Category = LogCategory_e.Error, Value = ex.ToString() });
             }
         }
         public static async Task LoadBrowserDependencies()
@@ -113,7 +112,7 @@ namespace SybeTia.UserInterface
                         break;
                     default:
                         await MCContext.APPINSTANCE.CLIENT.Logger.RegisterNewLog(new Log { Name = "MCUI-WEBVIEW2-UNSUPPORTED-LOAD",
-                            Category = LogCategory_e.MCCLIENTAPP, Value = $"Unsupported Process Architecture: {RuntimeInformation.ProcessArchitecture}" });
+                            Category = LogCategory_e.Error, Value = $"Unsupported Process Architecture: {RuntimeInformation.ProcessArchitecture}" });
                         break;
                 }
 
@@ -125,7 +124,7 @@ namespace SybeTia.UserInterface
                 await MCContext.APPINSTANCE.CLIENT.Logger.RegisterNewLog(new Log
                 {
                     Name = "MCUI-WEBVIEW2-EXCEPTION-LOAD",
-                    Category = LogCategory_e.MCCLIENTAPP,
+                    Category = LogCategory_e.Error,
                     Value = ex.ToString()
                 });
             }

@@ -147,7 +147,7 @@ namespace SybeTia.UserInterface
                     // For these statuses the loading page stays shown with a status message and
                     // all navigation stays hidden. IsCompleteLoaded stays false, so resize keeps
                     // the buttons collapsed back into the bottom bar.
-                    if (deviceStatus is DeviceStatus_e.DISCONNECTED or DeviceStatus_e.OBSOLETE or DeviceStatus_e.BLOCKED)
+                    if (deviceStatus is DeviceStatus_e.OFFLINE or DeviceStatus_e.OBSOLETE or DeviceStatus_e.BLOCKED)
                     {
                         ImgGifPageEvents.SetDescription(GetStatusMessage(deviceStatus));
 
@@ -167,7 +167,7 @@ namespace SybeTia.UserInterface
 
                         // A section is opened only when none is open yet or the device has lost
                         // access to the current one.
-                        if (CurrentOpenedTab == Sections_e.None || !StorageManager.Instance.AUTH.CurrentDevice.SectionsAccess[CurrentOpenedTab])
+                        if (CurrentOpenedTab == Sections_e.Undefined || !StorageManager.Instance.AUTH.CurrentDevice.SectionsAccess[CurrentOpenedTab])
                         {
                             if (_sectionsButtons.TryGetValue(CGenerals.DefaultSection, out var btn))
                             {
@@ -210,7 +210,7 @@ namespace SybeTia.UserInterface
         {
             return status switch
             {
-                DeviceStatus_e.DISCONNECTED => LocalesManager.CurrentLocale.GENERAL.ON_CONNECTION_OFFLINE_MESSAGE,
+                DeviceStatus_e.OFFLINE => LocalesManager.CurrentLocale.GENERAL.ON_CONNECTION_OFFLINE_MESSAGE,
                 DeviceStatus_e.OBSOLETE => LocalesManager.CurrentLocale.GENERAL.ON_CURRENT_INSTALLED_VERSION_IS_OBSOLETE_MESSAGE,
                 DeviceStatus_e.BLOCKED => LocalesManager.CurrentLocale.GENERAL.ON_DEVICE_IS_BLOCKED_MESSAGE,
                 _ => LocalesManager.CurrentLocale.GENERAL.LOADING_MESSAGE,
@@ -322,6 +322,7 @@ namespace SybeTia.UserInterface
                 // waits its full 5 seconds and logs a timeout.
                 ImgGifPageEvents.Load();
                 UIDesignOptions.LoadStyles();
+                lblAppTitle.Source = Icons.logo_sybetia_banner.ToImageBitmapimage();
                 IntializeSectionsTabControls();
 
                 IsInitLoaded = true;
@@ -374,11 +375,15 @@ namespace SybeTia.UserInterface
                             // Assign the tag to the button
                             btn.Tag = new MCUIControlTag()
                             {
-                                ActionType = EventActionType_e.OpenSection,
+                                ActionType = EventActionType_e.TabSection_Change,
                                 Data = section,
                                 ParentIdentifier = tabTag.Identifier
                             };
 
+                            // The section's icon is found by name, as ToolSection does for the tool
+                            // categories, e.g. Tools gives pane_tools_white.
+                            if (btn.Content == null && Icons.ResourceManager.GetObject("pane_" + section.ToString().ToLower() + "_white") is byte[] sectionIcon)
+                                btn.Content = new Image { Source = sectionIcon.ToImageBitmapimage() };
                             SectionButtonEvents.UpdateMCDesignStyle(btn);
                             SectionButtonEvents.OnMouseLeave(btn, EventArgs.Empty);
                             // Only wired buttons are tracked, so ClearSectionsButtons and the
@@ -416,12 +421,12 @@ namespace SybeTia.UserInterface
                         // Set tag for shared browser if not already set
                         if (item.Tag == null)
                         {
-                            // The shared tab's tag carries Sections_e.None, so search in
-                            // tbSearch_Change filters the None controller while the browser tab is
+                            // The shared tab's tag carries Sections_e.Undefined, so search in
+                            // tbSearch_Change filters the Undefined controller while the browser tab is
                             // selected.
                             item.Tag = new MCUIControlTag
                             {
-                                Data = Sections_e.None, // None indicates shared/neutral
+                                Data = Sections_e.Undefined, // Undefined indicates shared/neutral
                                 Identifier = "SharedBrowserTab",
                             };
                         }

@@ -125,8 +125,8 @@ namespace SybeTia.UserInterface.Controllers
             {
                 // ConfigureAwait(false) means the code after this await may resume off the UI
                 // thread, so nothing below it may touch WPF controls.
-                Newtonsoft.Json.Linq.JObject jsonLocaleResult = await MCContext.APPINSTANCE.CLIENT.DataController
-                    .GetSectionInformation(Sections_e.SETTINGS).ConfigureAwait(false);
+                await MCContext.APPINSTANCE.CLIENT.DataController
+                    .GetSectionInformation(Sections_e.Settings).ConfigureAwait(false);
                 return true;
             }
             catch (Exception ex)
@@ -134,7 +134,7 @@ namespace SybeTia.UserInterface.Controllers
                 await MCContext.APPINSTANCE.CLIENT.Logger.RegisterNewLog(new CLib.Models.Log
                 {
                     Value = ex.ToString(),
-                    Category = LogCategory_e.ERROR,
+                    Category = LogCategory_e.Error,
                     Name = "MC-SETTINGSCONTROLLER-LOAD"
                 });
 
@@ -170,17 +170,17 @@ namespace SybeTia.UserInterface.Controllers
             int intStableIndex = chkUPDATE_TYPE.Items.Add(new Label
             {
                 Content = LocalesManager.CurrentLocale.GENERAL.VERSION_TYPE_STABLE_TITLE,
-                Tag = MCVersionType_e.STABLE
+                Tag = MCVersionType_e.Stable
             });
             int intLatestIndex = chkUPDATE_TYPE.Items.Add(new Label
             {
                 Content = LocalesManager.CurrentLocale.GENERAL.VERSION_TYPE_LATEST_TITLE,
-                Tag = MCVersionType_e.LATEST
+                Tag = MCVersionType_e.Latest
             });
 
-            // Any UpdateType other than LATEST selects the stable item, so the box never starts
+            // Any UpdateType other than Latest selects the stable item, so the box never starts
             // with nothing selected.
-            chkUPDATE_TYPE.SelectedIndex = _viewModel.UpdateType == MCVersionType_e.LATEST ? intLatestIndex : intStableIndex;
+            chkUPDATE_TYPE.SelectedIndex = _viewModel.UpdateType == MCVersionType_e.Latest ? intLatestIndex : intStableIndex;
             // The initial SelectedIndex is set before this handler is attached, so showing the
             // stored value does not write it back to the view model.
             chkUPDATE_TYPE.SelectionChanged += (sender, e) =>
@@ -449,7 +449,7 @@ namespace SybeTia.UserInterface.Controllers
             return MCContext.APPINSTANCE.USERINTERFACE.Dispatcher.InvokeAsync(() =>
             {
                 _viewModel.OnReceivedCheckForUpdatesResponse(version);
-            }).Task;
+            });
         }
 
         public Task OnReceivedUpdateNowResponse(CCLib.Models.UpdateNowResponse response)
@@ -457,7 +457,7 @@ namespace SybeTia.UserInterface.Controllers
             return MCContext.APPINSTANCE.USERINTERFACE.Dispatcher.InvokeAsync(() =>
             {
                 _viewModel.OnReceivedUpdateNowResponse(response);
-            }).Task;
+            });
         }
 
         public Task OnUpdateInProgress(CCLib.Models.UpdateInProgressInfo info)
@@ -465,7 +465,7 @@ namespace SybeTia.UserInterface.Controllers
             return MCContext.APPINSTANCE.USERINTERFACE.Dispatcher.InvokeAsync(() =>
             {
                 _viewModel.OnUpdateInProgress(info);
-            }).Task;
+            });
         }
 
         /// <summary>

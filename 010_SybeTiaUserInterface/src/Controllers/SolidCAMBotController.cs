@@ -57,12 +57,12 @@ namespace SybeTia.UserInterface.Controllers
         }
 
         /// <summary>
-        /// Opening the page switches the shared browser view to the INTEGRATED section, and the
+        /// Opening the page switches the shared browser view to the SolidCAMChatBot section, and the
         /// result of that switch is what OnOpen returns.
         /// </summary>
         public Task<bool> OnOpen()
         {
-            return SharedWebView2Manager.SwitchToControllerAsync(Sections_e.INTEGRATED);
+            return SharedWebView2Manager.SwitchToControllerAsync(Sections_e.SolidCAMChatBot);
         }
     }
 }

@@ -1,10 +1,8 @@
 using SybeTia.CCLib;
 using SybeTia.CCLib.Helpers;
 using SybeTia.CCLib.Interface;
-using SybeTia.CLib.Models.Info;
 using SybeTia.CLib.Models.Locales;
 using SybeTia.UserInterface.ViewModels;
-using SybeTia.UserInterface.Views;
 using System;
 using System.Threading.Tasks;
 using System.Windows;
@@ -105,7 +103,7 @@ namespace SybeTia.UserInterface.Controllers
                 // Awaited only for its side effect of loading the solutions section; any result is
                 // discarded. If the load throws, _isLoaded stays false, so the next OnOpen tries
                 // again.
-                await MCContext.APPINSTANCE.CLIENT.DataController.GetSectionInformation(CLib.Const.Sections_e.SOLUTIONS);
+                await MCContext.APPINSTANCE.CLIENT.DataController.GetSectionInformation(CLib.Const.Sections_e.Solutions);
                 _isLoaded = true;
                 return true;
             }
@@ -113,7 +111,7 @@ namespace SybeTia.UserInterface.Controllers
             {
                 // A failed load is logged with the full exception text under the error-catch
                 // category, then reported as false instead of being rethrown.
-                await MCContext.APPINSTANCE?.CLIENT.Logger.RegisterNewLog(new CLib.Models.Log { Name = "MCUI-SOLUTIONCONTROLLER-LOAD", Category = CLib.Const.LogCategory_e.ERROR_CATCH, Value = ex.ToString() } );
+                await MCContext.APPINSTANCE?.CLIENT.Logger.RegisterNewLog(new CLib.Models.Log { Name = "MCUI-SOLUTIONCONTROLLER-LOAD", Category = CLib.Const.LogCategory_e.Error, Value = ex.ToString() } );
                 return false;
             }   
         }

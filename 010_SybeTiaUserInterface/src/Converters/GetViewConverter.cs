@@ -29,7 +29,7 @@ namespace SybeTia.UserInterface.Converters
             }
             catch (Exception e)
             {
-                MCContext.APPINSTANCE?.USERINTERFACE.Dispatcher.InvokeAsync(async () => { return await MCContext.APPINSTANCE.CLIENT.Logger.RegisterNewLog($"Error in {typeof(T).Name} Converter: {e.ToString()}", "MCUI-VIEW-CONVERTER", LogCategory_e.ERROR); });
+                MCContext.APPINSTANCE?.USERINTERFACE.Dispatcher.InvokeAsync(async () => { return await MCContext.APPINSTANCE.CLIENT.Logger.RegisterNewLog($"Error in {typeof(T).Name} Converter: {e.ToString()}", "MCUI-VIEW-CONVERTER", LogCategory_e.Error); });
                 return null;
             }
         }

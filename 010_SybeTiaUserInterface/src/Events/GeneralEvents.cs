@@ -37,7 +37,7 @@ namespace SybeTia.UserInterface.Events
                     {
                         CGenerals.openProcessUrlOrPath(webpost.URL);
                     }
-                    else if (tag.ActionType == CCLib.Const.EventActionType_e.OPEN_SUPPORT)
+                    else if (tag.ActionType == CCLib.Const.EventActionType_e.Support_Issue_OpenRemoteAccess)
                     {
                         // Support opens the configured file path, whatever the tag's data holds.
                         url = SybeTia.CCLib.Storage.StorageManager.Instance.CONFIGS.SUPPORT_FILE_PATH;

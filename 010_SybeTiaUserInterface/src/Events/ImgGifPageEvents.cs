@@ -1,6 +1,7 @@
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Media.Imaging;
+using SybeTia.CCLib;
 using SybeTia.CCLib.Models;
 using WpfAnimatedGif;
 

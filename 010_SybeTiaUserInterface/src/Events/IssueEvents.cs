@@ -1,3 +1,4 @@
+using SybeTia.CCLib;
 using SybeTia.CCLib.Const;
 using SybeTia.CCLib.Helpers;
 using SybeTia.CCLib.Models;
@@ -23,7 +24,7 @@ namespace SybeTia.UserInterface.Events
         /// Later verifications write requester, e-mail and phone back into it so the next form
         /// starts with them.
         /// </summary>
-        public static Issue DefaultIssue = RegManager.GetPropValue<Issue>(MCRegKey_e.MCUI_LastSupportIssueData) ?? GetCleanedIssue(true);
+        public static Issue DefaultIssue = RegManager.GetPropValue<Issue>(MCRegKey_e.PendingIssue) ?? GetCleanedIssue(true);
         /// <summary>
         /// Working copy edited by the form handlers, kept separate from DefaultIssue so typing
         /// never changes the saved defaults until the form validates.
@@ -41,32 +42,23 @@ namespace SybeTia.UserInterface.Events
         /// </summary>
         public static async void OnNewNewIssueForm_Submit(object sender, EventArgs e)
         {
-            UIRoute.MainInstance.btnSupportNewIssueForm_Submit.IsEnabled = false;
+            UIStaticFunctions.MainInstance.btnSupportNewIssueForm_Submit.IsEnabled = false;
             
-            UIRoute.MainInstance.tbSupportNewIssueFormNotes_Status.Visibility = Visibility.Collapsed;
+            UIStaticFunctions.MainInstance.tbSupportNewIssueFormNotes_Status.Visibility = Visibility.Collapsed;
             if (NewIssueForm_Verify())
             {
-                UIRoute.MainInstance.tbSupportNewIssueFormNotes_Status.Visibility = Visibility.Visible;
-                UIRoute.MainInstance.tbSupportNewIssueFormNotes_Status.BorderBrush = new SolidColorBrush(Colors.CadetBlue);
-                UIRoute.MainInstance.tbSupportNewIssueFormNotes_Status.Background = new SolidColorBrush(Colors.LightBlue);
-                if (UIRoute.MainInstance.tbSupportNewIssueFormNotes_Status.Child is TextBlock newNotes)
+                UIStaticFunctions.MainInstance.tbSupportNewIssueFormNotes_Status.Visibility = Visibility.Visible;
+                UIStaticFunctions.MainInstance.tbSupportNewIssueFormNotes_Status.BorderBrush = new SolidColorBrush(Colors.CadetBlue);
+                UIStaticFunctions.MainInstance.tbSupportNewIssueFormNotes_Status.Background = new SolidColorBrush(Colors.LightBlue);
+                if (UIStaticFunctions.MainInstance.tbSupportNewIssueFormNotes_Status.Child is TextBlock newNotes)
                 {
                     newNotes.Text = $"({DateTime.Now}) {CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.SUPPORT.ISSUE_FORM_ONSUBMIT.NEW_ISSUE_PROCESSING_NOTIFICATION_DESCRIPTION}";
                 }
 
                 //Solicita em Secundário
-                UIRoute.MainInstance.BRIDGE.CLIENT.Request(new MCClientRequest()
+                MCContext.APPINSTANCE.CLIENT.DataController.SendSectionInformation(Sections_e.Support, new MCIssueCreateRequest
                 {
-                    Type = MCClientRequestType_e.ControlDataRequest,
-                    Body = new MCDataRequest()
-                    {
-                        Type = DataRequestType_e.Update,
-                        RelatedSection = Sections_e.Issues,
-                        Information = new MCIssueCreateRequest
-                        {
-                            requestedIssue = NewPendingIssue
-                        }
-                    }
+                    requestedIssue = NewPendingIssue
                 });
 
                 // The request above holds the reference to the old NewPendingIssue, so the
@@ -80,16 +72,16 @@ namespace SybeTia.UserInterface.Events
                 NewPendingIssue = GetCleanedIssue();
 
                 //Limpa visão
-                UIRoute.MainInstance.tbSupportNewIssueForm_Title.Text = NewPendingIssue.Title;
+                UIStaticFunctions.MainInstance.tbSupportNewIssueForm_Title.Text = NewPendingIssue.Title;
                 
                 // Clearing the selection does not reset RelatedProduct on the model; the copied
                 // default keeps whatever product it holds.
-                UIRoute.MainInstance.lbSupportNewIssueForm_Product.SelectedItem = null;
+                UIStaticFunctions.MainInstance.lbSupportNewIssueForm_Product.SelectedItem = null;
 
-                UIRoute.MainInstance.tbSupportNewIssueForm_Description.Text = NewPendingIssue.Description;
+                UIStaticFunctions.MainInstance.tbSupportNewIssueForm_Description.Text = NewPendingIssue.Description;
             }
 
-            UIRoute.MainInstance.btnSupportNewIssueForm_Submit.IsEnabled = true;
+            UIStaticFunctions.MainInstance.btnSupportNewIssueForm_Submit.IsEnabled = true;
         }
 
         /// <summary>
@@ -104,22 +96,18 @@ namespace SybeTia.UserInterface.Events
                 {
                     Description = "",
                     PhoneContact = "",
-                    RelatedProduct = CLib.Const.Products_e.None,
+                    RelatedProduct = CLib.Const.Products_e.UNDEFINED_0,
                     RequesterName = "",
                     Title = "",
                 } : ObjectHelper.GetConvertedObject<Issue>(DefaultIssue) ?? GetCleanedIssue(true);
             }
             catch (Exception e)
             {
-                UIRoute.MainInstance.BRIDGE.CLIENT.Request(new MCClientRequest()
+                MCContext.APPINSTANCE?.CLIENT.Logger.RegisterNewLog(new CLib.Models.Log()
                 {
-                    Type = MCClientRequestType_e.LogRequest,
-                    Body = new CLib.Models.Log()
-                    {
-                        Category = CLib.Const.LogCategory_e.CatchException,
-                        Name = "MCUI-ISSUEEVENTS-CLEANISSUE",
-                        Value = e.Message
-                    }
+                    Category = CLib.Const.LogCategory_e.Error,
+                    Name = "MCUI-ISSUEEVENTS-CLEANISSUE",
+                    Value = e.Message
                 });
                 // The forced branch builds a plain object and does not call back into the catch
                 // path, so this recursion ends after one step.
@@ -135,7 +123,7 @@ namespace SybeTia.UserInterface.Events
             errorLabel.Content = message;
             errorLabel.Tag = new MCUIControlTag()
             {
-                ActionType = EventActionType_e.ContainerItemError,
+                ActionType = EventActionType_e.Support_Issue_Error,
             };
 
             return errorLabel;
@@ -148,27 +136,27 @@ namespace SybeTia.UserInterface.Events
         public static bool NewIssueForm_Verify()
         {
             bool formIsValid = true;
-            ClearStackPanelErrorsAndInfo(UIRoute.MainInstance.stckSupportNewIssueForm_Description);
+            ClearStackPanelErrorsAndInfo(UIStaticFunctions.MainInstance.stckSupportNewIssueForm_Description);
             // Each field clears its old error labels before checking, so repeated submits do not
             // stack messages.
             if (!IsFieldValid(typeof(Issue).GetProperty("Description"), NewPendingIssue.Description))
             {
                 formIsValid = false;
-                UIRoute.MainInstance.stckSupportNewIssueForm_Description.Children.Add(GetErrorLabel(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.SUPPORT.ISSUE_FORM.DESCRIPTION_INVALID));
+                UIStaticFunctions.MainInstance.stckSupportNewIssueForm_Description.Children.Add(GetErrorLabel(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.SUPPORT.ISSUE_FORM.DESCRIPTION_INVALID));
             }
 
-            ClearStackPanelErrorsAndInfo(UIRoute.MainInstance.stckSupportNewIssueForm_Title);
+            ClearStackPanelErrorsAndInfo(UIStaticFunctions.MainInstance.stckSupportNewIssueForm_Title);
             if (!IsFieldValid(typeof(Issue).GetProperty("Title"), NewPendingIssue.Title))
             {
                 formIsValid = false;
-                UIRoute.MainInstance.stckSupportNewIssueForm_Title.Children.Add(GetErrorLabel(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.SUPPORT.ISSUE_FORM.TITLE_ERROR));
+                UIStaticFunctions.MainInstance.stckSupportNewIssueForm_Title.Children.Add(GetErrorLabel(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.SUPPORT.ISSUE_FORM.TITLE_ERROR));
             }
             
-            ClearStackPanelErrorsAndInfo(UIRoute.MainInstance.stckSupportNewIssueForm_RequesterName);
+            ClearStackPanelErrorsAndInfo(UIStaticFunctions.MainInstance.stckSupportNewIssueForm_RequesterName);
             if (!IsFieldValid(typeof(Issue).GetProperty("RequesterName"), NewPendingIssue.RequesterName))
             {
                 formIsValid = false;
-                UIRoute.MainInstance.stckSupportNewIssueForm_RequesterName.Children.Add(GetErrorLabel(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.SUPPORT.ISSUE_FORM.REQUESTER_NAME_INVALID));
+                UIStaticFunctions.MainInstance.stckSupportNewIssueForm_RequesterName.Children.Add(GetErrorLabel(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.SUPPORT.ISSUE_FORM.REQUESTER_NAME_INVALID));
             }
             else
             {
@@ -177,14 +165,14 @@ namespace SybeTia.UserInterface.Events
                 DefaultIssue.RequesterName = NewPendingIssue.RequesterName;
             }
 
-            ClearStackPanelErrorsAndInfo(UIRoute.MainInstance.stckSupportNewIssueForm_Product);
-            if (NewPendingIssue.RelatedProduct == Products_e.None || (NewPendingIssue.RelatedProduct == Products_e.Unknown && NewPendingIssue.RelatedProductName == string.Empty))
+            ClearStackPanelErrorsAndInfo(UIStaticFunctions.MainInstance.stckSupportNewIssueForm_Product);
+            if (NewPendingIssue.RelatedProduct == Products_e.UNDEFINED_0 || (NewPendingIssue.RelatedProduct == Products_e.NotListed && NewPendingIssue.RelatedProductName == string.Empty))
             {
                 formIsValid = false;
-                UIRoute.MainInstance.stckSupportNewIssueForm_Product.Children.Add(GetErrorLabel(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.SUPPORT.ISSUE_FORM.PRODUCT_INVALID));
+                UIStaticFunctions.MainInstance.stckSupportNewIssueForm_Product.Children.Add(GetErrorLabel(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.SUPPORT.ISSUE_FORM.PRODUCT_INVALID));
             }
 
-            ClearStackPanelErrorsAndInfo(UIRoute.MainInstance.stckSupportNewIssueForm_EmailContact);
+            ClearStackPanelErrorsAndInfo(UIStaticFunctions.MainInstance.stckSupportNewIssueForm_EmailContact);
             // An empty e-mail counts as "not given"; a null e-mail skips validation and is
             // allowed.
             if (NewPendingIssue.EmailContact == string.Empty)
@@ -195,17 +183,17 @@ namespace SybeTia.UserInterface.Events
             if (NewPendingIssue.EmailContact != null && !IsFieldValid(typeof(Issue).GetProperty("EmailContact"), NewPendingIssue.EmailContact))
             {
                 formIsValid = false;
-                UIRoute.MainInstance.stckSupportNewIssueForm_EmailContact.Children.Add(GetErrorLabel(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.SUPPORT.ISSUE_FORM.EMAIL_CONTACT_INVALID));
+                UIStaticFunctions.MainInstance.stckSupportNewIssueForm_EmailContact.Children.Add(GetErrorLabel(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.SUPPORT.ISSUE_FORM.EMAIL_CONTACT_INVALID));
             }
             else
             {
                 DefaultIssue.EmailContact = NewPendingIssue.EmailContact;
             }
 
-            ClearStackPanelErrorsAndInfo(UIRoute.MainInstance.stckSupportNewIssueForm_PhoneContact);
+            ClearStackPanelErrorsAndInfo(UIStaticFunctions.MainInstance.stckSupportNewIssueForm_PhoneContact);
             // Rebuilds PhoneContact from the current country combo and number box, so the check
             // uses what is on screen even if no change event fired.
-            NewIssueForm_PhoneContact_Changed(UIRoute.MainInstance.tbSupportNewIssueForm_PhoneContact_Number, null);
+            NewIssueForm_PhoneContact_Changed(UIStaticFunctions.MainInstance.tbSupportNewIssueForm_PhoneContact_Number, null);
             var phoneVerification = PhoneNumberValidator.GetNumberCodeByString(NewPendingIssue.PhoneContact);
 
             var phoneResult = PhoneNumberValidator.VerifyPhoneNumber(phoneVerification.Key, phoneVerification.Value);
@@ -219,13 +207,13 @@ namespace SybeTia.UserInterface.Events
             else
             {
                 formIsValid = false;
-                UIRoute.MainInstance.stckSupportNewIssueForm_PhoneContact.Children.Add(GetErrorLabel(phoneResult.Message));
+                UIStaticFunctions.MainInstance.stckSupportNewIssueForm_PhoneContact.Children.Add(GetErrorLabel(phoneResult.Message));
             }
 
             if (formIsValid)
             {
                 // Defaults are saved only when every field passed.
-                RegManager.SetPropValue(MCRegKey_e.MCUI_LastSupportIssueData, JsonConvert.SerializeObject(DefaultIssue));
+                RegManager.SetPropValue(MCRegKey_e.PendingIssue, JsonConvert.SerializeObject(DefaultIssue));
                 var splitter = NewPendingIssue.PhoneContact.Split(" ");
                 // Expects "code number" with a single space; any other shape is sent as it is
                 // without grouping.
@@ -291,7 +279,7 @@ namespace SybeTia.UserInterface.Events
             {
                 // The free-text name only counts when the selected product is Unknown; otherwise
                 // it is cleared so a stale custom name is not sent.
-                if(NewPendingIssue.RelatedProduct == CLib.Const.Products_e.Unknown)
+                if(NewPendingIssue.RelatedProduct == CLib.Const.Products_e.NotListed)
                     NewPendingIssue.RelatedProductName = newCustomNameProd.Text;
                 else
                     NewPendingIssue.RelatedProductName = string.Empty;
@@ -304,15 +292,15 @@ namespace SybeTia.UserInterface.Events
                 {
                     if (SelectedOption.Tag is MCUIControlTag TagInfo)
                     {
-                        if (TagInfo.ActionType == CCLib.Const.EventActionType_e.OpenProductUrl)
+                        if (TagInfo.ActionType == CCLib.Const.EventActionType_e.Support_Issue_ChangeSelectedProduct)
                         {
                             if (TagInfo.Data is CLib.Const.Products_e relatedProduct)
                             {
                                 NewPendingIssue.RelatedProduct = relatedProduct;
                                 // The panel shows for any product in NotListedProducts, but the
                                 // custom name box only for Unknown.
-                                UIRoute.MainInstance.stckSupportNewIssueForm_NotListedPanel.Visibility = CGenerals.NotListedProducts.Contains(relatedProduct) ? Visibility.Visible : Visibility.Collapsed;
-                                UIRoute.MainInstance.tbSupportNewIssueForm_NotListed_CustomName.Visible = UIRoute.MainInstance.stckSupportNewIssueForm_NotListedPanel.Visibility == Visibility.Visible && relatedProduct == CLib.Const.Products_e.Unknown;
+                                UIStaticFunctions.MainInstance.stckSupportNewIssueForm_NotListedPanel.Visibility = CGenerals.NotListedProducts.Contains(relatedProduct) ? Visibility.Visible : Visibility.Collapsed;
+                                UIStaticFunctions.MainInstance.tbSupportNewIssueForm_NotListed_CustomName.Visible = UIStaticFunctions.MainInstance.stckSupportNewIssueForm_NotListedPanel.Visibility == Visibility.Visible && relatedProduct == CLib.Const.Products_e.NotListed;
                             }
                         }
                     }
@@ -372,7 +360,7 @@ namespace SybeTia.UserInterface.Events
             {
                 if (StackPannelChildren.Tag is MCUIControlTag TagInfo)
                 {
-                    if (TagInfo.ActionType == EventActionType_e.ContainerItemError || TagInfo.ActionType == EventActionType_e.ContainerItemInfo)
+                    if (TagInfo.ActionType == EventActionType_e.Support_Issue_Error || TagInfo.ActionType == EventActionType_e.Support_Issue_Info)
                     {
                         // Indexes are gathered first because removing while enumerating Children
                         // would change the collection.
@@ -411,18 +399,18 @@ namespace SybeTia.UserInterface.Events
         /// </summary>
         public static void NewIssueForm_PhoneContact_Changed(object sender, EventArgs e)
         {
-            if (UIRoute.MainInstance.cbSupportNewIssueForm_PhoneContact_CountryCode.SelectedItem is Label phoneCodeLabel)
+            if (UIStaticFunctions.MainInstance.cbSupportNewIssueForm_PhoneContact_CountryCode.SelectedItem is Label phoneCodeLabel)
             {
                 if (phoneCodeLabel.Tag is MCUIControlTag tag)
                 {
                     if (tag.Data is CLib.Const.CountryCallingCodes_e phoneCodeEnum)
                     {
-                        if (tag.ActionType == CCLib.Const.EventActionType_e.CountryCallingCodes)
+                        if (tag.ActionType == CCLib.Const.EventActionType_e.Support_Issue_CountryCode)
                         {
                             // Reads the combo and the number box directly, so the sender is not
                             // used; the model is updated only when a country calling code is
                             // selected.
-                            NewPendingIssue.PhoneContact = PhoneNumberValidator.GetStringByNumber(phoneCodeEnum, UIRoute.MainInstance.tbSupportNewIssueForm_PhoneContact_Number.Text);
+                            NewPendingIssue.PhoneContact = PhoneNumberValidator.GetStringByNumber(phoneCodeEnum, UIStaticFunctions.MainInstance.tbSupportNewIssueForm_PhoneContact_Number.Text);
                         }
                     }
                 }

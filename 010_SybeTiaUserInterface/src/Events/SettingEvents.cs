@@ -31,17 +31,17 @@ namespace SybeTia.UserInterface.Events
         static public void OnSettingChange(object sender, EventArgs e)
         {
             if (sender is FrameworkElement element && element.Tag is MCUIControlTag controlInfo
-                && controlInfo.ActionType == EventActionType_e.SETTINGS)
+                && controlInfo.ActionType == EventActionType_e.Setting_Change)
             {
                 switch (controlInfo.Data)
                 {
-                    case MCRegKey_e.AUTOMATIC_UPDATES:
+                    case MCRegKey_e.AutomaticUpdatesVerification:
                         OnAutomaticUpdatesChange(sender);
                         break;
-                    case MCRegKey_e.CURRENT_LOCALE:
+                    case MCRegKey_e.CurrentLocale:
                         OnCurrentLocaleChange(sender);
                         break;
-                    case MCRegKey_e.UPDATE_TYPE:
+                    case MCRegKey_e.UpdateType:
                         OnUpdateTypeChange(sender);
                         break;
                 }
@@ -50,7 +50,7 @@ namespace SybeTia.UserInterface.Events
             // its tag holds. An unchecked or indeterminate box stores false at this step.
             if (sender is CheckBox checkbox)
             {
-                RegManager.SetPropValue(MCRegKey_e.AUTOMATIC_UPDATES, checkbox.IsChecked.GetValueOrDefault());
+                RegManager.SetPropValue(MCRegKey_e.AutomaticUpdatesVerification, checkbox.IsChecked.GetValueOrDefault());
             }
         }
         /// <summary>
@@ -77,7 +77,7 @@ namespace SybeTia.UserInterface.Events
             if (sender is CheckBox checkbox)
             {
                 // An indeterminate (null) box is stored as true here.
-                RegManager.SetPropValue(MCRegKey_e.AUTOMATIC_UPDATES, checkbox.IsChecked ?? true);
+                RegManager.SetPropValue(MCRegKey_e.AutomaticUpdatesVerification, checkbox.IsChecked ?? true);
             }
         }
         static public void OnCurrentLocaleChange(object sender)
@@ -106,7 +106,7 @@ namespace SybeTia.UserInterface.Events
                         && VersionTypeTempIdentifier.TryGetValue(mcinfo.Identifier, out MCVersionType_e versiontype))
                     {
                         // Stored as the enum's integer value.
-                        RegManager.SetPropValue(MCRegKey_e.UPDATE_TYPE, (int)versiontype);
+                        RegManager.SetPropValue(MCRegKey_e.UpdateType, (int)versiontype);
                     }
         }
 

@@ -59,24 +59,24 @@ namespace SybeTia.UserInterface.Events
             {
                 if (controlTag.Data is Tool MCtool)
                 {
-                    btn.Background = MCtool.CurrentTabStatus == MCUIToolTab_e.INFORMATION ? openOff : openOn;
+                    btn.Background = MCtool.CurrentTabStatus == MCUIToolTab_e.Opened ? openOff : openOn;
                 }
             }
         }
         /// <summary>
-        /// Only URL_LINK tags whose data is a tool ID string request the tool change.
+        /// Only Tool_Open tags whose data is a tool ID string request the tool change.
         /// </summary>
         static public async void OpenStartTool(object sender, EventArgs e)
         {
             Button btn = (Button)sender;
-            if (btn.Tag is MCUIControlTag tagapp && tagapp.ActionType == EventActionType_e.URL_LINK)
+            if (btn.Tag is MCUIControlTag tagapp && tagapp.ActionType == EventActionType_e.Tool_Open)
             {
                 if (tagapp.Data is string toolID)
                 {
                     var rescontrol = MCContext.APPINSTANCE.CLIENT.ExecuterController.Request(new MCExecutionRequest()
                     {
                         ToolID = toolID,
-                        Type = ExecutionRequestType_e.REQUEST_TOOL_CHANGE
+                        Type = ExecutionRequestType_e.Load
                     });
                     await rescontrol;
                 }
@@ -94,7 +94,7 @@ namespace SybeTia.UserInterface.Events
             {
                 if (controlTag.Data is Tool MCtool)
                 {
-                    btn.Background = MCtool.CurrentTabStatus == MCUIToolTab_e.CONFIGURATION ? configOff : configOn;
+                    btn.Background = MCtool.CurrentTabStatus == MCUIToolTab_e.Configurations ? configOff : configOn;
                 }
             }
         }
@@ -133,7 +133,7 @@ namespace SybeTia.UserInterface.Events
             {
                 if (controlTag.Data is Tool MCtool)
                 {
-                    btn.Background = MCtool.CurrentTabStatus == MCUIToolTab_e.CONFIGURATION ? configOn : configOff;
+                    btn.Background = MCtool.CurrentTabStatus == MCUIToolTab_e.Configurations ? configOn : configOff;
                 }
             }
         }
@@ -144,7 +144,7 @@ namespace SybeTia.UserInterface.Events
             {
                 if (controlTag.Data is Tool MCtool)
                 {
-                    btn.Background = MCtool.CurrentTabStatus == MCUIToolTab_e.INFORMATION ? openOn : openOff;
+                    btn.Background = MCtool.CurrentTabStatus == MCUIToolTab_e.Opened ? openOn : openOff;
                 }
             }
         }
@@ -161,22 +161,22 @@ namespace SybeTia.UserInterface.Events
                 if (controlTag.Data is Tool MCtool)
                 {
                     // The local section list is changed before the request so the UI reflects the
-                    // new state at once. Adding when the tool is not a favourite keeps FAVOURITES
+                    // new state at once. Adding when the tool is not a favourite keeps Favourite
                     // from appearing twice.
                     var sections = MCtool.AssociatedSections.ToList();
                     if (MCtool.IsFavourite)
                     {
-                        sections.Remove(ToolsSections_e.FAVOURITES);
+                        sections.Remove(ToolsSections_e.Favourite);
                     }
                     else
                     {
-                        sections.Add(ToolsSections_e.FAVOURITES);
+                        sections.Add(ToolsSections_e.Favourite);
                     }
                     MCtool.AssociatedSections = sections.ToArray();
                     var handlerro = MCContext.APPINSTANCE.CLIENT.ExecuterController.Request(new MCExecutionRequest()
                     {
                         ToolID = MCtool.ID,
-                        Type = ExecutionRequestType_e.REQUEST_TOGGLE_TOOL_FAVOURITE_STATUS
+                        Type = ExecutionRequestType_e.FavoriteToggle
                     });
                     // Blocks the calling thread until the request finishes.
                     handlerro.Wait();
@@ -191,13 +191,13 @@ namespace SybeTia.UserInterface.Events
                 {
                     if (controlTag.Data is Tool MCtool)
                     {
-                        // Switches the tool to its INFORMATION tab. The config button does the
-                        // same with CONFIGURATION.
+                        // Switches the tool to its Opened tab. The config button does the
+                        // same with Configurations.
                         var result=await MCContext.APPINSTANCE.CLIENT.ExecuterController.Request(new MCExecutionRequest()
                         {
                             ToolID = MCtool.ID,
-                            Type = ExecutionRequestType_e.REQUEST_TOOL_TAB_CHANGE,
-                            Data = MCUIToolTab_e.INFORMATION,
+                            Type = ExecutionRequestType_e.ChangeTab,
+                            Data = MCUIToolTab_e.Opened,
                         });
                     }
                 }
@@ -212,8 +212,8 @@ namespace SybeTia.UserInterface.Events
                     await MCContext.APPINSTANCE.CLIENT.ExecuterController.Request(new MCExecutionRequest()
                     {
                         ToolID = MCtool.ID,
-                        Type = ExecutionRequestType_e.REQUEST_TOOL_TAB_CHANGE,
-                        Data = MCUIToolTab_e.CONFIGURATION,
+                        Type = ExecutionRequestType_e.ChangeTab,
+                        Data = MCUIToolTab_e.Configurations,
                     });
                 }
             }

@@ -1,12 +1,9 @@
 using SybeTia.CCLib.Const;
-using SybeTia.CCLib.Events;
 using SybeTia.CCLib.Helpers;
-using SybeTia.CCLib.Managers;
 using SybeTia.CCLib.Models;
 using SybeTia.CCLib.Storage;
 using SybeTia.CLib.Const;
 using SybeTia.CLib.Helpers;
-using SybeTia.CLib.Managers;
 using SybeTia.CLib.Models;
 using SybeTia.UserInterface.Events;
 using Newtonsoft.Json;

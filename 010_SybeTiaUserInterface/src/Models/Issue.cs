@@ -23,6 +23,11 @@ namespace SybeTia.UserInterface.Models
     /// </summary>
     public class Issue: SybeTia.CLib.Models.Issue
     {
+        /// <summary>
+        /// The action the requester asks for, as typed in the new-issue form.
+        /// </summary>
+        public string ActionRequested { get; set; } = string.Empty;
+
         public Border GetView()
         {
             Border mainBorder = new Border() 
@@ -184,23 +189,23 @@ namespace SybeTia.UserInterface.Models
 
             switch (this.Status)
             {
-                case IssueStatus_e.OPEN:
+                case IssueStatus_e.Opened:
                     statusText.Foreground = Brushes.DarkBlue;
                     statusText.Text = LocalesManager.CurrentLocale.SECTIONS.SUPPORT.ISSUES_LIST.STATUS_OPENED;
                     break;
-                case IssueStatus_e.PENDINGEVALUATION:
+                case IssueStatus_e.Evaluation:
                     statusText.Foreground = Brushes.DarkOrange;
                     statusText.Text = LocalesManager.CurrentLocale.SECTIONS.SUPPORT.ISSUES_LIST.STATUS_EVALUATION;
                     break;
-                case IssueStatus_e.CLOSED:
+                case IssueStatus_e.Closed:
                     statusText.Foreground = Brushes.ForestGreen;
                     statusText.Text = LocalesManager.CurrentLocale.SECTIONS.SUPPORT.ISSUES_LIST.STATUS_CLOSED;
                     break;
-                case IssueStatus_e.CANCELLED:
+                case IssueStatus_e.Cancelled:
                     statusText.Foreground = Brushes.Gray;
                     statusText.Text = LocalesManager.CurrentLocale.SECTIONS.SUPPORT.ISSUES_LIST.STATUS_CANCELLED;
                     break;
-                case IssueStatus_e.PROCESSING:
+                case IssueStatus_e.Processing:
                     statusText.Foreground = Brushes.CornflowerBlue;
                     statusText.Text = LocalesManager.CurrentLocale.SECTIONS.SUPPORT.ISSUES_LIST.STATUS_PROCESSING;
                     break;
@@ -213,8 +218,8 @@ namespace SybeTia.UserInterface.Models
             statusStack.Children.Add(statusText);
             Grid.SetColumn(statusStack, 4);
 
-            // The button is built for every ticket but added to the grid only for OPEN and
-            // PENDINGEVALUATION, the only cases that give it a style, tag and handler.
+            // The button is built for every ticket but added to the grid only for Opened and
+            // Evaluation, the only cases that give it a style, tag and handler.
             Button actionButton = new Button
             {
                 Height = 28,
@@ -224,27 +229,27 @@ namespace SybeTia.UserInterface.Models
                 VerticalAlignment = VerticalAlignment.Center
             };
 
-            if (this.Status == IssueStatus_e.OPEN)
+            if (this.Status == IssueStatus_e.Opened)
             {
                 actionButton.Style = UIDesignOptions.ButtonSupportTeamViewer;
                 // Open tickets launch the configured support file through the shared URL-or-path
                 // handler.
                 actionButton.Tag = new MCUIControlTag()
                 {
-                    ActionType = EventActionType_e.OpenProcessUrlOrPath,
+                    ActionType = EventActionType_e.Support_Issue_OpenRemoteAccess,
                     Identifier = Guid.NewGuid().ToString(),
                     Data = StorageManager.Instance.CONFIGS.SUPPORT_FILE_PATH
                 };
                 actionButton.Click += GeneralEvents.OpenProcessUrlOrPathEvent;
             }
-            else if (this.Status == IssueStatus_e.PENDINGEVALUATION)
+            else if (this.Status == IssueStatus_e.Evaluation)
             {
                 actionButton.Style = UIDesignOptions.ButtonSupportEvaluateForm;
                 // Tickets waiting for evaluation open the evaluation page for this ticket's Id in
                 // the inner view window.
                 actionButton.Tag = new MCUIControlTag()
                 {
-                    ActionType = EventActionType_e.AppInnerViewWindow,
+                    ActionType = EventActionType_e.Support_Issue_EvaluateForm,
                     Identifier = Guid.NewGuid().ToString(),
                     Data = $"{StorageManager.Instance.CONFIGS.WEB_INNERVIEW_API_ENDPOINT}Issue/{this.Id}/SubmitEvaluation"
                 };
@@ -255,7 +260,7 @@ namespace SybeTia.UserInterface.Models
 
             // Finished tickets are greyed; active ones with support time logged get a blue title.
             // SupportTeamTimeExecutions must not be null.
-            if (this.Status is IssueStatus_e.CLOSED or IssueStatus_e.CANCELLED)
+            if (this.Status is IssueStatus_e.Closed or IssueStatus_e.Cancelled)
             {
                 title.Foreground = Brushes.Gray;
                 description.Foreground = Brushes.Gray;
@@ -270,7 +275,7 @@ namespace SybeTia.UserInterface.Models
             grid.Children.Add(middleStack);
             grid.Children.Add(statusStack);
 
-            if (this.Status is IssueStatus_e.OPEN or IssueStatus_e.PENDINGEVALUATION)
+            if (this.Status is IssueStatus_e.Opened or IssueStatus_e.Evaluation)
             {
                 grid.Children.Add(actionButton);
             }

@@ -22,7 +22,7 @@ namespace SybeTia.UserInterface.Models
 
                 Tag = new MCUIControlTag()
                 {
-                    ActionType = CCLib.Const.EventActionType_e.OPENURL,
+                    ActionType = CCLib.Const.EventActionType_e.Support_Issue_ChangeSelectedProduct,
                     Data = this.Product
                 }
             };

@@ -1,6 +1,5 @@
 using SybeTia.CCLib.Const;
 using SybeTia.CCLib.Helpers;
-using SybeTia.CCLib.Managers;
 using SybeTia.CCLib.Models;
 using SybeTia.CLib.Helpers;
 using SybeTia.CLib.Models;

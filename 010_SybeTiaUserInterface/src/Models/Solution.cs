@@ -22,7 +22,7 @@ namespace SybeTia.UserInterface.Models
                 Height = Double.NaN,
                 Tag = new MCUIControlTag()
                 {
-                    ActionType = CCLib.Const.EventActionType_e.NONE,
+                    ActionType = CCLib.Const.EventActionType_e.None,
                     Data = this
                 }
             };
@@ -106,7 +106,7 @@ namespace SybeTia.UserInterface.Models
                 Content = titleContainer,
                 Tag = this.URL == null ? null : new MCUIControlTag()
                 {
-                    ActionType = CCLib.Const.EventActionType_e.DO_ACTION,
+                    ActionType = CCLib.Const.EventActionType_e.DefaultAction,
                     Data = this.URL
                 }
             };

@@ -1,3 +1,4 @@
+using SybeTia.CCLib.Storage;
 using SybeTia.CCLib.Helpers;
 using SybeTia.CCLib.Models;
 using System.Windows;
@@ -24,7 +25,7 @@ namespace SybeTia.UserInterface.Models
                 Width = 96,
                 Tag = new MCUIControlTag()
                 {
-                    ActionType = CCLib.Const.EventActionType_e.OpenProductUrl,
+                    ActionType = CCLib.Const.EventActionType_e.Support_Issue_ChangeSelectedProduct,
                     Data = this.Product
                 }
             };
@@ -51,7 +52,7 @@ namespace SybeTia.UserInterface.Models
             {
                 Width = double.NaN,
                 Height = double.NaN,
-                Source = new BitmapImage(new Uri($"{CGenerals.CurrentDevice?.webUrl}publicmedia/licenses/{(int)Product}.png"))
+                Source = new BitmapImage(new Uri($"{StorageManager.Instance.CONFIGS.WEB_INNERVIEW_API_ENDPOINT}publicmedia/licenses/{(int)Product}.png"))
                 {
                     DecodePixelWidth = 96,
                     DecodePixelHeight = 96
@@ -79,7 +80,7 @@ namespace SybeTia.UserInterface.Models
                 Width = double.NaN,
                 Tag = new MCUIControlTag()
                 {
-                    ActionType = CCLib.Const.EventActionType_e.OpenProductUrl,
+                    ActionType = CCLib.Const.EventActionType_e.Support_Issue_ChangeSelectedProduct,
                     Data = this.Product
                 }
             };
@@ -106,7 +107,7 @@ namespace SybeTia.UserInterface.Models
             {
                 Width = double.NaN,
                 Height = double.NaN,
-                Source = new BitmapImage(new Uri($"{CGenerals.CurrentDevice?.webUrl}publicmedia/licenses/{(int)Product}.png"))
+                Source = new BitmapImage(new Uri($"{StorageManager.Instance.CONFIGS.WEB_INNERVIEW_API_ENDPOINT}publicmedia/licenses/{(int)Product}.png"))
                 {
                     DecodePixelWidth = 32,
                     DecodePixelHeight = 32

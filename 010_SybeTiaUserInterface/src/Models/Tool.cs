@@ -22,19 +22,19 @@ namespace SybeTia.UserInterface.Models
         public MCUIToolTab_e CurrentTabStatus;
 
         /// <summary>
-        /// True when AssociatedSections contains FAVOURITE; the filter and Contains test the same
+        /// True when AssociatedSections contains Favourite; the filter and Contains test the same
         /// thing.
         /// </summary>
         public bool IsFavourite => (from x in this.AssociatedSections
-                                        where ToolsSections_e.FAVOURITE == x
-                                        select x).ToList().Contains(ToolsSections_e.FAVOURITE);
+                                        where ToolsSections_e.Favourite == x
+                                        select x).ToList().Contains(ToolsSections_e.Favourite);
 
         public Border GetView()
         {
             Border border = new Border();
             border.Tag = new MCUIControlTag()
             {
-                ActionType = EventActionType_e.NONE,
+                ActionType = EventActionType_e.None,
                 Data = this
             };
 
@@ -123,7 +123,7 @@ namespace SybeTia.UserInterface.Models
                 Style = UIDesignOptions.ButtonToolOPEN,
                 Tag = new MCUIControlTag()
                 {
-                    ActionType = EventActionType_e.DO_ACTION,
+                    ActionType = EventActionType_e.DefaultAction,
                     Identifier = Guid.NewGuid().ToString(),
                     Data = this
                 }
@@ -145,7 +145,7 @@ namespace SybeTia.UserInterface.Models
                 Style = UIDesignOptions.ButtonToolCONFIG,
                 Tag = new MCUIControlTag()
                 {
-                    ActionType = EventActionType_e.DO_ACTION,
+                    ActionType = EventActionType_e.DefaultAction,
                     Identifier = Guid.NewGuid().ToString(),
                     Data = this
                 }
@@ -165,7 +165,7 @@ namespace SybeTia.UserInterface.Models
                 Style = UIDesignOptions.ButtonToolINFO,
                 Tag = new MCUIControlTag()
                 {
-                    ActionType = EventActionType_e.DO_ACTION,
+                    ActionType = EventActionType_e.DefaultAction,
                     Identifier = Guid.NewGuid().ToString(),
                     Data = this
                 }
@@ -181,7 +181,7 @@ namespace SybeTia.UserInterface.Models
                 Style = UIDesignOptions.ButtonToolFAVOURITE,
                 Tag = new MCUIControlTag()
                 {
-                    ActionType = EventActionType_e.DO_ACTION,
+                    ActionType = EventActionType_e.DefaultAction,
                     Identifier = Guid.NewGuid().ToString(),
                     Data = this
                 }
@@ -204,7 +204,7 @@ namespace SybeTia.UserInterface.Models
                 Visibility = Visibility.Collapsed,
                 Tag = new MCUIControlTag()
                 {
-                    ActionType = EventActionType_e.NONE
+                    ActionType = EventActionType_e.None
                 },
 
                 Width = double.NaN,
@@ -227,8 +227,8 @@ namespace SybeTia.UserInterface.Models
                 Visibility = Visibility.Collapsed,
                 Tag = new MCUIControlTag()
                 {
-                    ActionType = EventActionType_e.NONE,
-                    Data = MCUIToolTab_e.GENERAL_PROPERTIES
+                    ActionType = EventActionType_e.None,
+                    Data = MCUIToolTab_e.Opened
                 },
 
                 Width = double.NaN,
@@ -240,8 +240,8 @@ namespace SybeTia.UserInterface.Models
                 Visibility = Visibility.Collapsed,
                 Tag = new MCUIControlTag()
                 {
-                    ActionType = EventActionType_e.NONE,
-                    Data = MCUIToolTab_e.ADVANCED_OPEN_PARAMS
+                    ActionType = EventActionType_e.None,
+                    Data = MCUIToolTab_e.Configurations
                 },
 
                 Width = double.NaN,
@@ -259,9 +259,9 @@ namespace SybeTia.UserInterface.Models
             main.Children.Add(toolIcon);
             main.Children.Add(toolTitle);
 
-            // Only a READY tool gets the open and config buttons, and only then does a left click
+            // Only a Ready tool gets the open and config buttons, and only then does a left click
             // anywhere on the row run it.
-            if (this.Status == ToolRunStatus_e.READY)
+            if (this.Status == ToolRunStatus_e.Ready)
             {
                 main.Children.Add(openRunButton);
 

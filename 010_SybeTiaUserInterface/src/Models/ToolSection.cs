@@ -33,7 +33,7 @@ namespace SybeTia.UserInterface.Models
                 VerticalAlignment = VerticalAlignment.Bottom,
                 Tag = new MCUIControlTag()
                 {
-                    ActionType = EventActionType_e.CUSTOM_SIDEPANE_CHANGE,
+                    ActionType = EventActionType_e.Tool_SectionChange,
                     Data = Id,
                     ParentIdentifier = parentId
                 }
@@ -62,7 +62,7 @@ namespace SybeTia.UserInterface.Models
             String name = Enum.GetName(typeof(ToolsSections_e), Id) ?? "Undefined";
             String title = name;
 
-            // Looks up the localized title by property name, e.g. FAVOURITE gives FAVOURITE_TITLE;
+            // Looks up the localized title by property name, e.g. Favourite gives FAVOURITE_TITLE;
             // if the lookup returns nothing or an empty string, the enum name stays as the title.
             var dynamicResult = ObjectHelper.GetPropertyValue(temp, name.ToUpper() + "_TITLE");
 
@@ -74,7 +74,7 @@ namespace SybeTia.UserInterface.Models
             // Button names are derived from the enum name, so enum renames change them.
             button.Name = "btnTools" + name;
 
-            // The icon key is lowercase, e.g. FAVOURITE gives pane_favourite_black; if the key is
+            // The icon key is lowercase, e.g. Favourite gives pane_favourite_black; if the key is
             // missing, the button shows text only.
             var sectionIcon = Icons.ResourceManager.GetObject("pane_" + name.ToLower() + "_black");
 

@@ -93,7 +93,7 @@ namespace SybeTia.UserInterface.Models
                 Content = view,
                 Tag = new MCUIControlTag
                 {
-                    ActionType = CCLib.Const.EventActionType_e.OPEN_URL,
+                    ActionType = CCLib.Const.EventActionType_e.DefaultAction,
                     Data = this
                 }
             };

@@ -3,6 +3,7 @@ using SybeTia.CCLib.Storage;
 using SybeTia.CLib.Const;
 using SybeTia.CLib.Helpers;
 using SybeTia.UserInterface.Models;
+using License = SybeTia.UserInterface.Models.License;
 using System.Collections.ObjectModel;
 using System.ComponentModel;
 using System.Windows.Data;
@@ -62,7 +63,7 @@ public class IssuesViewModel : MergeableViewModel<CLib.Models.Issue, Issue>
 			_notlistedProducts = CalculateNotLitedProducts();
 			OnPropertyChanged(nameof(NotListedProducts));
 			// Null when no not-listed product is SolidWorks.
-			_defaultNotListedProduct = _notlistedProducts.FirstOrDefault(np => np.Product == Products_e.SolidWorks);
+			_defaultNotListedProduct = _notlistedProducts.FirstOrDefault(np => np.Product == Products_e.SOLIDWORKS);
 			OnPropertyChanged(nameof(DefaultNotListedProduct));
 			IsUpdatingNotListedProducts = false;
 			OnPropertyChanged(nameof(IsUpdatingNotListedProducts));
@@ -71,7 +72,7 @@ public class IssuesViewModel : MergeableViewModel<CLib.Models.Issue, Issue>
 		// Fields are filled last because the handlers above only run on later changes.
 		_notlistedProducts = CalculateNotLitedProducts();
 		_supportProducts = CalculateSupportProducts();
-		_defaultNotListedProduct = _notlistedProducts.FirstOrDefault(np => np.Product == Products_e.SolidWorks);
+		_defaultNotListedProduct = _notlistedProducts.FirstOrDefault(np => np.Product == Products_e.SOLIDWORKS);
 	}
 
 	public bool IsUpdatingSupportProducts { get; private set; }
@@ -123,9 +124,9 @@ public class IssuesViewModel : MergeableViewModel<CLib.Models.Issue, Issue>
 		}
 
 		// SolidWorks is always offered, even without an active licence.
-		if (!addedProducts.Contains(Products_e.SolidWorks))
+		if (!addedProducts.Contains(Products_e.SOLIDWORKS))
 		{
-			result.Add(new SupportProduct { Product = Products_e.SolidWorks });
+			result.Add(new SupportProduct { Product = Products_e.SOLIDWORKS });
 		}
 
 		return new ObservableCollection<SupportProduct>(result.OrderByDescending(s => s.Product));

@@ -1,6 +1,7 @@
 using SybeTia.CCLib.Storage;
 using SybeTia.CLib.Helpers;
 using SybeTia.UserInterface.Models;
+using License = SybeTia.UserInterface.Models.License;
 using System.ComponentModel;
 using System.Windows.Data;
 

@@ -77,7 +77,7 @@ namespace SybeTia.UserInterface.ViewModels
                     OnPropertyChanged();
 
                     //save setting through register.
-                    RegManager.SetPropValue(MCRegKey_e.AUTOMATIC_UPDATES, value);
+                    RegManager.SetPropValue(MCRegKey_e.AutomaticUpdatesVerification, value);
                 }
             }
         }
@@ -98,7 +98,7 @@ namespace SybeTia.UserInterface.ViewModels
                     OnPropertyChanged();
 
                     //save setting through register.
-                    RegManager.SetPropValue(MCRegKey_e.UPDATE_TYPE, (int)value);
+                    RegManager.SetPropValue(MCRegKey_e.UpdateType, (int)value);
                 }
             }
         }
@@ -246,7 +246,7 @@ namespace SybeTia.UserInterface.ViewModels
         {
             #region Automatic Updates
 
-            string? automaticUpdatesPropValue = RegManager.GetPropValue(MCRegKey_e.AUTOMATIC_UPDATES);
+            string? automaticUpdatesPropValue = RegManager.GetPropValue(MCRegKey_e.AutomaticUpdatesVerification);
             // Default when the value is missing or unreadable: automatic updates on.
             bool automaticUpdates = true;
             if (!string.IsNullOrEmpty(automaticUpdatesPropValue))
@@ -260,12 +260,12 @@ namespace SybeTia.UserInterface.ViewModels
                     // A stored value that is not valid JSON for a bool is replaced by the default
                     // and persisted, so the bad value is not parsed again next start.
                     automaticUpdates = true;
-                    RegManager.SetPropValue(MCRegKey_e.AUTOMATIC_UPDATES, automaticUpdates);
+                    RegManager.SetPropValue(MCRegKey_e.AutomaticUpdatesVerification, automaticUpdates);
                 }
             }
             else
             {
-                RegManager.SetPropValue(MCRegKey_e.AUTOMATIC_UPDATES, automaticUpdates);
+                RegManager.SetPropValue(MCRegKey_e.AutomaticUpdatesVerification, automaticUpdates);
             }
             _automaticUpdates = automaticUpdates;
 
@@ -273,9 +273,9 @@ namespace SybeTia.UserInterface.ViewModels
 
             #region Update Type
 
-            string? updateTypePropValue = RegManager.GetPropValue(MCRegKey_e.UPDATE_TYPE);
+            string? updateTypePropValue = RegManager.GetPropValue(MCRegKey_e.UpdateType);
             // Default channel when nothing valid is stored.
-            MCVersionType_e updateType = MCVersionType_e.RELEASE;
+            MCVersionType_e updateType = MCVersionType_e.Stable;
             if (!string.IsNullOrEmpty(updateTypePropValue))
             {
                 try
@@ -286,13 +286,13 @@ namespace SybeTia.UserInterface.ViewModels
                 }
                 catch
                 {
-                    updateType = MCVersionType_e.RELEASE;
-                    RegManager.SetPropValue(MCRegKey_e.UPDATE_TYPE, (int)updateType);
+                    updateType = MCVersionType_e.Stable;
+                    RegManager.SetPropValue(MCRegKey_e.UpdateType, (int)updateType);
                 }
             }
             else
             {
-                RegManager.SetPropValue(MCRegKey_e.UPDATE_TYPE, (int)updateType);
+                RegManager.SetPropValue(MCRegKey_e.UpdateType, (int)updateType);
             }
             _updateType = updateType;
 
@@ -374,7 +374,7 @@ namespace SybeTia.UserInterface.ViewModels
             {
                 // Failures are logged instead of rethrown, so a UI caller awaiting this never sees
                 // an exception.
-                await MCContext.APPINSTANCE?.CLIENT.Logger.RegisterNewLog(new Log() { Category = LogCategory_e.PROCCESSES_LOG, Name = "MCUI-SETTINGSVIEWMODEL-CHECKUPDATES", Value = ex.ToString() });
+                await MCContext.APPINSTANCE?.CLIENT.Logger.RegisterNewLog(new Log() { Category = LogCategory_e.Error, Name = "MCUI-SETTINGSVIEWMODEL-CHECKUPDATES", Value = ex.ToString() });
             }
         }
 
@@ -458,7 +458,7 @@ namespace SybeTia.UserInterface.ViewModels
                 IsUpdating = false;
                 // IsUpdating is reset before logging so the button is enabled again even if
                 // logging fails.
-                await MCContext.APPINSTANCE?.CLIENT.Logger.RegisterNewLog(new Log() { Category = LogCategory_e.PROCCESSES_LOG, Name = "MCUI-SETTINGSVIEWMODEL-UPDATENOW", Value = ex.ToString() });
+                await MCContext.APPINSTANCE?.CLIENT.Logger.RegisterNewLog(new Log() { Category = LogCategory_e.Error, Name = "MCUI-SETTINGSVIEWMODEL-UPDATENOW", Value = ex.ToString() });
             }
         }
 

@@ -11,6 +11,7 @@ namespace SybeTia.CCLib.Const
         CurrentLocale, Session, InstallationPath, SupportFilePath,
         PendingIssue, Favorites, AutomaticUpdatesVerification, UpdateType, PendingInstallationPath,
         LastIssuesEvaluationDates, LastCheckForUpdatesDate, LastCheckedDate, LastNotifiedDate, SnoozeUntilDate, DecoderCharSeparatorID,
-        IsLastVersionSecurityUpdate
+        IsLastVersionSecurityUpdate,
+        DAMS_DIRECTORY //Folder opened by SettingsViewModel.UpdateNow
     }
 }

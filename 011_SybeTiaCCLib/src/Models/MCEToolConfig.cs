@@ -14,7 +14,7 @@ namespace SybeTia.CCLib.Models
         /// A new Guid is generated per instance unless deserialization overwrites it.
         /// </summary>
         public string ID { get; set; } = Guid.NewGuid().ToString();
-        public required string Name { get; set; }
+        public string Name { get; set; }
         public List<MCProperty> Properties { get; set; } = [];
         public bool StartingUpDefault { get; set; } = false;
 

@@ -45,7 +45,7 @@ namespace SybeTia.CCLib.Models
         /// Value is never stored directly: setting it serializes to SerializedValue, and each get
         /// deserializes a new object.
         /// </summary>
-        [JsonIgnore, ForceClean] public required object Value
+        [JsonIgnore, ForceClean] public object Value
         {
             // Reading it repeatedly therefore returns distinct instances, and mutating a returned
             // list does not persist.
