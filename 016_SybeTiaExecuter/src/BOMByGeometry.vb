@@ -183,9 +183,9 @@ Public Class BOMByGeometry
                 },
                 New CCLib.Models.MCProperty With {
                     .Name = "BOM_TEMPLATE",
-                    .Type = CCLib.Const.MCPropertyType_e.filepath,
+                    .Type = CCLib.Const.MCPropertyType_e.OpenFilePath,
                     .Value = String.Empty,
-                    .DependencyLogic = CCLib.Const.MCPropertyDependencyLogic_e.FileExtension,
+                    .DependencyLogic = CCLib.Const.MCPropertyDependencyLogic_e.FilePathAllowedExtension,
                     .Dependencies = New List(Of String) From {".sldbomtbt"}
                 }
             }

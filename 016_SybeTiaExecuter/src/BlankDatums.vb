@@ -86,7 +86,7 @@ Public Class BlankDatums
 
                         swRootComp = swConf.GetRootComponent()
 
-                        TStart = CSng(Timer)
+                        TStart = CSng(DateAndTime.Timer)
 
                         'Do return List of features in Components
                         TraverseModelFeatures(swApp, swDoc, colFeatures, 1)
@@ -106,13 +106,13 @@ Public Class BlankDatums
                             _ConsoleView.AddStep()
                             ' Each component is released as soon as its features are collected, so
                             ' the component collection should not be reused after this loop.
-                            Marshal.ReleaseComObject(cmp)
+                            SWFunctions.ReleaseCom(cmp)
                             cmp = Nothing
                         Next
                         ' Component features are hidden through the assembly document, because
                         ' that is where they were selected.
                         BlankFeaturesInCollection(colFeatures, swDoc)
-                        Marshal.ReleaseComObject(swRootComp)
+                        SWFunctions.ReleaseCom(swRootComp)
                         swRootComp = Nothing
                     Catch ex As Exception
                         _ConsoleView.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.EXECUTION_ERROR_MESSAGE & ex.Message, Drawing.Color.Red)
@@ -121,9 +121,9 @@ Public Class BlankDatums
                     _ConsoleView.AddMessage(ExecutionCommonErrorMessagesGenerator.OnlyAvaiableOnSwDocuments({swDocumentTypes_e.swDocPART, swDocumentTypes_e.swDocASSEMBLY}), Drawing.Color.Red)
 
                 End If
-                Marshal.ReleaseComObject(swConf)
+                SWFunctions.ReleaseCom(swConf)
                 swConf = Nothing
-                Marshal.ReleaseComObject(swDoc)
+                SWFunctions.ReleaseCom(swDoc)
                 swDoc = Nothing
 
             End If

@@ -58,7 +58,7 @@ Public Class BoxProperties
     Public SkPoint(27) As SolidWorks.Interop.sldworks.SketchPoint 'Objetos dos pontos criados
     Public SkSeg(12) As SolidWorks.Interop.sldworks.SketchSegment 'Objetos das linhas criadas
 
-    Private Folder As SolidWorks.Interop.sldworks.View
+    Private Folder As SolidWorks.Interop.sldworks.Feature
 
     Public Doc As SolidWorks.Interop.sldworks.ModelDoc2
     Public Part As SolidWorks.Interop.sldworks.PartDoc
@@ -206,7 +206,7 @@ Public Class BoxProperties
     ''' feature is deleted.
     ''' </summary>
     Public Sub DeleteFeature(ByVal Name As String)
-        Dim myFeature As SolidWorks.Interop.sldworks.View
+        Dim myFeature As SolidWorks.Interop.sldworks.Feature
         myFeature = SWFunctions.ModelDoc_GetFeatureByName(Doc, Name, False, Nothing, "")
         If Not myFeature Is Nothing Then
             myFeature.Select(False)
@@ -215,7 +215,7 @@ Public Class BoxProperties
     End Sub
 
     'Funções de Criação de Objetos
-    Public Sub New(ByVal PartDocument As SolidWorks.Interop.sldworks.ModelDoc2, ByRef Parentfeature As SolidWorks.Interop.sldworks.View, ByRef CS As SolidWorks.Interop.sldworks.View, ByVal DeleteIfExists As Boolean)
+    Public Sub New(ByVal PartDocument As SolidWorks.Interop.sldworks.ModelDoc2, ByRef Parentfeature As SolidWorks.Interop.sldworks.Feature, ByRef CS As SolidWorks.Interop.sldworks.Feature, ByVal DeleteIfExists As Boolean)
         Me.Doc = PartDocument
         Me.Part = Me.Doc
         ' Read once here and used for every later unit conversion.

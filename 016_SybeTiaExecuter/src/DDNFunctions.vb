@@ -12,7 +12,7 @@ Module DDNFunctions
     Function GetViewNameByDisplayDimensionNameForSelection(DispDimension_NameForSelecion As String)
         ' Returns the text after the last "@", so "D1@Drawing View1" gives "Drawing View1". A name
         ' without "@" comes back whole.
-        Dim params = DispDimension_NameForSelecion.Split("@", StringSplitOptions.None)
+        Dim params = DispDimension_NameForSelecion.Split({"@"}, StringSplitOptions.None)
         If params.Length > 0 Then
             Return params(params.Length - 1)
         Else
@@ -62,7 +62,7 @@ Module DDNFunctions
             Dim rslt_Str = String.Empty
             Dim viewObj As ViewObjectHelper.ViewObj = New ViewObjectHelper.ViewObj With {
                 .ViewName = currentViewName,
-                .HasPriority = ViewObjectHelper.ViewObj.IsViewTypeOnPriotity(swView.Type),
+                .HasPriority = IsViewTypeOnPriotity(swView.Type),
                 .Position = New MCVector(swView.Position(0), swView.Position(1))
             }
 
@@ -507,7 +507,7 @@ Module DDNFunctions
                     End While
 
                     If Not isBalloonNameChanged Then
-                        Windows.Forms.MessageBox.Show(CStr(SWFunctions.FormatNumber(0, 0)) & "Failed to set note name: " & DispDimensionNoteName, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        System.Windows.Forms.MessageBox.Show(CStr(SWFunctions.FormatNumber(0, 0)) & "Failed to set note name: " & DispDimensionNoteName, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
                 End If
 

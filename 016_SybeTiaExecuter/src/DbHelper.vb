@@ -402,7 +402,7 @@ Public Class DbHelper
     Private Sub EnsureSqlServerAdodbDependencies()
         ' The platform check comes first because the ProgID lookup and the registry read below
         ' need Windows.
-        If Not OperatingSystem.IsWindows() Then
+        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then
             Throw New PlatformNotSupportedException("SQL Server ADODB path is only supported on Windows.")
         End If
 

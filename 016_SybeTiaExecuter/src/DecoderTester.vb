@@ -80,4 +80,18 @@ Friend Class DecoderTester
         Return _MainView
     End Function
 
+    ''' <summary>
+    ''' Builds the preview tree of the active document, with its selected sheet or cut-list.
+    ''' </summary>
+    Public Sub Execute() Implements IMCETool.Execute
+        _ConsoleView.Reset()
+        Dim swModel As ModelDoc2 = swApp?.ActiveDoc
+        If swModel Is Nothing Then
+            _ConsoleView.AddMessage(ExecutionCommonErrorMessagesGenerator.OnlyAvaiableOnSwDocuments(swDocumentTypes_e.swDocPART, swDocumentTypes_e.swDocASSEMBLY, swDocumentTypes_e.swDocDRAWING), Color.Red)
+        Else
+            _MainView.Rebuild(swApp, swModel)
+        End If
+        _ConsoleView.Finish()
+    End Sub
+
 End Class

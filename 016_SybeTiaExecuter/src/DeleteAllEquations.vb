@@ -57,7 +57,7 @@ Public Class DeleteAllEquations
             .Properties = New List(Of MCProperty) From {
                 New MCProperty With {
                     .Name = "DELETE_BROKEN_ONLY",
-                    .Type = MCPropertyType_e.Bool,
+                    .Type = MCPropertyType_e.Boolean,
                     .Value = True
                 }
             }

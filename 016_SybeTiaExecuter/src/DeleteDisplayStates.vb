@@ -47,15 +47,44 @@ Public Class DeleteDisplayStates
             .Name = SybeTia.CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.DEFAULT_CONFIGURATION_TITLE,
             .Properties = New List(Of SybeTia.CCLib.Models.MCProperty) From
             {
-                New SybeTia.CCLib.Models.MCProperty With {.Type = CCLib.Const.MCPropertyType_e.Bool, .Name = "REMOVE_FROM_ALL_CONFIGURATIONS", .Value = True},
-                New SybeTia.CCLib.Models.MCProperty With {.Type = CCLib.Const.MCPropertyType_e.Bool, .Name = "REMOVE_MATERIALS_ENABLED", .Value = False}
+                New SybeTia.CCLib.Models.MCProperty With {.Type = CCLib.Const.MCPropertyType_e.Boolean, .Name = "REMOVE_FROM_ALL_CONFIGURATIONS", .Value = True},
+                New SybeTia.CCLib.Models.MCProperty With {.Type = CCLib.Const.MCPropertyType_e.Boolean, .Name = "REMOVE_MATERIALS_ENABLED", .Value = False}
             }
         }
     End Function
 
-    Public Function GetMainView() As Object
+    Public Function GetMainView() As Object Implements IMCETool.GetMainView
         Return Nothing
     End Function
+
+    ''' <summary>
+    ''' Removes the display states of the active part, or of every part of the active assembly,
+    ''' and the appearances too when REMOVE_MATERIALS_ENABLED is on.
+    ''' </summary>
+    Public Sub Execute() Implements IMCETool.Execute
+        _ConsoleView.Reset()
+        Dim swModel As ModelDoc2 = _swApp?.ActiveDoc
+        If swModel Is Nothing OrElse (swModel.GetType <> swDocumentTypes_e.swDocPART AndAlso swModel.GetType <> swDocumentTypes_e.swDocASSEMBLY) Then
+            _ConsoleView.AddMessage(SybeTia.CCLib.Helpers.ExecutionCommonErrorMessagesGenerator.OnlyAvaiableOnSwDocuments(swDocumentTypes_e.swDocPART, swDocumentTypes_e.swDocASSEMBLY), Color.Red)
+            _ConsoleView.Finish()
+            Exit Sub
+        End If
+        Dim configOpts = DDSFunctions.GetConfigurationOptions(REMOVE_FROM_ALL_CONFIGURATIONS)
+        _ConsoleView.AddMessage(SybeTia.CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.DeleteDisplayStates.REMOVING_DISPLAY_STATES_MESSAGE)
+        Try
+            If swModel.GetType = swDocumentTypes_e.swDocPART Then
+                DDSFunctions.RemovePartMaterialProperties(swModel, configOpts, REMOVE_MATERIALS_ENABLED)
+            Else
+                DDSFunctions.TraverseComponent(swModel.GetActiveConfiguration.GetRootComponent3(True), configOpts, REMOVE_MATERIALS_ENABLED, 0, _ConsoleView, New List(Of String))
+            End If
+            _ConsoleView.AddMessage(SybeTia.CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.REBUILDING_CONSOLE_MESSAGE, Color.Blue)
+            swModel.EditRebuild3()
+            _ConsoleView.AddMessage(SybeTia.CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.REBUILDING_FINISHED_CONSOLE_MESSAGE, Color.Blue)
+        Catch ex As Exception
+            _ConsoleView.AddMessage(SybeTia.CCLib.Helpers.ExecutionCommonErrorMessagesGenerator.DefaultExceptionError(ex.Message), Color.Red)
+        End Try
+        _ConsoleView.Finish()
+    End Sub
 
     Public Sub Load(SwApp As SldWorks) Implements IMCETool.Load
         _swApp = SwApp

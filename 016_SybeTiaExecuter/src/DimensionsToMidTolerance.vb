@@ -17,13 +17,13 @@ Imports SolidWorks.Interop.swconst
     Public Property _ConfigView As New toolSettingsMenu(Me)
 
 
-    Public Function GetConfigView(cfgs As List(Of MCEToolConfig)) As Object
+    Public Function GetConfigView(cfgs As List(Of MCEToolConfig)) As Object Implements IMCETool.GetConfigView
         _ConfigView.SetCfgs(cfgs)
         Return _ConfigView
     End Function
-    Public Property swApp As SldWorks Implements IMCETool.swApp
-    Public Property currentConfig As MCEToolConfig Implements IMCETool.currentConfig
-    Public Property _ConsoleView As New MCEProgressConsole(5) Implements IMCETool._ConsoleView
+    Public Property swApp As SldWorks
+    Public Property currentConfig As MCEToolConfig
+    Public Property _ConsoleView As New MCEProgressConsole(5)
 
     Public Property ToolData As Tool Implements IMCETool.ToolData
         Get

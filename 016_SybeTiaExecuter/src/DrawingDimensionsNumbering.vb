@@ -208,22 +208,22 @@ Friend Class DrawingDimensionsNumbering
         Dim defaultConfig As New MCEToolConfig With {.Name = LocalesManager.CurrentLocale.SECTIONS.TOOLS.DEFAULT_CONFIGURATION_TITLE}
         Dim properties As New List(Of MCProperty)
 
-        Dim directionProperty As New MCProperty With {.Name = "DIRECTION", .Type = MCPropertyType_e.Options, .OptionsLogic = MCPropertyOptionsLogic_e.SingleSelection}
+        Dim directionProperty As New MCProperty With {.Name = "DIRECTION", .Type = MCPropertyType_e.Option, .OptionsLogic = MCPropertyOptionsLogic_e.Single}
         directionProperty.Options = New List(Of MCProperty) From {
-            New MCProperty With {.Name = "DIRECTION_LEFT_TO_RIGHT_OPT", .Type = MCPropertyType_e.Number, .Value = ViewObjectHelper.Direction_e.LeftToRight},
-            New MCProperty With {.Name = "DIRECTION_LEFT_TO_RIGHT_TOP_TO_BOTTOM_OPT", .Type = MCPropertyType_e.Number, .Value = ViewObjectHelper.Direction_e.LeftToRight_TopToBottom},
-            New MCProperty With {.Name = "DIRECTION_CLOCKWISE_OPT", .Type = MCPropertyType_e.Number, .Value = ViewObjectHelper.Direction_e.ClockWise},
-            New MCProperty With {.Name = "DIRECTION_COUNTERCLOCKWISE_OPT", .Type = MCPropertyType_e.Number, .Value = ViewObjectHelper.Direction_e.CounterClockWise}
+            New MCProperty With {.Name = "DIRECTION_LEFT_TO_RIGHT_OPT", .Type = MCPropertyType_e.IntNumber, .Value = ViewObjectHelper.Direction_e.LeftToRight},
+            New MCProperty With {.Name = "DIRECTION_LEFT_TO_RIGHT_TOP_TO_BOTTOM_OPT", .Type = MCPropertyType_e.IntNumber, .Value = ViewObjectHelper.Direction_e.LeftToRight_TopToBottom},
+            New MCProperty With {.Name = "DIRECTION_CLOCKWISE_OPT", .Type = MCPropertyType_e.IntNumber, .Value = ViewObjectHelper.Direction_e.ClockWise},
+            New MCProperty With {.Name = "DIRECTION_COUNTERCLOCKWISE_OPT", .Type = MCPropertyType_e.IntNumber, .Value = ViewObjectHelper.Direction_e.CounterClockWise}
         }
         ' First throws if no option has this name, so the name must stay in step with the list
         ' above. Clockwise is the default order.
         directionProperty.Value = directionProperty.Options.Where(Function(prop) prop.Name = "DIRECTION_CLOCKWISE_OPT").First()
         properties.Add(directionProperty)
 
-        Dim codeFormatProperty As New MCProperty With {.Name = "CODE_FORMAT", .Type = MCPropertyType_e.Options, .OptionsLogic = MCPropertyOptionsLogic_e.SingleSelection}
+        Dim codeFormatProperty As New MCProperty With {.Name = "CODE_FORMAT", .Type = MCPropertyType_e.Option, .OptionsLogic = MCPropertyOptionsLogic_e.Single}
         codeFormatProperty.Options = New List(Of MCProperty) From {
-            New MCProperty With {.Name = "CODE_FORMAT_NUMERICSTEP_OPT", .Type = MCPropertyType_e.Number, .Value = ViewObjectHelper.CodeFormat_e.NumericStep},
-            New MCProperty With {.Name = "CODE_FORMAT_ALPHAGROUP_OPT", .Type = MCPropertyType_e.Number, .Value = ViewObjectHelper.CodeFormat_e.AlphaGroup}
+            New MCProperty With {.Name = "CODE_FORMAT_NUMERICSTEP_OPT", .Type = MCPropertyType_e.IntNumber, .Value = ViewObjectHelper.CodeFormat_e.NumericStep},
+            New MCProperty With {.Name = "CODE_FORMAT_ALPHAGROUP_OPT", .Type = MCPropertyType_e.IntNumber, .Value = ViewObjectHelper.CodeFormat_e.AlphaGroup}
         }
         ' Numeric-step codes are the default format. As above, First throws if the option name
         ' changes.

@@ -209,6 +209,31 @@ Partial Public Class ECBFunctions
 
 
     ''' <summary>
+    ''' Sheet box of a visible drawing edge, and whether it runs horizontal and vertical on the sheet
+    ''' (a full circle does both). False when the object is no edge with a curve.
+    ''' </summary>
+    Private Shared Function GetMaxsPointsOfEdges(ByRef drawingObject As Object, ByRef swView As View, ByRef esqX As Double, ByRef dirX As Double,
+                                                 ByRef botY As Double, ByRef topY As Double, ByRef isHorizontal As Boolean, ByRef isVertical As Boolean) As Boolean
+        Dim swEdge As Edge = TryCast(drawingObject, Edge)
+        Dim swCurve As Curve = swEdge?.GetCurve
+        If swCurve Is Nothing Then Return False
+
+        Dim swMathUtil As MathUtility = CType(MCContext.APPINSTANCE.SWInstance.GetMathUtility(), MathUtility)
+        Dim totalTransform As MathTransform = swView.ModelToViewTransform
+
+        If swCurve.IsCircle Then
+            CalculateCircularCurveExtremes(swView, swMathUtil, totalTransform, swCurve, esqX, dirX, botY, topY)
+            CalculateCircularOrientationFlags(swView, swCurve, totalTransform, isHorizontal, isVertical)
+        Else
+            Dim swParamData As CurveParamData = swEdge.GetCurveParams3
+            If swParamData Is Nothing Then Return False
+            CalculateLineExtremes(swMathUtil, totalTransform, swParamData, esqX, dirX, botY, topY)
+            CalculateOrientationFlagsFromCurveEndpoints(swMathUtil, totalTransform, swParamData.StartPoint, swParamData.EndPoint, isHorizontal, isVertical)
+        End If
+        Return True
+    End Function
+
+    ''' <summary>
     ''' Maps two model points through totalTransform and returns their min/max sheet X (esqX, dirX)
     ''' and Y (botY, topY). Index 0 of ArrayData is X and index 1 is Y.
     ''' </summary>

@@ -109,7 +109,7 @@ Public Class Executer
                                         ' An object value survives only if it equals one of the
                                         ' current options. Otherwise the option with the same name
                                         ' is used, and failing that the default value.
-                                        If propOld.Type = MCPropertyType_e.Object AndAlso TypeOf (propOld.Value) Is MCProperty Then
+                                        If propOld.Type = MCPropertyType_e.Option AndAlso TypeOf (propOld.Value) Is MCProperty Then
                                             Dim propValue = CType(propOld.Value, MCProperty)
                                             If Not propAux.Options.Any(Function(propOpt) propValue.IsEqualTo(propOpt)) Then
                                                 propOld.Value = propAux.Options.Where(Function(prop) (prop.Name = propValue.Name)).FirstOrDefault

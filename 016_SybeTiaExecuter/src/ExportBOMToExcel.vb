@@ -4,7 +4,7 @@ Imports SolidWorks.Interop.swconst
 Public Class ExportBOMToExcel
     Implements CCLib.Interface.IMCETool
 
-    Public Property _ConsoleView As New MCEProgressConsole(5) Implements CCLib.Interface.IMCETool._ConsoleView
+    Public Property _ConsoleView As New MCEProgressConsole(5)
 
     ''' <summary>
     ''' Configuration for this instance Tool. (Saved or modified config)
@@ -12,7 +12,7 @@ Public Class ExportBOMToExcel
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property CurrentConfig As CCLib.Models.MCEToolConfig Implements CCLib.Interface.IMCETool.CurrentConfig
+    Public Property CurrentConfig As CCLib.Models.MCEToolConfig
 
     ''' <summary>
     ''' SldWorks Instance provided by executerManager when Tool is Loaded
@@ -33,8 +33,7 @@ Public Class ExportBOMToExcel
     Private Property BOM_INDENTED_NUMBERING_TYPE As SolidWorks.Interop.swconst.swNumberingType_e = 3
 #End Region
 
-    Public Property _ConfigView As New toolSettingsMenu(Me) _
-               Implements CCLib.Interface.IMCETool._ConfigView
+    Public Property _ConfigView As New toolSettingsMenu(Me)
 
 
     Public Function GetConfigView(cfgs As List(Of CCLib.Models.MCEToolConfig)) As Object Implements CCLib.Interface.IMCETool.GetConfigView
@@ -74,58 +73,58 @@ Public Class ExportBOMToExcel
             ' here also makes the FirstOrDefault default below return Nothing.
             .Properties = New List(Of CCLib.Models.MCProperty) From {
                 New CCLib.Models.MCProperty With {.Name = "BOM_TEMPLATE",
-                .Type = CCLib.Const.MCPropertyType_e.FileSelect,
+                .Type = CCLib.Const.MCPropertyType_e.OpenFilePath,
                 .Value = "",
                 .DependencyLogic = 3,
                 .Dependencies = {".sldbomtbt"}.ToList()},
                 New CCLib.Models.MCProperty With {.Name = "DOCUMENT_CONFIGURATION",
-                .Type = CCLib.Const.MCPropertyType_e.String,
+                .Type = CCLib.Const.MCPropertyType_e.Text,
                 .Value = ""},
                 New CCLib.Models.MCProperty With {.Name = "INCLUDE_THUMBNAILS",
-                .Type = CCLib.Const.MCPropertyType_e.Bool,
+                .Type = CCLib.Const.MCPropertyType_e.Boolean,
                 .Value = False},
                 New CCLib.Models.MCProperty With {.Name = "INCLUDE_HIDDEN",
-                .Type = CCLib.Const.MCPropertyType_e.Bool,
+                .Type = CCLib.Const.MCPropertyType_e.Boolean,
                 .Value = False},
                 New CCLib.Models.MCProperty With {.Name = "BOM_TYPE",
-                .Type = CCLib.Const.MCPropertyType_e.ComboBox,
+                .Type = CCLib.Const.MCPropertyType_e.Option,
                 .Options = New List(Of CCLib.Models.MCProperty) From {
                     New CCLib.Models.MCProperty With {
-                    .Type = CCLib.Const.MCPropertyType_e.ComboBoxItem,
+                    .Type = CCLib.Const.MCPropertyType_e.IntNumber,
                     .Name = "BOM_TYPE_INDENTED_OPT",
                     .Value = swBomType_e.swBomType_Indented},
                     New CCLib.Models.MCProperty With {
                     .Name = "BOM_TYPE_PARTS_ONLY_OPT",
-                    .Type = CCLib.Const.MCPropertyType_e.ComboBoxItem,
+                    .Type = CCLib.Const.MCPropertyType_e.IntNumber,
                     .Value = swBomType_e.swBomType_TopLevelOnly},
                     New CCLib.Models.MCProperty With {
                     .Name = "BOM_TYPE_TOP_LEVEL_ONLY_OPT",
-                    .Type = CCLib.Const.MCPropertyType_e.ComboBoxItem,
+                    .Type = CCLib.Const.MCPropertyType_e.IntNumber,
                     .Value = swBomType_e.swBomType_PartsOnly}},
                 .Value = .Options.Where(Function(p) (p.Name = "BOM_TYPE_INDENTED_OPT")).FirstOrDefault()
                 },
                 New CCLib.Models.MCProperty With {.Name = "BOM_INDENTED_NUMBERING_TYPE",
-                .Type = CCLib.Const.MCPropertyType_e.ComboBox,
+                .Type = CCLib.Const.MCPropertyType_e.Option,
                 .Options = New List(Of CCLib.Models.MCProperty) From {
                     New CCLib.Models.MCProperty With {
-                    .Type = CCLib.Const.MCPropertyType_e.ComboBoxItem,
+                    .Type = CCLib.Const.MCPropertyType_e.IntNumber,
                     .Name = "BOM_INDENTED_NUMBERING_TYPE_DETAILED_OPT",
                     .Value = CType(1, swNumberingType_e)},
                     New CCLib.Models.MCProperty With {
                     .Name = "BOM_INDENTED_NUMBERING_TYPE_FLAT_OPT",
-                    .Type = CCLib.Const.MCPropertyType_e.ComboBoxItem,
+                    .Type = CCLib.Const.MCPropertyType_e.IntNumber,
                     .Value = CType(2, swNumberingType_e)},
                     New CCLib.Models.MCProperty With {
                     .Name = "BOM_INDENTED_NUMBERING_TYPE_NONE_OPT",
-                    .Type = CCLib.Const.MCPropertyType_e.ComboBoxItem,
+                    .Type = CCLib.Const.MCPropertyType_e.IntNumber,
                     .Value = CType(0, swNumberingType_e)}},
                 .Value = .Options.Where(Function(p) (p.Name = "BOM_INDENTED_NUMBERING_TYPE_DETAILED_OPT")).FirstOrDefault()
                 },
                 New CCLib.Models.MCProperty With {.Name = "INCLUDE_DETAILED_CUTLIST",
-                .Type = CCLib.Const.MCPropertyType_e.Bool,
+                .Type = CCLib.Const.MCPropertyType_e.Boolean,
                 .Value = True},
                 New CCLib.Models.MCProperty With {.Name = "INCLUDE_DISSOLVE_PART_LEVEL_ROWS",
-                .Type = CCLib.Const.MCPropertyType_e.Bool,
+                .Type = CCLib.Const.MCPropertyType_e.Boolean,
                 .Value = False}
             }
         End With
@@ -287,7 +286,7 @@ Public Class ExportBOMToExcel
             ' Runs on both return paths, so this method keeps no COM reference to the instance it
             ' created.
             If excelApp IsNot Nothing Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(excelApp)
+                SWFunctions.ReleaseCom(excelApp)
                 excelApp = Nothing
             End If
         End Try

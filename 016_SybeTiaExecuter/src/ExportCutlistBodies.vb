@@ -24,7 +24,7 @@ Public Class ExportCutlistBodies
     Implements IMCETool
 
     Private _ConsoleView As New MCEProgressConsole(5)
-    Public Property mcd_sw_Version As SWVersion Implements IMCETool.mcd_sw_Version
+    Public Property mcd_sw_Version As SWVersion
     ''' <summary>
     ''' The selection tree offers only parts, weldments, sheet metal and solid bodies, so no
     ''' other node type reaches the export code.
@@ -207,8 +207,8 @@ Public Class ExportCutlistBodies
                     If swModel IsNot Nothing Then
                         If Not isExecutingInPartDoc Then
                             ' Ensure COM object is released
-                            Runtime.InteropServices.Marshal.FinalReleaseComObject(MCD_Part.SwModel)
-                            Runtime.InteropServices.Marshal.FinalReleaseComObject(swModel)
+                            SWFunctions.FinalReleaseCom(MCD_Part.SwModel)
+                            SWFunctions.FinalReleaseCom(swModel)
                             MCD_Part = Nothing
                             swModel = Nothing
                         End If
@@ -469,7 +469,7 @@ Public Class ExportCutlistBodies
                     End While
                     Exit For
                 End If
-                Runtime.InteropServices.Marshal.ReleaseComObject(swSMFeature)
+                SWFunctions.ReleaseCom(swSMFeature)
                 swSMFeature = Nothing
             Next
 
@@ -532,8 +532,8 @@ Public Class ExportCutlistBodies
                 ' the DWG/DXF is written.
                 swSMFeature.Select2(False, 0)
                 swModel.EditSuppress2()
-                Runtime.InteropServices.Marshal.ReleaseComObject(swPart)
-                Runtime.InteropServices.Marshal.ReleaseComObject(swSMFeature)
+                SWFunctions.ReleaseCom(swPart)
+                SWFunctions.ReleaseCom(swSMFeature)
                 swPart = Nothing
                 swSMFeature = Nothing
                 _ConsoleView.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.ExportCutlistBodies.EXPORT_FINISHED_CONSOLE_MESSAGE)
@@ -1093,7 +1093,7 @@ Public Class ExportCutlistBodies
                     '---------------------------------------------------------------------------
                     ' Unload current model doc
                     If swModel IsNot Nothing Then
-                        Runtime.InteropServices.Marshal.FinalReleaseComObject(swModel)
+                        SWFunctions.FinalReleaseCom(swModel)
                         swModel = Nothing
                     End If
                 Else
@@ -1280,7 +1280,7 @@ Public Class ExportCutlistBodies
         cfg.Properties = New List(Of MCProperty) From {
             New MCProperty With {
                 .Name = NameOf(OUTPUT_FOLDER_PATH),
-                .Type = MCPropertyType_e.Path,
+                .Type = MCPropertyType_e.FolderPath,
                 .Value = ""
             },
             New MCProperty With {
@@ -1305,7 +1305,7 @@ Public Class ExportCutlistBodies
                 .Name = NameOf(PDF_SHEETMETAL_SINGLEFILE_OUTPUT_NAME_CODE),
                 .Type = MCPropertyType_e.Text,
                 .Value = $"<SW{SeparatorCharString}DOC{SeparatorCharString}NAME>-<SW{SeparatorCharString}DOC{SeparatorCharString}CFG{SeparatorCharString}NAME>-SheetMetal",
-                .DecoderAllowedSWObjects = {MCDAllowedSWObjectInstanceBlock_e.Doc}.ToList
+                .DecoderAllowedSWObjects = {MCDAllowedSWObjectInstanceBlock_e.Part}.ToList
             },
             New MCProperty With {
                 .Name = NameOf(STEP_WELDMENT_OUTPUT_NAME_CODE),
@@ -1323,7 +1323,7 @@ Public Class ExportCutlistBodies
                 .Name = NameOf(STEP_PART_OUTPUT_NAME_CODE),
                 .Type = MCPropertyType_e.Text,
                 .Value = $"<SW{SeparatorCharString}DOC{SeparatorCharString}NAME>-<SW{SeparatorCharString}DOC{SeparatorCharString}CFG{SeparatorCharString}NAME>",
-                .DecoderAllowedSWObjects = {MCDAllowedSWObjectInstanceBlock_e.Doc}.ToList
+                .DecoderAllowedSWObjects = {MCDAllowedSWObjectInstanceBlock_e.Part}.ToList
             },
             New MCProperty With {
                 .Name = NameOf(EXPORT_STEP_ENABLED),
@@ -1332,21 +1332,21 @@ Public Class ExportCutlistBodies
             },
             New MCProperty With {
                 .Name = NameOf(STEP_SAVE_FORMAT),
-                .Type = MCPropertyType_e.Options,
+                .Type = MCPropertyType_e.Option,
                 .Options = New List(Of MCProperty) From {
                     New MCProperty With {
                         .Name = "STEP_SAVE_FORMAT_AP242_OPT",
-                        .Type = MCPropertyType_e.Number,
+                        .Type = MCPropertyType_e.IntNumber,
                         .Value = 242
                     },
                     New MCProperty With {
                         .Name = "STEP_SAVE_FORMAT_AP214_OPT",
-                        .Type = MCPropertyType_e.Number,
+                        .Type = MCPropertyType_e.IntNumber,
                         .Value = 214
                     },
                     New MCProperty With {
                         .Name = "STEP_SAVE_FORMAT_AP203_OPT",
-                        .Type = MCPropertyType_e.Number,
+                        .Type = MCPropertyType_e.IntNumber,
                         .Value = 203
                     }
                 },
@@ -1354,7 +1354,7 @@ Public Class ExportCutlistBodies
             },
             New MCProperty With {
                 .Name = NameOf(EXPORT_STEP_EXTENSION),
-                .Type = MCPropertyType_e.Options,
+                .Type = MCPropertyType_e.Option,
                 .Options = New List(Of MCProperty) From {
                     New MCProperty With {
                         .Name = "EXPORT_STEP_EXTENSION_STP_OPT",
@@ -1376,7 +1376,7 @@ Public Class ExportCutlistBodies
             },
             New MCProperty With {
                 .Name = NameOf(EXPORT_DWG_EXTENSION),
-                .Type = MCPropertyType_e.Options,
+                .Type = MCPropertyType_e.Option,
                 .Options = New List(Of MCProperty) From {
                     New MCProperty With {
                         .Name = "EXPORT_DWG_EXTENSION_DWG_OPT",
@@ -1403,7 +1403,7 @@ Public Class ExportCutlistBodies
             },
             New MCProperty With {
                 .Name = NameOf(PDF_DRAWING_TEMPLATE_PATH),
-                .Type = MCPropertyType_e.File,
+                .Type = MCPropertyType_e.OpenFilePath,
                 .Value = "",
                 .DependencyLogic = MCPropertyDependencyLogic_e.Or,
                 .Dependencies = {".drwdot"}.ToList
@@ -1438,11 +1438,11 @@ Public Class ExportCutlistBodies
                     swBody.HideBody(True)
                     swBody.HideBody(False)
                 End If
-                Runtime.InteropServices.Marshal.ReleaseComObject(swBody)
+                SWFunctions.ReleaseCom(swBody)
                 swBody = Nothing
             Next i
 
-            Runtime.InteropServices.Marshal.ReleaseComObject(swPart)
+            SWFunctions.ReleaseCom(swPart)
             swPart = Nothing
 
             swModel.Save3(swSaveAsOptions_e.swSaveAsOptions_Silent, swErr, swWarn)

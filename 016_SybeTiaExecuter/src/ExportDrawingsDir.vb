@@ -18,7 +18,7 @@ Friend Class ExportDrawingsDir
     Implements IMCETool
 
     Private swApp As SldWorks
-    Public Property CurrentConfig As SybeTia.CCLib.Models.MCEToolConfig Implements SybeTia.CCLib.Interface.IMCETool.CurrentConfig
+    Public Property CurrentConfig As SybeTia.CCLib.Models.MCEToolConfig
 
 
     ''' <summary>
@@ -62,23 +62,23 @@ Friend Class ExportDrawingsDir
 
             .Properties.Add(
                 New MCProperty With {.Name = "OUTPUT_PDF_FILE_NAME_CODE",
-                    .Type = MCPropertyType_e.String,
+                    .Type = MCPropertyType_e.Text,
                     .DecoderAllowedSWObjects = New List(Of MCDAllowedSWObjectInstanceBlock_e) From {
-                        MCDAllowedSWObjectInstanceBlock_e.ACTIVE_SW_INSTANCE,
-                        MCDAllowedSWObjectInstanceBlock_e.PAGE_INFO
+                        MCDAllowedSWObjectInstanceBlock_e.Drawing,
+                        MCDAllowedSWObjectInstanceBlock_e.Sheet
                     },
                     .Value = $"<SW{ DecoderManager.SeparatorCharString }DOC{ DecoderManager.SeparatorCharString }Name>"})
             .Properties.Add(
                 New MCProperty With {
                     .Name = "EXPORT_EXTENSION",
-                    .Type = MCPropertyType_e.OptionsSelector,
+                    .Type = MCPropertyType_e.Option,
                     .Options = New List(Of MCProperty) From {
-                        New MCProperty With {.Name = "EXPORT_EXTENSION_PDF_OPT", .Type = MCPropertyType_e.String, .Value = ".PDF"},
-                        New MCProperty With {.Name = "EXPORT_EXTENSION_DWG_OPT", .Type = MCPropertyType_e.String, .Value = ".DWG"},
-                        New MCProperty With {.Name = "EXPORT_EXTENSION_DXF_OPT", .Type = MCPropertyType_e.String, .Value = ".DXF"}
+                        New MCProperty With {.Name = "EXPORT_EXTENSION_PDF_OPT", .Type = MCPropertyType_e.Text, .Value = ".PDF"},
+                        New MCProperty With {.Name = "EXPORT_EXTENSION_DWG_OPT", .Type = MCPropertyType_e.Text, .Value = ".DWG"},
+                        New MCProperty With {.Name = "EXPORT_EXTENSION_DXF_OPT", .Type = MCPropertyType_e.Text, .Value = ".DXF"}
                         },
                      .Value = .Options.First()})
-            .Properties.Add(New MCProperty With {.Name = "EXPORT_ALL_SHEETS_ONEDOCUMET", .Type = MCPropertyType_e.Bool, .Value = True})
+            .Properties.Add(New MCProperty With {.Name = "EXPORT_ALL_SHEETS_ONEDOCUMET", .Type = MCPropertyType_e.Boolean, .Value = True})
         End With
         Return CFG
     End Function

@@ -10,9 +10,9 @@ Imports SybeTia.CCLib
 Friend Class ExportPartConfigurationsToDXF
     Implements CCLib.Interface.IMCETool
 
-    Public Property _ConsoleView As New CCLib.MCEProgressConsole(5)
+    Public Property _ConsoleView As New MCEProgressConsole(5)
 
-    Public Property CurrentConfig As CCLib.Models.MCEToolConfig Implements CCLib.Interface.IMCETool.CurrentConfig
+    Public Property CurrentConfig As CCLib.Models.MCEToolConfig
     Public Property _ConfigView As New toolSettingsMenu(CType(Me, CCLib.Interface.IMCETool))
 
     Function GetConfigView(cfgs As List(Of CCLib.Models.MCEToolConfig)) As Object Implements CCLib.Interface.IMCETool.GetConfigView
@@ -92,12 +92,12 @@ Friend Class ExportPartConfigurationsToDXF
                 .Options = New List(Of CCLib.Models.MCProperty) From {
                     New CCLib.Models.MCProperty With {
                         .Name = "EXPORT_EXTENSION_DWG_OPT",
-                        .Type = CCLib.Const.MCPropertyType_e.String,
+                        .Type = CCLib.Const.MCPropertyType_e.Text,
                         .Value = ".DWG"
                     },
                     New CCLib.Models.MCProperty With {
                         .Name = "EXPORT_EXTENSION_DXF_OPT",
-                        .Type = CCLib.Const.MCPropertyType_e.String,
+                        .Type = CCLib.Const.MCPropertyType_e.Text,
                         .Value = ".DXF"
                     }
                 },

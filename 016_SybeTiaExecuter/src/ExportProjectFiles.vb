@@ -69,82 +69,82 @@ Friend Class ExportProjectFiles
             .Properties = New List(Of MCProperty) From {
                 New MCProperty With {
                     .Name = "OVERWRITE_FILES_ON_SAVE",
-                    .Type = MCPropertyType_e.BOOL,
+                    .Type = MCPropertyType_e.Boolean,
                     .Value = False
                 },
                 New MCProperty With {
                     .Name = "NO_INSTANCE_ENABLED",
-                    .Type = MCPropertyType_e.BOOL,
+                    .Type = MCPropertyType_e.Boolean,
                     .Value = True
                 },
                 New MCProperty With {
                     .Name = "SAVE_IGES_ENABLED",
-                    .Type = MCPropertyType_e.BOOL,
+                    .Type = MCPropertyType_e.Boolean,
                     .Value = False
                 },
                 New MCProperty With {
                     .Name = "SAVE_PARASOLID_ENABLED",
-                    .Type = MCPropertyType_e.BOOL,
+                    .Type = MCPropertyType_e.Boolean,
                     .Value = False
                 },
                 New MCProperty With {
                     .Name = "SAVE_STEP_ENABLED",
-                    .Type = MCPropertyType_e.BOOL,
+                    .Type = MCPropertyType_e.Boolean,
                     .Value = False
                 },
                 New MCProperty With {
                     .Name = "SAVE_JPEG_ENABLED",
-                    .Type = MCPropertyType_e.BOOL,
+                    .Type = MCPropertyType_e.Boolean,
                     .Value = False
                 },
                 New MCProperty With {
                     .Name = "JPEG_VIEW_TYPE",
-                    .Type = MCPropertyType_e.DROPLIST,
-                    .OptionsLogic = MCPropertyOptionsLogic_e.VALUE,
+                    .Type = MCPropertyType_e.Option,
+                    .OptionsLogic = MCPropertyOptionsLogic_e.SingleSuggestion,
                     .Options = New List(Of MCProperty) From {
                         New MCProperty With {
                             .Name = "JPEG_VIEW_TYPE_SUGGESTION_BACK",
-                            .Type = MCPropertyType_e.SUGGESTION,
+                            .Type = MCPropertyType_e.Text,
                             .Value = "*Back"
                         },
                         New MCProperty With {
                             .Name = "JPEG_VIEW_TYPE_SUGGESTION_BOTTOM",
-                            .Type = MCPropertyType_e.SUGGESTION,
+                            .Type = MCPropertyType_e.Text,
                             .Value = "*Bottom"
                         },
                         New MCProperty With {
                             .Name = "JPEG_VIEW_TYPE_SUGGESTION_DIMETRIC",
-                            .Type = MCPropertyType_e.SUGGESTION,
+                            .Type = MCPropertyType_e.Text,
                             .Value = "*Dimetric"
                         },
                         New MCProperty With {
                             .Name = "JPEG_VIEW_TYPE_SUGGESTION_FRONT",
-                            .Type = MCPropertyType_e.SUGGESTION,
+                            .Type = MCPropertyType_e.Text,
                             .Value = "*Front"
                         },
                         New MCProperty With {
                             .Name = "JPEG_VIEW_TYPE_SUGGESTION_ISOMETRIC",
-                            .Type = MCPropertyType_e.SUGGESTION,
+                            .Type = MCPropertyType_e.Text,
                             .Value = "*Isometric"
                         },
                         New MCProperty With {
                             .Name = "JPEG_VIEW_TYPE_SUGGESTION_LEFT",
-                            .Type = MCPropertyType_e.SUGGESTION,
+                            .Type = MCPropertyType_e.Text,
                             .Value = "*Left"
                         },
                         New MCProperty With {
                             .Name = "JPEG_VIEW_TYPE_SUGGESTION_RIGHT",
-                            .Type = MCPropertyType_e.SUGGESTION,
+                            .Type = MCPropertyType_e.Text,
                             .Value = "*Right"
                         },
                         New MCProperty With {
                             .Name = "JPEG_VIEW_TYPE_SUGGESTION_TOP",
-                            .Type = MCPropertyType_e.SUGGESTION,
+                            .Type = MCPropertyType_e.Text,
                             .Value = "*Top"
                         },
                         New MCProperty With {
                             .Name = "JPEG_VIEW_TYPE_SUGGESTION_TRIMETRIC",
-                            .Type = MCPropertyType_e.SUGGESTION,
+                            .Type = MCPropertyType_e.Text,
                             .Value = "*Trimetric"
                         }
                     },
@@ -152,35 +152,35 @@ Friend Class ExportProjectFiles
                 },
                 New MCProperty With {
                     .Name = "SAVE_EDRAWING_ENABLED",
-                    .Type = MCPropertyType_e.BOOL,
+                    .Type = MCPropertyType_e.Boolean,
                     .Value = False
                 },
                 New MCProperty With {
                     .Name = "EXPORT_PATH",
-                    .Type = MCPropertyType_e.PROJECT_EXPORTS_FOLDER,
+                    .Type = MCPropertyType_e.FolderPath,
                     .Value = ""
                 },
                 New MCProperty With {
                     .Name = "OUTPUT_FILE_NAME_CODE",
-                    .Type = MCPropertyType_e.SUGGESTION,
+                    .Type = MCPropertyType_e.Text,
                     .DecoderAllowedSWObjects = New List(Of MCDAllowedSWObjectInstanceBlock_e) From {
-                        MCDAllowedSWObjectInstanceBlock_e.PART_DOC
+                        MCDAllowedSWObjectInstanceBlock_e.Part
                     },
                     .Value = ""
                 },
                 New MCProperty With {
                 .Name = "COORDINATE_SYSTEM",
-                .Type = MCPropertyType_e.DROPLIST,
-                .OptionsLogic = MCPropertyOptionsLogic_e.NAME,
+                .Type = MCPropertyType_e.Option,
+                .OptionsLogic = MCPropertyOptionsLogic_e.Single,
                 .Options = New List(Of MCProperty) From {
                     New MCProperty With {
                         .Name = "COORDINATE_SYSTEM_PART_OPT",
-                        .Type = MCPropertyType_e.SUGGESTION,
+                        .Type = MCPropertyType_e.Text,
                         .Value = "PART"
                     },
                     New MCProperty With {
                         .Name = "COORDINATE_SYSTEM_ASSEMBLY_OPT",
-                        .Type = MCPropertyType_e.SUGGESTION,
+                        .Type = MCPropertyType_e.Text,
                         .Value = "ASSEMBLY"
                     }
                 },

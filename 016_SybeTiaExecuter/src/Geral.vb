@@ -198,12 +198,12 @@ Module Geral
     ''' Rebuilds the coordinate mate between the holder coordinate system and the derived holder
     ''' feature, then reapplies the holder rotation.
     ''' </summary>
-    Private Sub HolderRedoMate(ByRef MDoc As ModelDoc2, ByRef m As Mate2, IsEletrode As Boolean, ByRef HolderFeat As View, HolderRot As Double)
-        Dim HMate As View = Nothing
-        Dim HolderCS As View = ModelDoc_GetFeatureByName(MDoc, EDM_PART_HOLDER_CS_NAME, False, Nothing, "")
+    Private Sub HolderRedoMate(ByRef MDoc As ModelDoc2, ByRef m As Mate2, IsEletrode As Boolean, ByRef HolderFeat As Feature, HolderRot As Double)
+        Dim HMate As Feature = Nothing
+        Dim HolderCS As Feature = ModelDoc_GetFeatureByName(MDoc, EDM_PART_HOLDER_CS_NAME, False, Nothing, "")
         ' The mate feature lives under this derived feature, so it is looked up only when the
         ' derived feature exists.
-        Dim HolderDel As View = ModelDoc_GetFeatureByName(MDoc, "CS-ISI_HOLDER", True, Nothing, "Derived")
+        Dim HolderDel As Feature = ModelDoc_GetFeatureByName(MDoc, "CS-ISI_HOLDER", True, Nothing, "Derived")
         If Not HolderDel Is Nothing Then
             If IsEletrode Then
                 HMate = ModelDoc_GetFeatureByName(MDoc, "ISI_HMATE_EL", False, HolderDel, "")

@@ -21,6 +21,22 @@ Public Class Hole
 
     Public Sub New()
     End Sub
+
+    ''' <summary>
+    ''' The hole of a hole-wizard feature, keyed by the feature's selection name; its type and
+    ''' diameter come from the wizard data and the colour values are those of its faces.
+    ''' </summary>
+    Public Sub New(feature As Feature, materialPropertyValues As Object)
+        ObjData = feature
+        vFaceProp = materialPropertyValues
+        FeatureNameForSelecion = feature.GetNameForSelection("FACE")
+        Title = feature.Name
+        Dim holeData = TryCast(feature.GetDefinition, WizardHoleFeatureData2)
+        If holeData IsNot Nothing Then
+            Type = holeData.Type
+            Diameter = holeData.HoleDiameter
+        End If
+    End Sub
     Public Sub SetColor(Color As Color)
         Me.Color = Color
     End Sub

@@ -285,7 +285,7 @@ Public Class IRFRegBatchExecutor
       Dim decoded = Text.Encoding.Unicode.GetString(hexBytes)
       ' Trailing terminators vanish, e.g. "a\0b\0\0" yields {"a","b"}. Empty strings inside the
       ' list are dropped as well.
-      Return decoded.Split(ChrW(0), StringSplitOptions.RemoveEmptyEntries)
+      Return decoded.Split({ChrW(0)}, StringSplitOptions.RemoveEmptyEntries)
     End If
 
     If valueData.StartsWith("hex:", StringComparison.OrdinalIgnoreCase) Then
@@ -324,7 +324,7 @@ Public Class IRFRegBatchExecutor
     ' "hex:" with nothing after it yields an empty byte array, i.e. a zero-length value.
     If s.Length = 0 Then Return Array.Empty(Of Byte)()
 
-    Dim parts = s.Split(","c, StringSplitOptions.RemoveEmptyEntries)
+    Dim parts = s.Split({","c}, StringSplitOptions.RemoveEmptyEntries)
     Dim bytes As New List(Of Byte)(parts.Length)
 
     For Each part In parts
@@ -623,7 +623,7 @@ Public Class IRFRegBatchExecutor
           Undo.OldKind = RegistryValueKind.MultiString
           Dim bytesM = ParseHexBytes(valData.Substring(7))
           Dim decoded = System.Text.Encoding.Unicode.GetString(bytesM)
-          Undo.OldValue = decoded.Split(ChrW(0), StringSplitOptions.RemoveEmptyEntries)
+          Undo.OldValue = decoded.Split({ChrW(0)}, StringSplitOptions.RemoveEmptyEntries)
 
         ElseIf valData.StartsWith("hex:", StringComparison.OrdinalIgnoreCase) Then
           ' REG_BINARY

@@ -127,7 +127,7 @@ Public Class ImportPropertiesFromDB
                 ' Drawings have no configuration properties, so every property goes to the
                 ' file-level manager whatever its SWDestinyGroup says. This is the case the
                 ' warning above reports.
-                If isDrawingDoc OrElse prop.SWDestinyGroup = SWImportTarget_e.Global Then
+                If isDrawingDoc OrElse prop.SWDestinyGroup = IPFDBFunctions.IPFPropertyDestinyGroup_e.Global Then
                     ' ReplaceValue overwrites an existing property of the same name instead of
                     ' failing on a duplicate.
                     result = globalCustomProperties.Add3(prop.SWFieldName,
@@ -234,31 +234,31 @@ Public Class ImportPropertiesFromDB
         config.Properties = New List(Of MCProperty) From {
             New MCProperty With {
                 .Name = "DB_SERVER_TYPE",
-                .Type = MCPropertyType_e.enum,
+                .Type = MCPropertyType_e.Option,
                 .Options = New List(Of MCProperty) From {
-                    New MCProperty With {.Name = "DB_SERVER_TYPE_SQLSERVER", .Value = IPFDBFunctions.IPFDBType_e.SqlServer, .Type = MCPropertyType_e.int},
-                    New MCProperty With {.Name = "DB_SERVER_TYPE_MYSQL", .Value = IPFDBFunctions.IPFDBType_e.MySQL, .Type = MCPropertyType_e.int}
+                    New MCProperty With {.Name = "DB_SERVER_TYPE_SQLSERVER", .Value = IPFDBFunctions.IPFDBType_e.SqlServer, .Type = MCPropertyType_e.IntNumber},
+                    New MCProperty With {.Name = "DB_SERVER_TYPE_MYSQL", .Value = IPFDBFunctions.IPFDBType_e.MySQL, .Type = MCPropertyType_e.IntNumber}
             },
                 .Value = .Options.FirstOrDefault(Function(o) o.Name = "DB_SERVER_TYPE_SQLSERVER")},
-            New MCProperty With {.Name = "DB_SERVER", .Value = "", .Type = MCPropertyType_e.str},
-            New MCProperty With {.Name = "DB_SERVER_PORT", .Value = Nothing, .Type = MCPropertyType_e.int},
-            New MCProperty With {.Name = "DB_DATABASE", .Value = "", .Type = MCPropertyType_e.str},
-            New MCProperty With {.Name = "DB_USER", .Value = "", .Type = MCPropertyType_e.str},
-            New MCProperty With {.Name = "DB_PASSWORD", .Value = "", .Type = MCPropertyType_e.str},
-            New MCProperty With {.Name = "DB_INTEGRATED_SECURITY", .Type = MCPropertyType_e.bool, .Value = False},
-            New MCProperty With {.Name = "DB_TRUST_CERTIFICATE", .Type = MCPropertyType_e.bool, .Value = True},
+            New MCProperty With {.Name = "DB_SERVER", .Value = "", .Type = MCPropertyType_e.Text},
+            New MCProperty With {.Name = "DB_SERVER_PORT", .Value = Nothing, .Type = MCPropertyType_e.IntNumber},
+            New MCProperty With {.Name = "DB_DATABASE", .Value = "", .Type = MCPropertyType_e.Text},
+            New MCProperty With {.Name = "DB_USER", .Value = "", .Type = MCPropertyType_e.Text},
+            New MCProperty With {.Name = "DB_PASSWORD", .Value = "", .Type = MCPropertyType_e.Text},
+            New MCProperty With {.Name = "DB_INTEGRATED_SECURITY", .Type = MCPropertyType_e.Boolean, .Value = False},
+            New MCProperty With {.Name = "DB_TRUST_CERTIFICATE", .Type = MCPropertyType_e.Boolean, .Value = True},
             New MCProperty With {
                 .Name = "DB_SSL_MODE",
-                .Type = MCPropertyType_e.enum,
+                .Type = MCPropertyType_e.Option,
                 .Options = New List(Of MCProperty) From {
-                    New MCProperty With {.Name = "DB_SSL_MODE_PREFERRED", .Value = IPFDBFunctions.IPFDBSSLMode_e.Preferred, .Type = MCPropertyType_e.int},
-                    New MCProperty With {.Name = "DB_SSL_MODE_NONE", .Value = IPFDBFunctions.IPFDBSSLMode_e.None, .Type = MCPropertyType_e.int},
-                    New MCProperty With {.Name = "DB_SSL_MODE_REQUIRED", .Value = IPFDBFunctions.IPFDBSSLMode_e.Required, .Type = MCPropertyType_e.int}
+                    New MCProperty With {.Name = "DB_SSL_MODE_PREFERRED", .Value = IPFDBFunctions.IPFDBSSLMode_e.Preferred, .Type = MCPropertyType_e.IntNumber},
+                    New MCProperty With {.Name = "DB_SSL_MODE_NONE", .Value = IPFDBFunctions.IPFDBSSLMode_e.None, .Type = MCPropertyType_e.IntNumber},
+                    New MCProperty With {.Name = "DB_SSL_MODE_REQUIRED", .Value = IPFDBFunctions.IPFDBSSLMode_e.Required, .Type = MCPropertyType_e.IntNumber}
             },
                 .Value = .Options.FirstOrDefault(Function(o) o.Name = "DB_SSL_MODE_PREFERRED")},
-            New MCProperty With {.Name = "DB_OVERRIDE_STRING", .Value = "", .Type = MCPropertyType_e.str},
-            New MCProperty With {.Name = "EXPAND_FOREIGN_KEYS", .Type = MCPropertyType_e.bool, .Value = False},
-            New MCProperty With {.Name = "FK_EXPANSION_DEPTH_LIMIT", .Type = MCPropertyType_e.int, .Value = -1}
+            New MCProperty With {.Name = "DB_OVERRIDE_STRING", .Value = "", .Type = MCPropertyType_e.Text},
+            New MCProperty With {.Name = "EXPAND_FOREIGN_KEYS", .Type = MCPropertyType_e.Boolean, .Value = False},
+            New MCProperty With {.Name = "FK_EXPANSION_DEPTH_LIMIT", .Type = MCPropertyType_e.IntNumber, .Value = -1}
         }
 
         Return config

@@ -21,7 +21,7 @@ Friend Class ImportRegistryFiles
         Return _ConfigView
     End Function
 
-    Public Property currentConfig As CCLib.Models.MCEToolConfig Implements CCLib.Interface.IMCETool.currentConfig
+    Public Property currentConfig As CCLib.Models.MCEToolConfig
     ' --- CONFIGURATION CONSTRUCT [END] ---
 
     ' --- CONSOLE VIEW ---
@@ -93,7 +93,7 @@ Friend Class ImportRegistryFiles
            .Name = CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.DEFAULT_CONFIGURATION_TITLE,
            .Properties = New List(Of CCLib.Models.MCProperty) From
               {
-                New CCLib.Models.MCProperty() With {.Name = "FILES_STORAGE_PATH", .Type = CCLib.Const.MCPropertyType_e.STRING_PATH, .Value = Path.Combine(CCLib.Helpers.CGenerals.AppDataFolder, "MCE-ImportRegistryFiles")}
+                New CCLib.Models.MCProperty() With {.Name = "FILES_STORAGE_PATH", .Type = CCLib.Const.MCPropertyType_e.FolderPath, .Value = Path.Combine(CCLib.Helpers.CGenerals.AppDataFolder, "MCE-ImportRegistryFiles")}
                }
            }
     End Function

@@ -88,14 +88,14 @@ Public Class MaterialsAndEdgeBandsEditor
             .Properties = New List(Of MCProperty) From {
                 New MCProperty With {
                     .Name = "SELECTED_FILE_PATH",
-                    .Type = MCPropertyType_e.STRING_FILE_SAVE_SELECTOR,
+                    .Type = MCPropertyType_e.SaveFilePath,
                     .Value = "",
-                    .DependencyLogic = MCPropertyDependencyLogic_e.IS_IN_FILE_EXTENSION,
+                    .DependencyLogic = MCPropertyDependencyLogic_e.FilePathAllowedExtension,
                     .Dependencies = {".xml"}.ToList
                 },
                 New MCProperty With {
                     .Name = "BACKUP_FILES_FOLDER_PATH",
-                    .Type = MCPropertyType_e.STRING_TEXT_TEMP_FOLDER_DEFAULT,
+                    .Type = MCPropertyType_e.FolderPath,
                     .Value = IO.Path.GetTempPath()
                 }
                                     }

@@ -52,8 +52,8 @@ Public Class MergeSketches
         Return New MCEToolConfig With {
             .Name = LocalesManager.CurrentLocale.SECTIONS.TOOLS.DEFAULT_CONFIGURATION_TITLE,
             .Properties = New List(Of MCProperty) From {
-                New MCProperty() With {.Name = "DELETE_SOURCES_SKETCHES", .Type = MCPropertyType_e.Bool, .Value = False},
-                New MCProperty() With {.Name = "NEW_SKETCH_NAME", .Type = MCPropertyType_e.String, .Value = "MergedSketch"}
+                New MCProperty() With {.Name = "DELETE_SOURCES_SKETCHES", .Type = MCPropertyType_e.Boolean, .Value = False},
+                New MCProperty() With {.Name = "NEW_SKETCH_NAME", .Type = MCPropertyType_e.Text, .Value = "MergedSketch"}
             }
         }
     End Function
@@ -157,7 +157,7 @@ Public Class MergeSketches
     ''' selected. The return value is a flat array of all their segments, or Nothing when none are
     ''' found.
     ''' </summary>
-    Function GetSelectedSketchSegments(model As ModelDoc2, ByRef vSketches) As Object
+    Function GetSelectedSketchSegments(model As ModelDoc2, ByRef vSketches As Object) As Object
         Dim i As Integer
         Dim j As Integer
         Dim vSketchBits As Object

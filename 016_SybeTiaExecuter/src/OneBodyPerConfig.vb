@@ -15,7 +15,7 @@ Public Class OneBodyPerConfig
 
 
     Dim swApplication As SldWorks
-    Public Property _ConsoleView As New MCEProgressConsole(5) Implements CCLib.Interface.IMCETool._ConsoleView
+    Public Property _ConsoleView As New MCEProgressConsole(5)
 
     Private _ToolData As CLib.Models.Tool
     Public Property ToolData As CLib.Models.Tool Implements CCLib.Interface.IMCETool.ToolData
@@ -29,7 +29,7 @@ Public Class OneBodyPerConfig
         End Set
     End Property
 
-    Public Overloads Property _ConfigView As New toolSettingsMenu(Me) Implements CCLib.Interface.IMCETool._ConfigView
+    Public Overloads Property _ConfigView As New toolSettingsMenu(Me)
 
     Public Function GetConfigView(cfgs As List(Of MCEToolConfig)) As Object Implements CCLib.Interface.IMCETool.GetConfigView
         _ConfigView.SetCfgs(cfgs)

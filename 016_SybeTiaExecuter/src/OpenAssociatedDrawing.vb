@@ -18,7 +18,7 @@ Public Class OpenAssociatedDrawing
 
     Dim swApplication As SldWorks
     Dim CurrentConfig As MCEToolConfig
-    Public Property _ConsoleView As New CCLib.Models.MCEProgressConsole(5) Implements CCLib.Interface.IMCETool._ConsoleView
+    Public Property _ConsoleView As New MCEProgressConsole(5)
 
     Private _ToolData As CLib.Models.Tool
     Public Property ToolData As CLib.Models.Tool Implements CCLib.Interface.IMCETool.ToolData
@@ -31,7 +31,7 @@ Public Class OpenAssociatedDrawing
         End Set
     End Property
 
-    Public Overloads Property _ConfigView As New CCLib.toolSettingsMenu(Me) Implements CCLib.Interface.IMCETool._ConfigView
+    Public Overloads Property _ConfigView As New toolSettingsMenu(Me)
     ''' <summary>
     ''' Set from the current configuration. When True, drawings open in detailing mode.
     ''' </summary>
@@ -56,7 +56,7 @@ Public Class OpenAssociatedDrawing
             .Properties = New List(Of MCProperty) From {
             New MCProperty With {
                 .Name = "OPEN_DRAWING_DETAILING",
-                .Type = MCPropertyType_e.MCEBoolean, .Value = False}}}
+                .Type = MCPropertyType_e.Boolean, .Value = False}}}
     End Function
 
     Public Function GetMainView() As Object Implements CCLib.Interface.IMCETool.GetMainView

@@ -16,8 +16,8 @@ Public Class OpenComponentFolder
     Implements CCLib.Interface.IMCETool
 
     Dim swApplication As SldWorks
-    Public Property _ConsoleView As New CCLib.Models.MCEProgressConsole(5) Implements CCLib.Interface.IMCETool._ConsoleView
-    Public Overloads Property _ConfigView As New CCLib.toolSettingsMenu(Me) Implements CCLib.Interface.IMCETool._ConfigView
+    Public Property _ConsoleView As New MCEProgressConsole(5)
+    Public Overloads Property _ConfigView As New toolSettingsMenu(Me)
     ''' <summary>
     ''' Hands the list to the settings menu and returns that same menu instance on every call.
     ''' </summary>
@@ -62,6 +62,33 @@ Public Class OpenComponentFolder
     Public Function GetMainView() As Object Implements CCLib.Interface.IMCETool.GetMainView
         Return Nothing
     End Function
+
+    ''' <summary>
+    ''' Opens the folder of the component selected in the active document, or of the document
+    ''' itself when none is selected.
+    ''' </summary>
+    Public Sub Execute() Implements CCLib.Interface.IMCETool.Execute
+        _ConsoleView.Reset()
+        Dim swModel As ModelDoc2 = swApplication?.ActiveDoc
+        If swModel Is Nothing Then
+            _ConsoleView.AddMessage(ExecutionCommonErrorMessagesGenerator.OnlyAvaiableOnSwDocuments(swDocumentTypes_e.swDocPART, swDocumentTypes_e.swDocASSEMBLY, swDocumentTypes_e.swDocDRAWING), Color.Red)
+        Else
+            Dim filePath As String = swModel.GetPathName
+            Dim swComp As Component2 = CType(swModel.SelectionManager, SelectionMgr).GetSelectedObjectsComponent4(1, -1)
+            If swComp IsNot Nothing Then filePath = swComp.GetPathName
+            If String.IsNullOrEmpty(filePath) Then
+                _ConsoleView.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.OpenComponentFolder.DOCUMENT_NEVER_SAVED_ERROR_CONSOLE_MESSAGE, Color.Red)
+            Else
+                _ConsoleView.AddMessage(LocalesManager.InjectPropertyValues(LocalesManager.CurrentLocale.SECTIONS.TOOLS.OpenComponentFolder.OPENING_THE_DOCUMENT_CONSOLE_MESSAGE, New Dictionary(Of String, String) From {{"TARGET_NAME", filePath}}))
+                Try
+                    CGenerals.openProcessUrlOrPath(IO.Path.GetDirectoryName(filePath))
+                Catch ex As Exception
+                    _ConsoleView.AddMessage(ExecutionCommonErrorMessagesGenerator.DefaultExceptionError(ex.Message), Color.Red)
+                End Try
+            End If
+        End If
+        _ConsoleView.Finish()
+    End Sub
 
     ''' <summary>
     ''' This tool has no settings, so the configuration passed in is ignored.

@@ -134,11 +134,11 @@ Public Class PVGGrid
             If cell.ViewProjected IsNot Nothing Then
                 InsertDispDimensionToView(swModel, cell.ViewProjected)
             End If
-            ConsoleView.AddStep()
+            PVGSFunctions.ConsoleView.AddStep()
         Next
     End Sub
     Public Sub MoveDrawingViewsToSheet(ByRef swDrawingDoc As DrawingDoc, ByRef swModel As ModelDoc2, ByRef viewInfo As PVGSheetView, ByRef targetSheetInfo As PVGSheet)
-        ConsoleView.AddMessage($"A mover vista {viewInfo.View.Name}")
+        PVGSFunctions.ConsoleView.AddMessage($"A mover vista {viewInfo.View.Name}")
         Dim sourceSheet As Sheet = swDrawingDoc.IGetCurrentSheet
         If swModel.Extension.SelectByID2(viewInfo.View.Name, "DRAWINGVIEW", 0, 0, 0, False, 0, Nothing, 0) Then
             swModel.EditCut()
@@ -160,7 +160,7 @@ Public Class PVGGrid
 
         End If
     End Sub
-    Private Sub getMaxPointsByEdges(ByRef swView As View, ByRef edgeTop As Entity, ByRef edgeBottom As Entity)
+    Private Sub getMaxPointsByEdges(ByRef swView As View, ByRef edgeTop As SolidWorks.Interop.sldworks.Entity, ByRef edgeBottom As SolidWorks.Interop.sldworks.Entity)
         Dim visibleComponensCount = swView.GetVisibleComponentCount
         Dim visibleCompoents = swView.GetVisibleDrawingComponents
         If visibleCompoents IsNot Nothing Then
@@ -172,7 +172,7 @@ Public Class PVGGrid
             For Each diComponent As DrawingComponent In visibleCompoents
                 Dim allvisibleEdges = swView.GetVisibleEntities2(diComponent.Component, swViewEntityType_e.swViewEntityType_Edge)
                 For Each swEdge As Edge In allvisibleEdges
-                    Dim loc As Double() = GetDimensionLocation(swEdge, swView, SwApp)
+                    Dim loc As Double() = GetDimensionLocation(swEdge, swView, PVGSFunctions.SwApp)
                     Dim len = GetEdgeLength(swEdge)
                     If loc.Length = 3 Then
 
@@ -190,14 +190,14 @@ Public Class PVGGrid
             Next
         End If
     End Sub
-    Private Sub getMaxPointsByVertexs(ByRef swView As View, ByRef vertexLeft As Entity, ByRef vertexRight As Entity, ByRef vertexBottom As Entity, ByRef vertexTop As Entity)
+    Private Sub getMaxPointsByVertexs(ByRef swView As View, ByRef vertexLeft As SolidWorks.Interop.sldworks.Entity, ByRef vertexRight As SolidWorks.Interop.sldworks.Entity, ByRef vertexBottom As SolidWorks.Interop.sldworks.Entity, ByRef vertexTop As SolidWorks.Interop.sldworks.Entity)
         Dim visibleComponensCount = swView.GetVisibleComponentCount
         Dim visibleCompoents = swView.GetVisibleComponents
         If visibleCompoents IsNot Nothing Then
             ' Vertex points are in model space. This transform maps them into view coordinates, so
             ' the extremes are compared as drawn.
             Dim viewMathTrasnform = swView.ModelToViewTransform
-            Dim mathUtils = swApp.IGetMathUtility
+            Dim mathUtils = PVGSFunctions.SwApp.IGetMathUtility
             Dim maxxp, maxyp, maxxm, maxym As MCVector
             For Each swComponent As Component2 In visibleCompoents
                 Dim allvisibleVertexs = swView.GetVisibleEntities2(swComponent, swViewEntityType_e.swViewEntityType_Vertex)
@@ -240,7 +240,7 @@ Public Class PVGGrid
         Dim dinamicMessages = New Dictionary(Of String, String) From {
             {"VIEW_NAME", TargetView.View.Name}
         }
-        ConsoleView.AddMessage(LocalesManager.InjectPropertyValues(LocalesManager.CurrentLocale.SECTIONS.TOOLS.ProfileViewsGenerator.SETTING_DIMENSIONS_MESSAGE, dinamicMessages))
+        PVGSFunctions.ConsoleView.AddMessage(LocalesManager.InjectPropertyValues(LocalesManager.CurrentLocale.SECTIONS.TOOLS.ProfileViewsGenerator.SETTING_DIMENSIONS_MESSAGE, dinamicMessages))
         Dim swDrawing As DrawingDoc = swModel
         Dim currentView As View = TargetView.View
 
@@ -260,7 +260,7 @@ Public Class PVGGrid
 
         Dim InvertedVerticalDimension = False
 
-        Dim maxEdgeLeft, maxEdgeRight, maxEdgeBottom, maxEdgeTop As Entity
+        Dim maxEdgeLeft, maxEdgeRight, maxEdgeBottom, maxEdgeTop As SolidWorks.Interop.sldworks.Entity
         getMaxPointsByVertexs(currentView, maxEdgeLeft, maxEdgeRight, maxEdgeBottom, maxEdgeTop)
         ' If any extreme vertex is missing, dimensioning falls back to edges. The horizontal
         ' dimension then measures only the bottom edge.
@@ -289,7 +289,7 @@ Public Class PVGGrid
         maxEdgeBottom.Select4(True, swSelectData)
         Dim swDimV As DisplayDimension = swModel.AddVerticalDimension2(dimensionLocationV.X, dimensionLocationV.Y, dimensionLocationV.Z)
         swModel.ClearSelection2(True)
-        ConsoleView.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.ProfileViewsGenerator.SETTING_DIMENSIONS_FINISHED_MESSAGE)
+        PVGSFunctions.ConsoleView.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.ProfileViewsGenerator.SETTING_DIMENSIONS_FINISHED_MESSAGE)
     End Sub
     ''' <summary>
     ''' This removes every cell view and every added sheet with a single EditDelete. Sheets(0) is

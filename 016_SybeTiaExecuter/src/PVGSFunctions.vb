@@ -196,7 +196,7 @@ NewIteration:
     ''' first, then the current culture.
     ''' </summary>
     Public Shared Sub VerifyHasCutAngleProperty(ByRef swFeature As Feature, ByRef mcdPartDoc As MCD_SW_Part, ByRef insertProjectedView_Enable As Boolean)
-        Dim prop As MCD_SW_CutList_Properties = Decoder.Helper.MCD_ObjectHelper.GenerateCutList(mcdPartDoc, swFeature, Nothing).PROP
+        Dim prop As MCD_SW_CutList_Properties = CType(Decoder.Helper.MCD_ObjectHelper.GenerateCutList(mcdPartDoc, swFeature, Nothing), IMCD_SW_CutList).PROP
         Dim Angulo2 As Double = 0
         Dim Angulo1 As Double = 0
         Dim StringA2 As String = prop("ANGLE2")
@@ -242,7 +242,7 @@ NewIteration:
 
     ''' <summary>
     ''' The front face is the planar face with the largest area. The top face is the largest planar
-    ''' face whose normal has the COPLANAR_VECTOR relation to the front normal. Both stay Nothing
+    ''' face whose normal has the Parallel relation to the front normal. Both stay Nothing
     ''' when the body has no planar faces.
     ''' </summary>
     Private Shared Sub ComputeOrientationFaces(body As Body2, ByRef face1stOrientation As Face2, ByRef face2ndOrientation As Face2, ByRef CutListType As swCutListType_e, ByRef insertProjectedViewEnabled As Boolean)
@@ -278,12 +278,12 @@ NewIteration:
                 If vectorNormal2.X = 0 AndAlso vectorNormal2.Y = 0 AndAlso vectorNormal2.Z = 0 Then : GoTo nextFace : End If
                 If vec_1.Equals(vectorNormal2) Then : GoTo nextFace : End If
                 Dim shortestArista = vec_1.RelationTo(vectorNormal2, 1)
-                If shortestArista = MCVectorRelation_e.PERPENDICULAR_VECTOR OrElse shortestArista = MCVectorRelation_e.COPLANAR_VECTOR Then
+                If shortestArista = MCVectorRelation_e.Perpendicular OrElse shortestArista = MCVectorRelation_e.Parallel Then
                     Dim area = face.GetArea
                     If area = face1stOrientation.GetArea Then
                         counter += 1
                     End If
-                    If shortestArista = MCVectorRelation_e.COPLANAR_VECTOR Then
+                    If shortestArista = MCVectorRelation_e.Parallel Then
                         If face2ndOrientation Is Nothing OrElse face2ndOrientation.GetArea < area Then
                             face2ndOrientation = face
                         End If
@@ -308,8 +308,8 @@ nextFace:
         Dim swSelMgr As SelectionMgr = swModel.SelectionManager
         Dim swSelectData As SelectData = swSelMgr.CreateSelectData
         swSelectData.Mark = 1
-        DirectCast(faceFront, Entity).Select4(True, swSelectData)
-        Dim swEnt As Entity = faceTop
+        DirectCast(faceFront, SolidWorks.Interop.sldworks.Entity).Select4(True, swSelectData)
+        Dim swEnt As SolidWorks.Interop.sldworks.Entity = faceTop
         swSelectData = swSelMgr.CreateSelectData
         swSelectData.Mark = 2
         swEnt.Select4(True, swSelectData)

@@ -19,7 +19,7 @@ Public Class PaintAllHoles
     ''' _MainView, because the main view's initializer reads it. Swapping them would pass
     ''' Nothing.
     ''' </summary>
-    Public Property _ConsoleView As New MCEProgressConsole(MessageBuffSize:=5)
+    Public Property _ConsoleView As New MCEProgressConsole(maxVal:=5)
     Public Property _MainView As New UserControlPaintHoles(_ConsoleView)
     Dim CurrentConfig As Models.MCEToolConfig
 
@@ -56,7 +56,7 @@ Public Class PaintAllHoles
                                                 New Models.MCProperty With
                                                 {
                                                     .Name = "AUTO_LOAD_CONFIG_PATH",
-                                                    .Type = [Const].MCPropertyType_e.Path,
+                                                    .Type = [Const].MCPropertyType_e.OpenFilePath,
                                                     .Value = "",
                                                     .Dependencies = New List(Of String) From {".json"},
                                                     .DependencyLogic = [Const].MCPropertyDependencyLogic_e.AND
@@ -64,11 +64,11 @@ Public Class PaintAllHoles
                                                 New Models.MCProperty With
                                                 {
                                                     .Name = "APPLY_TYPE",
-                                                    .Type = [Const].MCPropertyType_e.ENUM,
+                                                    .Type = [Const].MCPropertyType_e.Option,
                                                     .Options = New List(Of Models.MCProperty) From
                                                     {
-                                                        New Models.MCProperty With {.Name = "APPLY_TYPE_APPLY_TO_SELECTED", .Type = [Const].MCPropertyType_e.BOOLEAN, .Value = 2},
-                                                        New Models.MCProperty With {.Name = "APPLY_TYPE_APPLY_TO_ALL", .Type = [Const].MCPropertyType_e.BOOLEAN, .Value = 1}
+                                                        New Models.MCProperty With {.Name = "APPLY_TYPE_APPLY_TO_SELECTED", .Type = [Const].MCPropertyType_e.IntNumber, .Value = 2},
+                                                        New Models.MCProperty With {.Name = "APPLY_TYPE_APPLY_TO_ALL", .Type = [Const].MCPropertyType_e.IntNumber, .Value = 1}
                                                     },
                                                     .Value = .Options.Where(
                                                         Function(prop) prop.Name = "APPLY_TYPE_APPLY_TO_SELECTED").First

@@ -23,11 +23,11 @@ Public Class PartsCountSubAssembly : Implements IMCETool
     Private HiddenColumn(10) As Integer, CountHiddenColumn As Integer
     Private HiddenRow(200) As Long, CountHiddenRow As Long
     Private CurrentConfig As MCEToolConfig
-    Public Property _ConsoleView As New MCEProgressConsole(5) Implements IMCETool._ConsoleView
+    Public Property _ConsoleView As New MCEProgressConsole(5)
 
     Private _ToolData As Tool
 
-    Public Property ToolData As Tool Implements IMCETool._ToolData
+    Public Property ToolData As Tool Implements IMCETool.ToolData
         Get
             Return _ToolData
         End Get
@@ -38,7 +38,7 @@ Public Class PartsCountSubAssembly : Implements IMCETool
         End Set
     End Property
 
-    Public Property _ConfigView As New toolSettingsMenu(Me) Implements IMCETool._ConfigView
+    Public Property _ConfigView As New toolSettingsMenu(Me)
 
     Public Function GetConfigView(cfgs As List(Of MCEToolConfig)) As Object Implements IMCETool.GetConfigView
         _ConfigView.SetCfgs(cfgs)
@@ -56,12 +56,12 @@ Public Class PartsCountSubAssembly : Implements IMCETool
             .Properties = New List(Of MCProperty) From {
                                     New MCProperty With {
                                         .Name = "COLUMN_QUANTITY_NAME",
-                                        .Type = [Const].MCPropertyType_e.String,
+                                        .Type = [Const].MCPropertyType_e.Text,
                                         .Value = "QTY."
                                     },
                                     New MCProperty With {
                                         .Name = "ACCUMULATED_QUANTITY_COLUMN_NAME",
-                                        .Type = [Const].MCPropertyType_e.String,
+                                        .Type = [Const].MCPropertyType_e.Text,
                                         .Value = "QTY ACU"
                                     }
             }

@@ -115,7 +115,7 @@ Public Class PartsCountToProperties
                 }, New MCProperty With {
                     .Name = "ROOT_ASSEMBLY_PROPERTY_VALUE_CODE",
                     .Type = MCPropertyType_e.Text,
-                    .DecoderAllowedSWObjects = {MCDAllowedSWObjectInstanceBlock_e.DOC_NAME}.ToList(),
+                    .DecoderAllowedSWObjects = {MCDAllowedSWObjectInstanceBlock_e.Assembly}.ToList(),
                         .Value = $"<SW{DecoderManager.SeparatorCharString}DOC{DecoderManager.SeparatorCharString}Name>-<SW{DecoderManager.SeparatorCharString}DOC{DecoderManager.SeparatorCharString}CFG{DecoderManager.SeparatorCharString}NAME>"
                 },
                 New MCProperty With {

@@ -82,7 +82,7 @@ finish_tool:
                 New CCLib.Models.MCProperty With {
                     .Name = "ADDED_MARGIN_PADDING",
                     .Value = 5,
-                    .Type = CCLib.Const.MCPropertyType_e.NUMBER_TYPE_PROP
+                    .Type = CCLib.Const.MCPropertyType_e.IntNumber
                 }
             }
         }

@@ -81,17 +81,17 @@ Public Class PropertyListSelectionMenu
     ' expected element type. Items keep their Integer or String type, which BtnOk_Click converts
     ' back.
     If _property.IsList Then
-      If _property.Type = [Const].MCPropertyType_e.Integer Then
+      If _property.Type = [Const].MCPropertyType_e.IntNumber Then
         Dim intList = TryCast(_property.Value, List(Of Integer))
         If intList IsNot Nothing Then
-          For Each val In intList
+          For Each val As Integer In intList
             lstValues.Items.Add(val)
           Next
         End If
       Else
         Dim strList = TryCast(_property.Value, List(Of String))
         If strList IsNot Nothing Then
-          For Each val In strList
+          For Each val As String In strList
             lstValues.Items.Add(val)
           Next
         End If
@@ -101,19 +101,19 @@ Public Class PropertyListSelectionMenu
 
   Private Sub BtnAdd_Click(sender As Object, e As EventArgs)
     Select Case _property.Type
-      Case [Const].MCPropertyType_e.Folder
+      Case [Const].MCPropertyType_e.FolderPath
         Using dialog As New FolderBrowserDialog
           If dialog.ShowDialog(Me) = DialogResult.OK Then
             AddStringValue(dialog.SelectedPath)
           End If
         End Using
 
-      Case [Const].MCPropertyType_e.Filepath
+      Case [Const].MCPropertyType_e.OpenFilePath
         Using dialog As New OpenFileDialog
-          ' Only DependenciesFilepath logic feeds the Dependencies into the file filter; any other
+          ' Only FilePathAllowedExtension logic feeds the Dependencies into the file filter; any other
           ' logic passes an empty list.
           dialog.Filter = TextUtil.GetSelectFilePathFilter(
-                      If(_property.DependencyLogic = [Const].MCPropertyDependencyLogic_e.DependenciesFilepath,
+                      If(_property.DependencyLogic = [Const].MCPropertyDependencyLogic_e.FilePathAllowedExtension,
                          _property.Dependencies,
                          New List(Of String)))
 
@@ -122,13 +122,13 @@ Public Class PropertyListSelectionMenu
           End If
         End Using
 
-      Case [Const].MCPropertyType_e.Description
+      Case [Const].MCPropertyType_e.Text
         Dim value As String = InputBox("Enter a value:", _property.Title)
         If Not String.IsNullOrWhiteSpace(value) Then
           AddStringValue(value)
         End If
 
-      Case [Const].MCPropertyType_e.Integer
+      Case [Const].MCPropertyType_e.IntNumber
         Dim value As String = InputBox("Enter an integer:", _property.Title)
         Dim intValue As Integer
         ' Text that does not parse adds nothing, including the empty string InputBox returns on
@@ -136,10 +136,7 @@ Public Class PropertyListSelectionMenu
         If Integer.TryParse(value, intValue) Then
           lstValues.Items.Add(intValue)
         End If
-      Case [Const].MCPropertyType_e.Link
-      Case [Const].MCPropertyType_e.Material
       Case [Const].MCPropertyType_e.Text
-      Case [Const].MCPropertyType_e.Dependency
     End Select
   End Sub
 
@@ -160,7 +157,7 @@ Public Class PropertyListSelectionMenu
   Private Sub BtnOk_Click(sender As Object, e As EventArgs)
     ' Value is replaced by a new list in the order shown, and the element type follows Type, the
     ' same rule LoadCurrentValues used.
-    If _property.Type = [Const].MCPropertyType_e.Integer Then
+    If _property.Type = [Const].MCPropertyType_e.IntNumber Then
       Dim intList As New List(Of Integer)
       For Each item As Object In lstValues.Items
         intList.Add(Convert.ToInt32(item))
@@ -206,7 +203,7 @@ Public Class PropertyListSelectionMenu
 
   Private Sub BtnEdit_Click(sender As Object, e As EventArgs)
     ' Edit functionality for folder property type
-    If _property.Type = [Const].MCPropertyType_e.Folder AndAlso lstValues.SelectedIndex >= 0 Then
+    If _property.Type = [Const].MCPropertyType_e.FolderPath AndAlso lstValues.SelectedIndex >= 0 Then
       Dim selectedIndex As Integer = lstValues.SelectedIndex
       Dim oldValue As String = Convert.ToString(lstValues.Items(selectedIndex))
 

@@ -11,7 +11,7 @@ Imports System.Runtime.InteropServices
 Partial Public Class RebuildAssembly
     Implements IMCETool
     ''' <summary>
-    ''' Kept from Load, but no other member shown here reads it.
+    ''' Kept from Load for Execute.
     ''' </summary>
     Private currentSwApp As SldWorks
 

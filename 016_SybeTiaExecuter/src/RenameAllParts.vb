@@ -13,7 +13,7 @@ Imports System.Runtime.InteropServices
 Class RenameAllParts
     Implements IMCETool
 
-    Public Property _ConsoleView As MCEProgressConsole = New MCEProgressConsole(5) Implements IMCETool._ConsoleView
+    Public Property _ConsoleView As MCEProgressConsole = New MCEProgressConsole(5)
     ''' <summary>
     ''' Paths already handled in this run, shared by every recursion level, so a part used many
     ''' times is renamed once and a subassembly is opened once.
@@ -21,7 +21,7 @@ Class RenameAllParts
     Private cache As Collection
     Private propName As String
     Private _ToolData As CLib.Models.Tool
-    Public Property ToolData As CLib.Models.Tool Implements IMCETool._ToolData
+    Public Property ToolData As CLib.Models.Tool Implements IMCETool.ToolData
         Get
             Return _ToolData
         End Get
@@ -36,7 +36,7 @@ Class RenameAllParts
         Return LocalesManager.CurrentLocale.SECTIONS.TOOLS.RenameAllParts
     End Function
 
-    Public Property _ConfigView As toolSettingsMenu = New toolSettingsMenu(Me) Implements IMCETool._ConfigView
+    Public Property _ConfigView As toolSettingsMenu = New toolSettingsMenu(Me)
     Public Function GetConfigView(cfgs As List(Of MCEToolConfig)) As Object Implements IMCETool.GetConfigView
         _ConfigView.SetCfgs(cfgs)
         Return _ConfigView

@@ -8,6 +8,18 @@ Imports SybeTia.CCLib.Interface
 
 Module SWFunctions
 
+  ''' <summary>
+  ''' Releases a COM wrapper once (Final: for good). An object that is no COM wrapper holds nothing
+  ''' to release.
+  ''' </summary>
+  Public Sub ReleaseCom(obj As Object)
+    If obj IsNot Nothing AndAlso Marshal.IsComObject(obj) Then Marshal.ReleaseComObject(obj)
+  End Sub
+
+  Public Sub FinalReleaseCom(obj As Object)
+    If obj IsNot Nothing AndAlso Marshal.IsComObject(obj) Then Marshal.FinalReleaseComObject(obj)
+  End Sub
+
   Public Function ModelDoc_getDoc(sldApp As SldWorks, ToolInstance As IMCETool) As ModelDoc2
     Return ModelDoc_getDoc(sldApp, ToolInstance.ToolData.AvailabledInDocuments)
   End Function
@@ -16,7 +28,7 @@ Module SWFunctions
   ''' Every call checks the same active document. The result is the active document if its type
   ''' matches any entry, else Nothing.
   ''' </summary>
-  Public Function ModelDoc_getDoc(sldApp As SldWorks, DocTypes As swDocTemplateTypes_e()) As ModelDoc2
+  Public Function ModelDoc_getDoc(sldApp As SldWorks, DocTypes As swDocumentTypes_e()) As ModelDoc2
 
     Dim mffModelDoc As ModelDoc2 = Nothing
 
@@ -56,10 +68,10 @@ Module SWFunctions
           If swAnno IsNot Nothing Then swAnno.Select3(True, swSelData) 'Select all the view dimensions.
           ' Wrappers are released per dimension inside the loop. swView and swModel belong to the
           ' caller and are not released here.
-          Marshal.ReleaseComObject(swDispDim)
+          SWFunctions.ReleaseCom(swDispDim)
           swDispDim = Nothing
           If swAnno IsNot Nothing Then
-            Marshal.ReleaseComObject(swAnno)
+            SWFunctions.ReleaseCom(swAnno)
             swAnno = Nothing
           End If
         End If
@@ -72,15 +84,15 @@ Module SWFunctions
 
     Finally
       If swSelData IsNot Nothing Then
-        Marshal.ReleaseComObject(swSelData)
+        SWFunctions.ReleaseCom(swSelData)
         swSelData = Nothing
       End If
       If swSelMgr IsNot Nothing Then
-        Marshal.ReleaseComObject(swSelMgr)
+        SWFunctions.ReleaseCom(swSelMgr)
         swSelMgr = Nothing
       End If
       If swExtn IsNot Nothing Then
-        Marshal.ReleaseComObject(swExtn)
+        SWFunctions.ReleaseCom(swExtn)
         swExtn = Nothing
       End If
     End Try
@@ -156,12 +168,12 @@ Module SWFunctions
 
     ' After Exit Do, ff still holds the folder feature; if the loop ran to the end, it is Nothing.
     If ff IsNot Nothing Then
-      Marshal.ReleaseComObject(ff)
+      SWFunctions.ReleaseCom(ff)
       ff = Nothing
     End If
 
     If partBody IsNot Nothing Then
-      Marshal.ReleaseComObject(partBody)
+      SWFunctions.ReleaseCom(partBody)
       partBody = Nothing
     End If
 
@@ -387,6 +399,18 @@ Module SWFunctions
 
   End Function
 
+  ''' <summary>
+  ''' Moves the feature into the feature-tree folder. With no folder the feature stays where it
+  ''' is and False is returned.
+  ''' </summary>
+  Public Function ModelDoc_AddFeatureToFolder(Doc As ModelDoc2, Feat As Feature, Folder As Feature) As Boolean
+
+    If Doc Is Nothing OrElse Feat Is Nothing OrElse Folder Is Nothing Then Return False
+
+    Return Doc.Extension.ReorderFeature(Feat.Name, Folder.Name, swMoveLocation_e.swMoveToFolder)
+
+  End Function
+
   Public Function ModelDoc_SuppressComponent(Doc As ModelDoc2, Name As String, Kind As String) As Boolean
 
     Doc.Extension.SelectByID2(Name, Kind, 0, 0, 0, False, 0, Nothing, 0)
@@ -568,7 +592,7 @@ Module SWFunctions
           Return 100
         Case swLengthUnit_e.swMETER
           Return 1
-        Case swLengthUnit_e.swINCH
+        Case swLengthUnit_e.swINCHES
           Return 39.37007874015748
         Case swLengthUnit_e.swFEET
           Return 3.280839895013124

@@ -24,7 +24,7 @@ Friend Class SaveSTL
     End Sub
 
 
-    Public Property _ConfigView As toolSettingsMenu Implements IMCETool._ConfigView
+    Public Property _ConfigView As toolSettingsMenu
 
     ''' <summary>
     ''' The same settings view instance is returned on every call, refilled with the given
@@ -35,10 +35,10 @@ Friend Class SaveSTL
         Return Me._ConfigView
     End Function
 
-    Public Property _ConsoleView As MCEProgressConsole Implements IMCETool._ConsoleView
+    Public Property _ConsoleView As MCEProgressConsole
 
     Private _ToolData As Tool
-    Public Property ToolData As Tool Implements IMCETool._ToolData
+    Public Property ToolData As Tool Implements IMCETool.ToolData
         Get
             Return Me._ToolData
         End Get
@@ -62,9 +62,9 @@ Friend Class SaveSTL
             .Properties = New List(Of MCProperty) From {
                 New MCProperty With {
                     .Name = "OUTPUT_FILE_PATH",
-                    .Type = [Const].MCPropertyType_e.FILE,
+                    .Type = [Const].MCPropertyType_e.SaveFilePath,
                     .Dependencies = {".stl"}.ToList,
-                    .DependencyLogic = [Const].MCPropertyDependencyLogic_e.ALLOW_DEPENDENCIES,
+                    .DependencyLogic = [Const].MCPropertyDependencyLogic_e.FilePathAllowedExtension,
                     .Value = ""
                 }
             }
@@ -204,17 +204,17 @@ Friend Class SaveXT
     End Sub
 
 
-    Public Property _ConfigView As toolSettingsMenu Implements IMCETool._ConfigView
+    Public Property _ConfigView As toolSettingsMenu
 
     Public Function GetConfigView(cfgs As List(Of MCEToolConfig)) As Object Implements IMCETool.GetConfigView
         Me._ConfigView.SetCfgs(cfgs)
         Return Me._ConfigView
     End Function
 
-    Public Property _ConsoleView As MCEProgressConsole Implements IMCETool._ConsoleView
+    Public Property _ConsoleView As MCEProgressConsole
 
     Private _ToolData As Tool
-    Public Property ToolData As Tool Implements IMCETool._ToolData
+    Public Property ToolData As Tool Implements IMCETool.ToolData
         Get
             Return Me._ToolData
         End Get
@@ -234,9 +234,9 @@ Friend Class SaveXT
             .Properties = New List(Of MCProperty) From {
                 New MCProperty With {
                     .Name = "OUTPUT_FILE_PATH",
-                    .Type = [Const].MCPropertyType_e.FILE,
+                    .Type = [Const].MCPropertyType_e.SaveFilePath,
                     .Dependencies = {".x_t"}.ToList,
-                    .DependencyLogic = [Const].MCPropertyDependencyLogic_e.ALLOW_DEPENDENCIES,
+                    .DependencyLogic = [Const].MCPropertyDependencyLogic_e.FilePathAllowedExtension,
                     .Value = ""
                 }
             }

@@ -16,11 +16,11 @@ Public Class SaveAll
     Implements IMCETool
 
 
-    Public Property _ConsoleView As MCEProgressConsole = New MCEProgressConsole(5) Implements IMCETool._ConsoleView
+    Public Property _ConsoleView As MCEProgressConsole = New MCEProgressConsole(5)
     Private swApplication As SldWorks
 
     Private _ToolData As CLib.Models.Tool
-    Public Property ToolData As CLib.Models.Tool Implements IMCETool._ToolData
+    Public Property ToolData As CLib.Models.Tool Implements IMCETool.ToolData
         Get
             Return _ToolData
         End Get
@@ -32,7 +32,7 @@ Public Class SaveAll
         End Set
     End Property
 
-    Public Property _ConfigView As toolSettingsMenu = New toolSettingsMenu(Me) Implements IMCETool._ConfigView
+    Public Property _ConfigView As toolSettingsMenu = New toolSettingsMenu(Me)
     Public Function GetConfigView(cfgs As List(Of MCEToolConfig)) As Object Implements IMCETool.GetConfigView
         _ConfigView.SetCfgs(cfgs)
         Return _ConfigView
@@ -53,7 +53,7 @@ Public Class SaveAll
             .Properties = New List(Of MCProperty) From {
                 New MCProperty With {
                     .Name = "SHOW_ERROR",
-                    .Type = MCPropertyType_e.Number,
+                    .Type = MCPropertyType_e.Boolean,
                     .Value = False
                 }
             }
@@ -80,4 +80,44 @@ Public Class SaveAll
     End Sub
 
     Private CurrentConfig As MCEToolConfig
+
+    ''' <summary>
+    ''' Saves every open document and counts the saved and the failed ones. Each failure is named
+    ''' only when SHOW_ERROR is on.
+    ''' </summary>
+    Public Sub Execute() Implements IMCETool.Execute
+        _ConsoleView.Reset()
+        Dim docs As Object = swApplication?.GetDocuments
+        Dim saved As Integer = 0
+        Dim failed As Integer = 0
+        If docs IsNot Nothing Then
+            _ConsoleView.Reset(UBound(docs) + 1)
+            For Each swModel As ModelDoc2 In docs
+                Dim vars As New Dictionary(Of String, String) From {{"TARGET_NAME", swModel.GetTitle}}
+                Dim errors, warnings As Integer
+                Dim ok As Boolean
+                Try
+                    ok = swModel.Save3(swSaveAsOptions_e.swSaveAsOptions_Silent, errors, warnings)
+                Catch ex As Exception
+                    ok = False
+                End Try
+                If ok Then
+                    saved += 1
+                    _ConsoleView.AddMessage(LocalesManager.InjectPropertyValues(LocalesManager.CurrentLocale.SECTIONS.TOOLS.SaveAll.SAVE_SUCCESS_CONSOLE_MESSAGE, vars), Color.Gray)
+                Else
+                    failed += 1
+                    If SHOW_ERROR Then _ConsoleView.AddMessage(LocalesManager.InjectPropertyValues(LocalesManager.CurrentLocale.SECTIONS.TOOLS.SaveAll.SAVE_ERROR_CONSOLE_MESSAGE, vars), Color.Red)
+                End If
+                _ConsoleView.AddStep()
+            Next
+        End If
+        _ConsoleView.AddMessage($"{LocalesManager.CurrentLocale.SECTIONS.TOOLS.SaveAll.SAVED_DOCUMENTS_COUNT_MESSAGE} {saved}")
+        _ConsoleView.AddMessage($"{LocalesManager.CurrentLocale.SECTIONS.TOOLS.SaveAll.SAVED_ERROR_DOCUMENTS_COUNT_MESSAGE} {failed}")
+        If failed > 0 Then
+            _ConsoleView.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.SaveAll.SOME_DOCUMENTS_FAILED_WHEN_SAVING, Color.Red)
+        Else
+            _ConsoleView.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.SaveAll.NO_ERRORS_FOUND_WHEN_SAVING, Color.Green)
+        End If
+        _ConsoleView.Finish()
+    End Sub
 End Class

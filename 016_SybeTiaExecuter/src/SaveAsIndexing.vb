@@ -20,14 +20,14 @@ Class SaveAsIndexing
 
     Dim SELECTED_FOLDER_PATH As String
 
-    Public Property _ConsoleView As MCEProgressConsole = New MCEProgressConsole(5) Implements IMCETool._ConsoleView
+    Public Property _ConsoleView As MCEProgressConsole = New MCEProgressConsole(5)
     ''' <summary>
     ''' Initializers run in declaration order, so _ConsoleView already exists here. The view writes
     ''' its messages to this tool's console.
     ''' </summary>
     Public Property _MainView As SaveAsIndexingMenu = New SaveAsIndexingMenu(_ConsoleView)
 
-    Public Property _ConfigView As toolSettingsMenu = New toolSettingsMenu(Me) Implements IMCETool._ConfigView
+    Public Property _ConfigView As toolSettingsMenu = New toolSettingsMenu(Me)
     Public Function GetConfigView(cfgs As List(Of MCEToolConfig)) As Object Implements IMCETool.GetConfigView
         _ConfigView.SetCfgs(cfgs)
         Return _ConfigView
@@ -35,7 +35,7 @@ Class SaveAsIndexing
 
 
     Private _ToolData As CLib.Models.Tool
-    Public Property ToolData As CLib.Models.Tool Implements IMCETool._ToolData
+    Public Property ToolData As CLib.Models.Tool Implements IMCETool.ToolData
         Get
             Return _ToolData
         End Get
@@ -69,7 +69,7 @@ Class SaveAsIndexing
                 },
                 New MCProperty With {
                     .Name = "SELECTED_FOLDER_PATH",
-                    .Type = MCPropertyType_e.Folder,
+                    .Type = MCPropertyType_e.FolderPath,
                     .Value = ""
                 }
             }

@@ -34,19 +34,19 @@ Public Class SaveBodyToPart : Implements IMCETool
         End Set
     End Property
 
-    Public Property _ConfigView As toolSettingsMenu = New toolSettingsMenu(Me) Implements IMCETool._ConfigView
+    Public Property _ConfigView As toolSettingsMenu = New toolSettingsMenu(Me)
     Public Function GetConfigView(cfgs As List(Of MCEToolConfig)) As Object Implements IMCETool.GetConfigView
         _ConfigView.SetCfgs(cfgs)
         Return _ConfigView
     End Function
 
-    Public Property _ConsoleView As MCEProgressConsole = New MCEProgressConsole(5) Implements IMCETool._ConsoleView
+    Public Property _ConsoleView As MCEProgressConsole = New MCEProgressConsole(5)
 
     Function GetDefaultConfig() As MCEToolConfig Implements IMCETool.GetDefaultConfig
         Return New MCEToolConfig With {
             .Name = LocalesManager.CurrentLocale.SECTIONS.TOOLS.DEFAULT_CONFIGURATION_TITLE,
             .Properties = New List(Of MCProperty) From {
-                New MCProperty With {.Name = "OUTPUT_DIR", .Type = MCPropertyType_e.FOLDER, .Value = ""}
+                New MCProperty With {.Name = "OUTPUT_DIR", .Type = MCPropertyType_e.FolderPath, .Value = ""}
             }
         }
     End Function

@@ -12,13 +12,13 @@ Imports SolidWorks.Interop.swconst
 <Runtime.InteropServices.Guid("FE8DF96C-AA01-49C8-B602-9D70A3048702")>
 Class SaveSTEP : Implements IMCETool
 
-    Public Property _ConfigView As toolSettingsMenu = New toolSettingsMenu(Me) Implements IMCETool._ConfigView
+    Public Property _ConfigView As toolSettingsMenu = New toolSettingsMenu(Me)
     Public Function GetConfigView(cfgs As List(Of MCEToolConfig)) As Object Implements IMCETool.GetConfigView
         _ConfigView.SetCfgs(cfgs)
         Return _ConfigView
     End Function
 
-    Public Property _ConsoleView As MCEProgressConsole = New MCEProgressConsole(5) Implements IMCETool._ConsoleView
+    Public Property _ConsoleView As MCEProgressConsole = New MCEProgressConsole(5)
 
     Dim swApp As SldWorks
 
@@ -57,16 +57,16 @@ Class SaveSTEP : Implements IMCETool
             .Properties = New List(Of MCProperty) From {
                 New MCProperty With {
                     .Name = "SAVE_FORMAT",
-                    .Type = MCPropertyType_e.LIST,
+                    .Type = MCPropertyType_e.Option,
                     .Options = New List(Of MCProperty) From {
-                        New MCProperty With {.Name = "SAVE_FORMAT_AP214_OPT", .Type = MCPropertyType_e.LIST_OPTION, .Value = 214},
-                        New MCProperty With {.Name = "SAVE_FORMAT_AP203_OPT", .Type = MCPropertyType_e.LIST_OPTION, .Value = 203}
+                        New MCProperty With {.Name = "SAVE_FORMAT_AP214_OPT", .Type = MCPropertyType_e.IntNumber, .Value = 214},
+                        New MCProperty With {.Name = "SAVE_FORMAT_AP203_OPT", .Type = MCPropertyType_e.IntNumber, .Value = 203}
                     },
                     .Value = .Options.Where(Function(ByVal prop) prop.Name = "SAVE_FORMAT_AP214_OPT").First
                 },
                 New MCProperty With {
                     .Name = "FILE_EXTENSION",
-                    .Type = MCPropertyType_e.LIST,
+                    .Type = MCPropertyType_e.Option,
                     .Options = New List(Of MCProperty) From {
                         New MCProperty With {.Name = "FILE_EXTENSION_STP_OPT", .Type = MCPropertyType_e.TEXT, .Value = "STP"},
                         New MCProperty With {.Name = "FILE_EXTENSION_STEP_OPT", .Type = MCPropertyType_e.TEXT, .Value = "STEP"}
@@ -75,9 +75,9 @@ Class SaveSTEP : Implements IMCETool
                 },
                  New MCProperty With {
                     .Name = "OUTPUT_FILE_PATH",
-                    .Type = MCPropertyType_e.FILE,
+                    .Type = MCPropertyType_e.SaveFilePath,
                     .Dependencies = {".step", ".stp"}.ToList,
-                    .DependencyLogic = MCPropertyDependencyLogic_e.ONE_OF_THE_GIVEN_DEPENDENCIES,
+                    .DependencyLogic = MCPropertyDependencyLogic_e.FilePathAllowedExtension,
                     .Value = ""
                 }
             }
@@ -93,6 +93,7 @@ Class SaveSTEP : Implements IMCETool
         SAVE_FORMAT = CurrentConfig.GetPropertyValue("SAVE_FORMAT", True)
         ' The option "STEP" becomes ".STEP", which is used in the save dialog filter.
         FILE_EXTENSION = $".{CStr(CurrentConfig.GetPropertyValue("FILE_EXTENSION", True))}"
+        OUTPUT_FILE_PATH = CStr(CurrentConfig.GetPropertyValue("OUTPUT_FILE_PATH", False))
     End Sub
 
     Public Sub Execute() Implements IMCETool.Execute

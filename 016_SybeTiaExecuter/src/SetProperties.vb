@@ -102,7 +102,7 @@ Class SetProperties
 
     Public Function GetDefaultConfig() As MCEToolConfig Implements IMCETool.GetDefaultConfig
         ' The default configuration starts with an empty exclusion list.
-        Dim exclusionFoldersProp As New MCProperty With {.Name = "EXCLUDED_FOLDERS", .Type = MCPropertyType_e.LIST, .IsList = True, .Value = New List(Of String)}
+        Dim exclusionFoldersProp As New MCProperty With {.Name = "EXCLUDED_FOLDERS", .Type = MCPropertyType_e.FolderPath, .IsList = True, .Value = New List(Of String)}
         Return New MCEToolConfig With {
             .Name = LocalesManager.CurrentLocale.SECTIONS.TOOLS.DEFAULT_CONFIGURATION_TITLE,
             .Properties = New List(Of MCProperty) From {exclusionFoldersProp}}

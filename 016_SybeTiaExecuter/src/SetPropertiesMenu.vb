@@ -145,7 +145,7 @@ Public Class SetPropertiesMenu
         ' At 100% scaling (96 DPI) the default check box painting is kept. At any other scaling
         ' both check box columns are drawn here, with the glyph sized by the renderer and centred
         ' in the cell.
-        If Me.DeviceDpi / 96.0F = 1 Then
+        If e.Graphics.DpiX / 96.0F = 1 Then
             Exit Sub
         End If
         If e.RowIndex < 0 Then
@@ -864,7 +864,6 @@ Public Class SetPropertiesMenu
         PropertyValue.HeaderText = LocalesManager.CurrentLocale.SECTIONS.TOOLS.SetProperties.CUSTOM_PROPERTIES_VALUE_COLUMN_TITLE
         PropertyInfoType.HeaderText = LocalesManager.CurrentLocale.SECTIONS.TOOLS.SetProperties.CUSTOM_PROPERTIES_TYPE_COLUMN_TITLE
         ComponentName.HeaderText = LocalesManager.CurrentLocale.SECTIONS.TOOLS.SetProperties.COMPONENT_COLUMN_TITLE
-        txtComponentFilter.PlaceholderText = LocalesManager.CurrentLocale.GENERAL.SEARCHBAR_HINT
         btnImportProperties.Text = LocalesManager.CurrentLocale.SECTIONS.TOOLS.SetProperties.IMPORT_TITLE
         chkSelectAllConfig.UseCompatibleTextRendering = False
         chkSelectAllCustom.UseCompatibleTextRendering = False
@@ -1069,7 +1068,7 @@ Public Class SetPropertiesMenu
     Private Sub dgvAssemblyComponents_CellClick(sender As DataGridView, e As DataGridViewCellEventArgs) Handles dgvAssemblyComponents.CellClick
         If e.RowIndex < 0 Then Exit Sub
 
-        If Me.DeviceDpi / 96.0F = 1 Then
+        If Me.CreateGraphics().DpiX / 96.0F = 1 Then
             Exit Sub
         End If
 

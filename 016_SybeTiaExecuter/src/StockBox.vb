@@ -104,37 +104,37 @@ Friend Class StockBox
         With cfg
 
             .Properties = New List(Of MCProperty) From {
-            New MCProperty With {.Name = "WEIGHT_UNIT", .Type = MCPropertyType_e.Select, .OptionsLogic = MCPropertyOptionsLogic_e.ValueEquals,
+            New MCProperty With {.Name = "WEIGHT_UNIT", .Type = MCPropertyType_e.Option, .OptionsLogic = MCPropertyOptionsLogic_e.Single,
                  .Options = {
-                    New MCProperty With {.Name = "WEIGHT_UNIT_KG", .Type = MCPropertyType_e.Select_Option, .Value = WeightUnit_e.Kg},
-                    New MCProperty With {.Name = "WEIGHT_UNIT_G", .Type = MCPropertyType_e.Select_Option, .Value = WeightUnit_e.g}
+                    New MCProperty With {.Name = "WEIGHT_UNIT_KG", .Type = MCPropertyType_e.IntNumber, .Value = WeightUnit_e.Kg},
+                    New MCProperty With {.Name = "WEIGHT_UNIT_G", .Type = MCPropertyType_e.IntNumber, .Value = WeightUnit_e.g}
                     }.ToList,
                 .Value = .Options.Where(Function(PROP) PROP.Name = "WEIGHT_UNIT_KG").First},
-            New MCProperty With {.Name = "STOCK_SHAPE", .Type = MCPropertyType_e.Select, .OptionsLogic = MCPropertyOptionsLogic_e.ValueEquals,
+            New MCProperty With {.Name = "STOCK_SHAPE", .Type = MCPropertyType_e.Option, .OptionsLogic = MCPropertyOptionsLogic_e.Single,
                 .Options = {
-                    New MCProperty With {.Name = "STOCK_SHAPE_CUBIC_OPT", .Type = MCPropertyType_e.Select_Option, .Value = StockBox.ShapeFormat_e.Cubic},
-                    New MCProperty With {.Name = "STOCK_SHAPE_CILINDRIC_OPT", .Type = MCPropertyType_e.Select_Option, .Value = StockBox.ShapeFormat_e.Cilindric}
+                    New MCProperty With {.Name = "STOCK_SHAPE_CUBIC_OPT", .Type = MCPropertyType_e.IntNumber, .Value = StockBox.ShapeFormat_e.Cubic},
+                    New MCProperty With {.Name = "STOCK_SHAPE_CILINDRIC_OPT", .Type = MCPropertyType_e.IntNumber, .Value = StockBox.ShapeFormat_e.Cilindric}
                     }.ToList,
                .Value = .Options.Where(Function(PROP) PROP.Name = "STOCK_SHAPE_CUBIC_OPT").First},
-            New MCProperty With {.Name = "CREATE_SOLID_ENABLED", .Type = MCPropertyType_e.SwitchBtn, .Value = True},
-            New MCProperty With {.Name = "CUBIC_EXCESS_X_PLUS", .Type = MCPropertyType_e.Number, .Dependencies = {"STOCK_SHAPE_CUBIC_OPT"}.ToList, .Value = 0},
-            New MCProperty With {.Name = "CUBIC_EXCESS_X_MINUS", .Type = MCPropertyType_e.Number, .Dependencies = {"STOCK_SHAPE_CUBIC_OPT"}.ToList, .Value = 0},
-            New MCProperty With {.Name = "CUBIC_EXCESS_Y_PLUS", .Type = MCPropertyType_e.Number, .Dependencies = {"STOCK_SHAPE_CUBIC_OPT"}.ToList, .Value = 0},
-            New MCProperty With {.Name = "CUBIC_EXCESS_Y_MINUS", .Type = MCPropertyType_e.Number, .Dependencies = {"STOCK_SHAPE_CUBIC_OPT"}.ToList, .Value = 0},
-            New MCProperty With {.Name = "CUBIC_EXCESS_Z_PLUS", .Type = MCPropertyType_e.Number, .Dependencies = {"STOCK_SHAPE_CUBIC_OPT"}.ToList, .Value = 0},
-            New MCProperty With {.Name = "CUBIC_EXCESS_Z_MINUS", .Type = MCPropertyType_e.Number, .Dependencies = {"STOCK_SHAPE_CUBIC_OPT"}.ToList, .Value = 0},
-            New MCProperty With {.Name = "SKETCH_ACTION", .Type = MCPropertyType_e.Select, .OptionsLogic = MCPropertyOptionsLogic_e.ValueEquals, .Options = {
-                                                        New MCProperty With {.Name = "SKETCH_ACTION_REMAKE_OPT", .Type = MCPropertyType_e.Select_Option, .Value = StockBox.SketchAction_e.Remake},
-                                                        New MCProperty With {.Name = "SKETCH_ACTION_ADDNEW_OPT", .Type = MCPropertyType_e.Select_Option, .Value = StockBox.SketchAction_e.AddNew}
+            New MCProperty With {.Name = "CREATE_SOLID_ENABLED", .Type = MCPropertyType_e.Boolean, .Value = True},
+            New MCProperty With {.Name = "CUBIC_EXCESS_X_PLUS", .Type = MCPropertyType_e.IntNumber, .Dependencies = {"STOCK_SHAPE_CUBIC_OPT"}.ToList, .Value = 0},
+            New MCProperty With {.Name = "CUBIC_EXCESS_X_MINUS", .Type = MCPropertyType_e.IntNumber, .Dependencies = {"STOCK_SHAPE_CUBIC_OPT"}.ToList, .Value = 0},
+            New MCProperty With {.Name = "CUBIC_EXCESS_Y_PLUS", .Type = MCPropertyType_e.IntNumber, .Dependencies = {"STOCK_SHAPE_CUBIC_OPT"}.ToList, .Value = 0},
+            New MCProperty With {.Name = "CUBIC_EXCESS_Y_MINUS", .Type = MCPropertyType_e.IntNumber, .Dependencies = {"STOCK_SHAPE_CUBIC_OPT"}.ToList, .Value = 0},
+            New MCProperty With {.Name = "CUBIC_EXCESS_Z_PLUS", .Type = MCPropertyType_e.IntNumber, .Dependencies = {"STOCK_SHAPE_CUBIC_OPT"}.ToList, .Value = 0},
+            New MCProperty With {.Name = "CUBIC_EXCESS_Z_MINUS", .Type = MCPropertyType_e.IntNumber, .Dependencies = {"STOCK_SHAPE_CUBIC_OPT"}.ToList, .Value = 0},
+            New MCProperty With {.Name = "SKETCH_ACTION", .Type = MCPropertyType_e.Option, .OptionsLogic = MCPropertyOptionsLogic_e.Single, .Options = {
+                                                        New MCProperty With {.Name = "SKETCH_ACTION_REMAKE_OPT", .Type = MCPropertyType_e.IntNumber, .Value = StockBox.SketchAction_e.Remake},
+                                                        New MCProperty With {.Name = "SKETCH_ACTION_ADDNEW_OPT", .Type = MCPropertyType_e.IntNumber, .Value = StockBox.SketchAction_e.AddNew}
                                                         }.ToList,
                                                                         .Value = .Options.Where(Function(PROP) PROP.Name = "SKETCH_ACTION_ADDNEW_OPT").First},
-            New MCProperty With {.Name = "CILINDRIC_Z_PLUS", .Type = MCPropertyType_e.Number, .Dependencies = {"STOCK_SHAPE_CILINDRIC_OPT"}.ToList, .Value = 0},
-            New MCProperty With {.Name = "CILINDRIC_Z_MINUS", .Type = MCPropertyType_e.Number, .Dependencies = {"STOCK_SHAPE_CILINDRIC_OPT"}.ToList, .Value = 0},
-            New MCProperty With {.Name = "CILINDRIC_DIAMETER", .Type = MCPropertyType_e.Number, .Dependencies = {"STOCK_SHAPE_CILINDRIC_OPT"}.ToList, .Value = 0},
-            New MCProperty With {.Name = "CILINDRIC_AXE_DIRECTION", .Type = MCPropertyType_e.Select, .OptionsLogic = MCPropertyOptionsLogic_e.ValueEquals, .Options = {
-                                                        New MCProperty With {.Name = "CILINDRIC_AXE_DIRECTION_X_OPT", .Type = MCPropertyType_e.Select_Option, .Value = StockBox.CilindricDirection_e.X},
-                                                        New MCProperty With {.Name = "CILINDRIC_AXE_DIRECTION_Y_OPT", .Type = MCPropertyType_e.Select_Option, .Value = StockBox.CilindricDirection_e.Y},
-                                                        New MCProperty With {.Name = "CILINDRIC_AXE_DIRECTION_Z_OPT", .Type = MCPropertyType_e.Select_Option, .Value = StockBox.CilindricDirection_e.Z}
+            New MCProperty With {.Name = "CILINDRIC_Z_PLUS", .Type = MCPropertyType_e.IntNumber, .Dependencies = {"STOCK_SHAPE_CILINDRIC_OPT"}.ToList, .Value = 0},
+            New MCProperty With {.Name = "CILINDRIC_Z_MINUS", .Type = MCPropertyType_e.IntNumber, .Dependencies = {"STOCK_SHAPE_CILINDRIC_OPT"}.ToList, .Value = 0},
+            New MCProperty With {.Name = "CILINDRIC_DIAMETER", .Type = MCPropertyType_e.IntNumber, .Dependencies = {"STOCK_SHAPE_CILINDRIC_OPT"}.ToList, .Value = 0},
+            New MCProperty With {.Name = "CILINDRIC_AXE_DIRECTION", .Type = MCPropertyType_e.Option, .OptionsLogic = MCPropertyOptionsLogic_e.Single, .Options = {
+                                                        New MCProperty With {.Name = "CILINDRIC_AXE_DIRECTION_X_OPT", .Type = MCPropertyType_e.IntNumber, .Value = StockBox.CilindricDirection_e.X},
+                                                        New MCProperty With {.Name = "CILINDRIC_AXE_DIRECTION_Y_OPT", .Type = MCPropertyType_e.IntNumber, .Value = StockBox.CilindricDirection_e.Y},
+                                                        New MCProperty With {.Name = "CILINDRIC_AXE_DIRECTION_Z_OPT", .Type = MCPropertyType_e.IntNumber, .Value = StockBox.CilindricDirection_e.Z}
                                                         }.ToList,
            .Value = .Options.Where(Function(PROP) PROP.Name = "CILINDRIC_AXE_DIRECTION_X_OPT").First, .Dependencies = {"STOCK_SHAPE_CILINDRIC_OPT"}.ToList}
             }

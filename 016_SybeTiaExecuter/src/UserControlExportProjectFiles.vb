@@ -287,12 +287,18 @@ Partial Class UserControlExportProjectFiles
 
     Private Sub UpdateRowVisibility()
         ' A DataGridView refuses to hide the row at the currency manager's position, so binding is
-        ' suspended while rows are hidden.
+        ' suspended while rows are hidden. Mono's grid ignores the suspension, so the position is
+        ' first moved to a row that stays visible; with none, Mono keeps that one row shown.
+        Dim firstVisible As Integer = _PartFiles.ToList().FindIndex(Function(p) p.IsVisible)
+        If firstVisible >= 0 Then BINDING_PART_FILES_SOURCE.Position = firstVisible
         BINDING_PART_FILES_SOURCE.SuspendBinding()
         For Each row As DataGridViewRow In dgFiles.Rows
             Dim EPPartFile = TryCast(row.DataBoundItem, EPPartFile)
             If EPPartFile IsNot Nothing Then
-                row.Visible = EPPartFile.IsVisible
+                Try
+                    row.Visible = EPPartFile.IsVisible
+                Catch ex As InvalidOperationException
+                End Try
 
             End If
         Next

@@ -251,7 +251,7 @@ Public Class UserControlPaintHoles
             Dim CatNode As TreeNode
 
             'list childs
-            Dim ChildNodes() As TreeNode = New List(Of TreeNode).ToArray()
+            Dim ChildNodes() As TreeNode = (New List(Of TreeNode)).ToArray()
             If i.Categories.Count > 0 Or i.Holes.Count > 0 Then
                 If i.Categories.Count > 0 Then
                     ChildNodes = ListNodes(i)

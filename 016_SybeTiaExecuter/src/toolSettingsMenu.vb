@@ -110,7 +110,7 @@ Partial Public Class toolSettingsMenu
         Catch ex As Exception
             ' Errors are logged and not rethrown, so a failed selection leaves the current view as
             ' it was.
-            MCContext.APPINSTANCE.CLIENT.Logger.RegisterNewLog(New CLib.Models.Log With {.Name = "MCE-LOAD-SELECTEDVALUE", .Category = CLib.[Const].LogCategory_e.ERROR_LOG, .Value = ex.ToString})
+            MCContext.APPINSTANCE.CLIENT.Logger.RegisterNewLog(New CLib.Models.Log With {.Name = "MCE-LOAD-SELECTEDVALUE", .Category = CLib.[Const].LogCategory_e.Error, .Value = ex.ToString})
         End Try
 
     End Sub
@@ -179,7 +179,7 @@ Partial Public Class toolSettingsMenu
                             ' which the list and decoder handlers read.
                             If AddControl_Changed_EventHandlers(control) Then
                                 Dim controlTag As New MCUIControlTag
-                                controlTag.ActionType = EventActionType_e.PROPERTY_UID
+                                controlTag.ActionType = EventActionType_e.Tool_Configuration
                                 control.Tag = controlTag
 
                                 PropertiesLink.Add(controlTag.Identifier, prop.Name)
@@ -245,7 +245,7 @@ Partial Public Class toolSettingsMenu
             End If
         Catch ex As Exception
 
-            MCContext.APPINSTANCE.CLIENT.Logger.RegisterNewLog(New CLib.Models.Log With {.Name = "MCE-LOAD-PROPERTYVIEWS", .Category = CLib.[Const].LogCategory_e.ERROR_LOG, .Value = ex.ToString})
+            MCContext.APPINSTANCE.CLIENT.Logger.RegisterNewLog(New CLib.Models.Log With {.Name = "MCE-LOAD-PROPERTYVIEWS", .Category = CLib.[Const].LogCategory_e.Error, .Value = ex.ToString})
 
         End Try
 
@@ -281,7 +281,7 @@ Partial Public Class toolSettingsMenu
 
         Dim buttonSetPropertiesCtrl = buttonSetProperties
         Dim buttonTag As New MCUIControlTag()
-        buttonTag.ActionType = EventActionType_e.PROPERTY_UID
+        buttonTag.ActionType = EventActionType_e.Tool_Configuration
         buttonTag.Data = prop
         buttonSetPropertiesCtrl.Tag = buttonTag
         AddHandler buttonSetPropertiesCtrl.Click, AddressOf ListPropertyButton_Click
@@ -396,14 +396,14 @@ Partial Public Class toolSettingsMenu
     End Function
 
     ''' <summary>
-    ''' A dependency holds when the first HELP property that lists an option with this name has, as
-    ''' its Value, an MCProperty of that same name. If no HELP option carries the name, it is not
+    ''' A dependency holds when the first Option property that lists an option with this name has, as
+    ''' its Value, an MCProperty of that same name. If no such option carries the name, it is not
     ''' satisfied.
     ''' </summary>
     Private Function IsDependencySatisfied(dependencyName As String, config As MCEToolConfig) As Boolean
         ' Buscar la propiedad help en la configuración
         For Each prop In config.Properties
-            If prop.Type = MCPropertyType_e.HELP Then
+            If prop.Type = MCPropertyType_e.Option Then
                 For Each helpoption In prop.Options
                     If helpoption.Name = dependencyName Then
                         ' Obtener el valor de help (nombre de la propiedad seleccionada)
@@ -426,14 +426,14 @@ Partial Public Class toolSettingsMenu
         End If
 
         Select Case prop.DependencyLogic
-            Case MCPropertyDependencyLogic_e.OR_LOGIC
+            Case MCPropertyDependencyLogic_e.Or
                 For Each dependency In prop.Dependencies
                     If IsDependencySatisfied(dependency, config) Then
                         Return True ' Al menos una dependencia satisfecha
                     End If
                 Next
                 Return False ' Ninguna dependencia satisfecha
-            Case MCPropertyDependencyLogic_e.AND_LOGIC
+            Case MCPropertyDependencyLogic_e.And
                 For Each dependency In prop.Dependencies
                     If Not IsDependencySatisfied(dependency, config) Then
                         Return False ' Al menos una dependencia no satisfecha
@@ -512,7 +512,7 @@ Partial Public Class toolSettingsMenu
 
     Public Sub OnPropertyValueChange(ctrlTagInfo As MCUIControlTag)
         Dim selectedConfig As MCEToolConfig = CType(cbConfigs.SelectedItem, MCEToolConfig)
-        If ctrlTagInfo.ActionType = EventActionType_e.PROPERTY_UID Then
+        If ctrlTagInfo.ActionType = EventActionType_e.Tool_Configuration Then
             Dim propertyName As String = String.Empty
             ' Tags from controls of an earlier view are no longer in PropertiesLink and are
             ' ignored.

@@ -138,7 +138,6 @@ Partial Class ucImportRegistryFiles
         tbListSearch.Dock = DockStyle.Top
         tbListSearch.Location = New Point(3, 3)
         tbListSearch.Name = "tbListSearch"
-        tbListSearch.PlaceholderText = "⌕ {Search}"
         tbListSearch.Size = New Size(500, 23)
         tbListSearch.TabIndex = 0
         ' 

@@ -53,7 +53,6 @@ Public Class ucImportRegistryFiles
         clbTags.UseCompatibleTextRendering = False
         clbRegs.UseCompatibleTextRendering = False
 
-        tbListSearch.PlaceholderText = $"⌕{LocalesManager.CurrentLocale.GENERAL.SEARCHBAR_HINT}"
         gbFilterByTag.Text = LocalesManager.CurrentLocale.SECTIONS.TOOLS.ImportRegistryFiles.FILTER_BY_TAG_GROUPBOX
         gbRegsTargets.Text = LocalesManager.CurrentLocale.SECTIONS.TOOLS.ImportRegistryFiles.REGISTRY_FILES_TARGETS_GROUPBOX
 
@@ -268,7 +267,7 @@ Public Class ucImportRegistryFiles
             Next
         End If
 
-        For Each item In selections
+        For Each item As KeyValuePair(Of Integer, Boolean) In selections
             ' Each change of check state raises ItemCheck, which writes this file's metadata again
             ' with the same links.
             clbSelectedRegistryTags.SetItemChecked(item.Key, item.Value)

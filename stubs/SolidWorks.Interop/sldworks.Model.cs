@@ -397,7 +397,7 @@ namespace SolidWorks.Interop.sldworks
             var points = sketch?.Segments.SelectMany(s => s.Points()).Concat(sketch.Points.Select(p => new[] { p.X, p.Y, p.Z })).ToList();
             if (points == null || points.Count == 0) return null;
             _doc.SketchManager.ActiveSketch = null;
-            var box = Enumerable.Range(0, 6).Select(i => i < 3 ? points.Min(p => p[i]) : points.Max(p => p[i])).ToArray();
+            var box = Enumerable.Range(0, 6).Select(i => i < 3 ? points.Min(p => p[i]) : points.Max(p => p[i - 3])).ToArray();
             box[5] = Math.Max(box[5], box[2] + d1);
             var feature = _doc.AddFeature(new Feature { Name = "Boss-Extrude" + (_doc.Features.Count(f => f.TypeName == "Extrusion") + 1), TypeName = "Extrusion" });
             if (_doc is PartDoc part) feature.Bodies.Add(part.AddBody(new Body2 { Name = feature.Name, Box = box }));

@@ -187,7 +187,8 @@ namespace SolidWorks.Interop.sldworks
         public List<Annotation> Annotations { get; } = new List<Annotation>();
         public bool Visible { get; set; } = true;
         public int LengthUnit { get; set; } = (int)swLengthUnit_e.swMM;
-        public object MaterialPropertyValues { get; set; }
+        /// <summary>Colour (red, green, blue, 0 to 1), ambient, diffuse, specular, shininess, transparency, emission.</summary>
+        public object MaterialPropertyValues { get; set; } = new double[] { 0.75, 0.75, 0.75, 1, 1, 0.5, 0.4, 0, 0 };
         public bool ViewOnly { get; set; }
         public bool SaveFlag { get; private set; }
         public string NamedView { get; private set; }
@@ -825,12 +826,13 @@ namespace SolidWorks.Interop.sldworks
         public List<string> DisplayStates { get; } = new List<string> { "<Default>_Display State 1" };
         internal ModelDoc2 Document { get; set; }
 
-        /// <summary>The assembly as a component, whose children are its components.</summary>
+        /// <summary>The document as a component; an assembly's children are its components. Drawings have none.</summary>
         public object GetRootComponent3(bool resolve)
         {
-            if (!(Document is AssemblyDoc assembly)) return null;
-            var root = new Component2 { ModelDoc = assembly, Assembly = assembly, Name2 = Path.GetFileNameWithoutExtension(assembly.GetTitle() ?? ""), ReferencedConfiguration = Name };
-            root.Children.AddRange(assembly.Components);
+            if (Document == null || Document is DrawingDoc) return null;
+            var assembly = Document as AssemblyDoc;
+            var root = new Component2 { ModelDoc = Document, Assembly = assembly, Name2 = Path.GetFileNameWithoutExtension(Document.GetTitle() ?? ""), ReferencedConfiguration = Name };
+            if (assembly != null) root.Children.AddRange(assembly.Components);
             return root;
         }
 
