@@ -6,7 +6,7 @@ using SolidWorks.Interop.swconst;
 namespace SolidWorks.Interop.sldworks
 {
     /// <summary>A drawing view: the model it shows, where and at what scale, and its annotations.</summary>
-    public class View
+    public partial class View
     {
         public string Name { get; set; }
         public ModelDoc2 ReferencedDocument { get; set; }
@@ -82,7 +82,7 @@ namespace SolidWorks.Interop.sldworks
         public bool Select(bool append) => Select2(append, 0);
     }
 
-    public class DrawingComponent
+    public partial class DrawingComponent
     {
         public Component2 Component { get; set; }
         public View View { get; set; }
@@ -94,7 +94,7 @@ namespace SolidWorks.Interop.sldworks
     }
 
     /// <summary>The placement of a note or dimension.</summary>
-    public class Annotation : IAnnotation
+    public partial class Annotation : IAnnotation
     {
         public double[] Position { get; set; } = new double[3];
         internal ModelDoc2 Document { get; set; }
@@ -116,7 +116,7 @@ namespace SolidWorks.Interop.sldworks
         double GetHeight();
     }
 
-    public class Note : INote
+    public partial class Note : INote
     {
         public Note() { Annotation = new Annotation { Owner = this }; }
         public string Name { get; set; }
@@ -139,7 +139,7 @@ namespace SolidWorks.Interop.sldworks
         public object GetNext() => View?.Notes.SkipWhile(n => n != this).Skip(1).FirstOrDefault();
     }
 
-    public class DimensionTolerance
+    public partial class DimensionTolerance
     {
         public int Type { get; set; }
         public double MinValue { get; set; }
@@ -151,7 +151,7 @@ namespace SolidWorks.Interop.sldworks
     }
 
     /// <summary>A dimension's value (metres or radians), per configuration, and its tolerance.</summary>
-    public class Dimension
+    public partial class Dimension
     {
         public string Name { get; set; }
         public string FullName => Name;
@@ -177,7 +177,7 @@ namespace SolidWorks.Interop.sldworks
         public bool SetToleranceType(int type) { Tolerance.Type = type; return true; }
     }
 
-    public class DisplayDimension
+    public partial class DisplayDimension
     {
         public DisplayDimension(Dimension dimension) { Dimension = dimension; Annotation = new Annotation { Owner = this }; }
         public Dimension Dimension { get; }
@@ -198,14 +198,14 @@ namespace SolidWorks.Interop.sldworks
     }
 
     /// <summary>Cells by row and column; the last argument (include hidden) doesn't change the indexing.</summary>
-    public class TableCells
+    public partial class TableCells
     {
         private readonly TableAnnotation _table;
         internal TableCells(TableAnnotation table) { _table = table; }
         public string this[int row, int column, bool includeHidden = true] { get => _table.Cells[row][column]; set => _table.Cells[row][column] = value; }
     }
 
-    public class TableFlags
+    public partial class TableFlags
     {
         private readonly HashSet<int> _set;
         internal TableFlags(HashSet<int> set) { _set = set; }
@@ -213,7 +213,7 @@ namespace SolidWorks.Interop.sldworks
     }
 
     /// <summary>A table of text cells, with hidden rows and columns and a type per column.</summary>
-    public class TableAnnotation
+    public partial class TableAnnotation
     {
         public TableAnnotation(int rows, int columns)
         {
@@ -250,12 +250,12 @@ namespace SolidWorks.Interop.sldworks
         }
     }
 
-    public class BomFeature : Feature
+    public partial class BomFeature : Feature
     {
         public BomTableAnnotation Table { get; internal set; }
     }
 
-    public class BomTableSortData
+    public partial class BomTableSortData
     {
         public int[] ColumnIndex { get; set; } = { -1, -1, -1 };
         public bool[] Ascending { get; set; } = { true, true, true };
@@ -270,7 +270,7 @@ namespace SolidWorks.Interop.sldworks
     }
 
     /// <summary>A bill of materials: a header row, then one row per document with its components.</summary>
-    public class BomTableAnnotation : TableAnnotation, IBomTableAnnotation
+    public partial class BomTableAnnotation : TableAnnotation, IBomTableAnnotation
     {
         public BomTableAnnotation(int rows, int columns) : base(rows, columns)
         {

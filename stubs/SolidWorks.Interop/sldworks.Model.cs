@@ -6,7 +6,7 @@ using SolidWorks.Interop.swconst;
 namespace SolidWorks.Interop.sldworks
 {
     /// <summary>An instance of a document in an assembly.</summary>
-    public class Component2
+    public partial class Component2
     {
         public string Name2 { get; set; }
         public string Name { get => Name2; set => Name2 = value; }
@@ -55,7 +55,7 @@ namespace SolidWorks.Interop.sldworks
     }
 
     /// <summary>A body: its faces, edges, vertices and the box that holds it.</summary>
-    public class Body2 : IBody2
+    public partial class Body2 : IBody2
     {
         public string Name { get; set; }
         public int BodyType { get; set; } = (int)swBodyType_e.swSolidBody;
@@ -105,7 +105,7 @@ namespace SolidWorks.Interop.sldworks
         public bool Select2(bool append, SelectData data) => Document?.SelectionManager.Add(this, append, data?.Mark ?? 0, data?.View) ?? false;
     }
 
-    public class FaultEntity
+    public partial class FaultEntity
     {
         private readonly List<string> _faults;
         public FaultEntity(List<string> faults) { _faults = faults; }
@@ -114,7 +114,7 @@ namespace SolidWorks.Interop.sldworks
     }
 
     /// <summary>A face, edge or vertex of a body.</summary>
-    public class Entity
+    public partial class Entity
     {
         public string Name { get; set; }
         internal Body2 Body { get; set; }
@@ -132,7 +132,7 @@ namespace SolidWorks.Interop.sldworks
         };
     }
 
-    public class Face2 : Entity
+    public partial class Face2 : Entity
     {
         public int FaceId { get; set; }
         public double Area { get; set; }
@@ -154,7 +154,7 @@ namespace SolidWorks.Interop.sldworks
         public bool RemoveMaterialProperty2(int configurationOption, object configurationNames) { MaterialPropertyValues = null; return true; }
     }
 
-    public class Surface
+    public partial class Surface
     {
         private readonly Face2 _face;
         internal Surface(Face2 face) { _face = face; }
@@ -163,7 +163,7 @@ namespace SolidWorks.Interop.sldworks
         public object PlaneParams => _face.Planar ? _face.Normal.Concat(new double[3]).ToArray() : null;
     }
 
-    public class Edge : Entity
+    public partial class Edge : Entity
     {
         public Curve Curve { get; set; }
         public Curve GetCurve() => Curve;
@@ -171,13 +171,13 @@ namespace SolidWorks.Interop.sldworks
         public object Evaluate2(double parameter, int derivatives) => Curve?.Evaluate2(parameter, derivatives);
     }
 
-    public class Vertex : Entity
+    public partial class Vertex : Entity
     {
         public double[] Point { get; set; } = new double[3];
         public object GetPoint() => Point;
     }
 
-    public class CurveParamData
+    public partial class CurveParamData
     {
         public object StartPoint { get; set; }
         public object EndPoint { get; set; }
@@ -186,7 +186,7 @@ namespace SolidWorks.Interop.sldworks
     }
 
     /// <summary>A line (origin, unit direction) or a circle (centre, axis, radius); the parameter is length or angle.</summary>
-    public class Curve
+    public partial class Curve
     {
         public double[] Origin { get; set; } = new double[3];
         public double[] Direction { get; set; } = { 1, 0, 0 };
@@ -246,7 +246,7 @@ namespace SolidWorks.Interop.sldworks
     }
 
     /// <summary>Makes bodies from faces.</summary>
-    public class Modeler
+    public partial class Modeler
     {
         public Body2 CreateSheetFromFaces(object faces)
         {
@@ -258,14 +258,14 @@ namespace SolidWorks.Interop.sldworks
         }
     }
 
-    public class SelectData
+    public partial class SelectData
     {
         public int Mark { get; set; }
         public View View { get; set; }
     }
 
     /// <summary>The document's selection, in order, with each object's mark, view and component.</summary>
-    public class SelectionMgr
+    public partial class SelectionMgr
     {
         private readonly ModelDoc2 _doc;
         private readonly List<(object obj, int mark, View view)> _items = new List<(object, int, View)>();
@@ -349,7 +349,7 @@ namespace SolidWorks.Interop.sldworks
         }
     }
 
-    public class FeatureManager
+    public partial class FeatureManager
     {
         private readonly ModelDoc2 _doc;
         internal FeatureManager(ModelDoc2 doc) { _doc = doc; }
@@ -406,7 +406,7 @@ namespace SolidWorks.Interop.sldworks
     }
 
     /// <summary>The document's equations.</summary>
-    public class EquationMgr
+    public partial class EquationMgr
     {
         public List<string> Equations { get; } = new List<string>();
         /// <summary>The indexes of the equations that don't solve.</summary>
@@ -425,7 +425,7 @@ namespace SolidWorks.Interop.sldworks
         }
     }
 
-    public class EquationValues
+    public partial class EquationValues
     {
         private readonly EquationMgr _equations;
         internal EquationValues(EquationMgr equations) { _equations = equations; }
@@ -434,7 +434,7 @@ namespace SolidWorks.Interop.sldworks
     }
 
     /// <summary>Mass properties of the document's solid bodies, from their boxes and the document's density.</summary>
-    public class MassProperty2
+    public partial class MassProperty2
     {
         private readonly List<Body2> _bodies;
         internal MassProperty2(ModelDoc2 doc)
@@ -458,7 +458,7 @@ namespace SolidWorks.Interop.sldworks
     }
 
     /// <summary>Measures the selected point.</summary>
-    public class Measure
+    public partial class Measure
     {
         private readonly ModelDoc2 _doc;
         internal Measure(ModelDoc2 doc) { _doc = doc; }
@@ -475,23 +475,23 @@ namespace SolidWorks.Interop.sldworks
         }
     }
 
-    public class RefPlane : Feature
+    public partial class RefPlane : Feature
     {
         public MathTransform Transform { get; set; }
     }
 
-    public class CoordinateSystemFeatureData
+    public partial class CoordinateSystemFeatureData
     {
         public MathTransform Transform { get; set; }
     }
 
-    public class Mate2
+    public partial class Mate2
     {
         public int Type { get; set; }
         public int Alignment { get; set; }
     }
 
-    public class MoveCopyBodyFeatureData
+    public partial class MoveCopyBodyFeatureData
     {
         public int TransformType { get; set; }
         public double TransformX { get; set; }
@@ -511,26 +511,26 @@ namespace SolidWorks.Interop.sldworks
         }
     }
 
-    public class DerivedPartFeatureData { }
+    public partial class DerivedPartFeatureData { }
 
-    public class WizardHoleFeatureData2
+    public partial class WizardHoleFeatureData2
     {
         public int Type { get; set; }
         public double HoleDiameter { get; set; }
     }
 
     /// <summary>Whether a pattern or mirror copies the visual properties of its seed.</summary>
-    public class PatternFeatureData { public bool PropagateVisualProperty { get; set; } }
-    public class LinearPatternFeatureData : PatternFeatureData { }
-    public class CircularPatternFeatureData : PatternFeatureData { }
-    public class CurveDrivenPatternFeatureData : PatternFeatureData { }
-    public class FillPatternFeatureData : PatternFeatureData { }
-    public class MirrorPatternFeatureData : PatternFeatureData { }
-    public class MirrorSolidFeatureData : PatternFeatureData { }
-    public class SketchPatternFeatureData : PatternFeatureData { }
-    public class TablePatternFeatureData : PatternFeatureData { }
+    public partial class PatternFeatureData { public bool PropagateVisualProperty { get; set; } }
+    public partial class LinearPatternFeatureData : PatternFeatureData { }
+    public partial class CircularPatternFeatureData : PatternFeatureData { }
+    public partial class CurveDrivenPatternFeatureData : PatternFeatureData { }
+    public partial class FillPatternFeatureData : PatternFeatureData { }
+    public partial class MirrorPatternFeatureData : PatternFeatureData { }
+    public partial class MirrorSolidFeatureData : PatternFeatureData { }
+    public partial class SketchPatternFeatureData : PatternFeatureData { }
+    public partial class TablePatternFeatureData : PatternFeatureData { }
 
-    public class DocumentSpecification
+    public partial class DocumentSpecification
     {
         public string FileName { get; set; }
         public int DocumentType { get; set; }
@@ -543,14 +543,14 @@ namespace SolidWorks.Interop.sldworks
         public int Warning { get; set; }
     }
 
-    public class AdvancedSaveAsOptions
+    public partial class AdvancedSaveAsOptions
     {
         public int GeometryToSave { get; set; }
         public bool PreserveGeometryReferences { get; set; }
     }
 
     /// <summary>PDF export settings: which sheets.</summary>
-    public class ExportPdfData
+    public partial class ExportPdfData
     {
         private object _sheets;
         private int _which = (int)swExportDataSheetsToExport_e.swExportData_ExportAllSheets;
@@ -573,7 +573,7 @@ namespace SolidWorks.Interop.sldworks
         }
     }
 
-    public class SketchManager
+    public partial class SketchManager
     {
         private readonly ModelDoc2 _doc;
         internal SketchManager(ModelDoc2 doc) { _doc = doc; }
@@ -645,7 +645,7 @@ namespace SolidWorks.Interop.sldworks
         object GetSketchSegments();
     }
 
-    public class Sketch : Feature, ISketch
+    public partial class Sketch : Feature, ISketch
     {
         public bool ThreeD { get; set; }
         public List<SketchSegment> Segments { get; } = new List<SketchSegment>();
@@ -656,13 +656,13 @@ namespace SolidWorks.Interop.sldworks
         public object GetSketchPoints2() => Sw.Arr(Points);
     }
 
-    public class SketchRelationManager
+    public partial class SketchRelationManager
     {
         public List<string> Relations { get; } = new List<string>();
         public bool DeleteAllRelations() { Relations.Clear(); return true; }
     }
 
-    public class SketchPoint
+    public partial class SketchPoint
     {
         public double X { get; set; }
         public double Y { get; set; }
@@ -672,7 +672,7 @@ namespace SolidWorks.Interop.sldworks
         public bool Select(bool append) => Select2(append, 0);
     }
 
-    public class SketchSegment
+    public partial class SketchSegment
     {
         public string Name { get; set; }
         public Curve Curve { get; set; }
@@ -690,7 +690,7 @@ namespace SolidWorks.Interop.sldworks
         public bool Select4(bool append, SelectData data) => Sketch?.Document?.SelectionManager.Add(this, append, data?.Mark ?? 0, data?.View) ?? false;
     }
 
-    public class SketchLine : SketchSegment
+    public partial class SketchLine : SketchSegment
     {
         private readonly SketchPoint _start, _end;
         public SketchLine(SketchPoint start, SketchPoint end)
@@ -703,7 +703,7 @@ namespace SolidWorks.Interop.sldworks
         public object GetEndPoint2() => _end;
     }
 
-    public class MathUtility
+    public partial class MathUtility
     {
         public object CreatePoint(object arrayData) => new MathPoint(((System.Collections.IEnumerable)arrayData).Cast<object>().Select(Convert.ToDouble).ToArray());
         public object CreateVector(object arrayData) => new MathVector(((System.Collections.IEnumerable)arrayData).Cast<object>().Select(Convert.ToDouble).ToArray());
@@ -711,7 +711,7 @@ namespace SolidWorks.Interop.sldworks
     }
 
     /// <summary>Rotation (9), translation (3), scale (1) and three unused values.</summary>
-    public class MathTransform
+    public partial class MathTransform
     {
         public MathTransform(double[] data) { ArrayData = data; }
         public double[] ArrayData { get; set; }
@@ -735,7 +735,7 @@ namespace SolidWorks.Interop.sldworks
         }
     }
 
-    public class MathPoint
+    public partial class MathPoint
     {
         public MathPoint(double[] data) { ArrayData = data; }
         public double[] ArrayData { get; set; }
@@ -743,7 +743,7 @@ namespace SolidWorks.Interop.sldworks
         public MathPoint AddVector(MathVector vector) => new MathPoint(Enumerable.Range(0, 3).Select(i => ArrayData[i] + vector.ArrayData[i]).ToArray());
     }
 
-    public class MathVector
+    public partial class MathVector
     {
         public MathVector(double[] data) { ArrayData = data; }
         public double[] ArrayData { get; set; }

@@ -6,7 +6,7 @@ using SolidWorks.Interop.swconst;
 namespace SolidWorks.Interop.sldworks
 {
     /// <summary>The application: the open documents and the active one.</summary>
-    public class SldWorks
+    public partial class SldWorks
     {
         public List<ModelDoc2> Documents { get; } = new List<ModelDoc2>();
         public object ActiveDoc { get; set; }
@@ -140,13 +140,13 @@ namespace SolidWorks.Interop.sldworks
     }
 
     /// <summary>Helpers of the stand-in: arrays come back as the CAD system gives them, Nothing when empty.</summary>
-    internal static class Sw
+    internal static partial class Sw
     {
         public static object[] Arr<T>(IEnumerable<T> items) { var a = items.Cast<object>().ToArray(); return a.Length == 0 ? null : a; }
     }
 
     /// <summary>A document: path, title, type, configurations, custom properties and features.</summary>
-    public class ModelDoc2
+    public partial class ModelDoc2
     {
         private readonly swDocumentTypes_e _type;
         private readonly List<Action> _undo = new List<Action>();
@@ -491,7 +491,7 @@ namespace SolidWorks.Interop.sldworks
         }
     }
 
-    public class PartDoc : ModelDoc2
+    public partial class PartDoc : ModelDoc2
     {
         public PartDoc(string pathName) : base(swDocumentTypes_e.swDocPART, pathName) { }
 
@@ -573,7 +573,7 @@ namespace SolidWorks.Interop.sldworks
         }
     }
 
-    public class AssemblyDoc : ModelDoc2
+    public partial class AssemblyDoc : ModelDoc2
     {
         public AssemblyDoc(string pathName) : base(swDocumentTypes_e.swDocASSEMBLY, pathName) { }
 
@@ -620,7 +620,7 @@ namespace SolidWorks.Interop.sldworks
         public void EditAssembly() => EditedComponent = null;
     }
 
-    public class DrawingDoc : ModelDoc2
+    public partial class DrawingDoc : ModelDoc2
     {
         private Sheet _currentSheet;
         public DrawingDoc(string pathName) : base(swDocumentTypes_e.swDocDRAWING, pathName) { }
@@ -712,7 +712,7 @@ namespace SolidWorks.Interop.sldworks
         }
     }
 
-    public class ModelDocExtension
+    public partial class ModelDocExtension
     {
         private readonly ModelDoc2 _doc;
         private readonly CustomPropertyManager _documentProperties = new CustomPropertyManager();
@@ -799,7 +799,7 @@ namespace SolidWorks.Interop.sldworks
         }
     }
 
-    public class ConfigurationManager
+    public partial class ConfigurationManager
     {
         private readonly ModelDoc2 _doc;
         public ConfigurationManager(ModelDoc2 doc) { _doc = doc; }
@@ -818,7 +818,7 @@ namespace SolidWorks.Interop.sldworks
             _doc.AddConfiguration3(name, comment, alternateName, options);
     }
 
-    public class Configuration
+    public partial class Configuration
     {
         public string Name { get; set; }
         public CustomPropertyManager CustomPropertyManager { get; } = new CustomPropertyManager();
@@ -843,7 +843,7 @@ namespace SolidWorks.Interop.sldworks
     }
 
     /// <summary>Named text properties; a value is returned as written (no expressions).</summary>
-    public class CustomPropertyManager
+    public partial class CustomPropertyManager
     {
         private readonly Dictionary<string, string> _values = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
         private readonly Dictionary<string, int> _types = new Dictionary<string, int>(StringComparer.OrdinalIgnoreCase);
@@ -898,7 +898,7 @@ namespace SolidWorks.Interop.sldworks
         object GetSpecificFeature2();
     }
 
-    public class Feature : ICutListItem, IFeature
+    public partial class Feature : ICutListItem, IFeature
     {
         public string Name { get; set; }
         public string TypeName { get; set; }
@@ -973,7 +973,7 @@ namespace SolidWorks.Interop.sldworks
     }
 
     /// <summary>A cut-list folder's bodies and kind.</summary>
-    public class BodyFolder
+    public partial class BodyFolder
     {
         public List<object> Bodies { get; } = new List<object>();
         public int CutListType { get; set; } = (int)swCutListType_e.swSolidBodyCutList;
@@ -986,7 +986,7 @@ namespace SolidWorks.Interop.sldworks
         public bool UpdateCutList() => true;
     }
 
-    public class Sheet
+    public partial class Sheet
     {
         private View _sheetView;
         public string Name { get; set; }
