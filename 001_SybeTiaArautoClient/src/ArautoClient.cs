@@ -43,6 +43,7 @@ public class ArautoClient : IAsyncDisposable
         _passavanteTransmitter.MessageReceived += OnMessageReceivedFromPassavante;
         _passavanteTransmitter.OnNewClientConnected += OnNewClientConnected;
         _passavanteTransmitter.OnClientDisconnected += OnClientDisconnected;
+        _passavanteTransmitter.Start();
 
         // Start background queue processor
         _processingCts = new CancellationTokenSource();
@@ -63,7 +64,7 @@ public class ArautoClient : IAsyncDisposable
         var query = HttpUtility.ParseQueryString(builder.Query);
 
         // Grab the latest token from SybeTia storage
-        var currentToken = CCLib.Helpers.RegManager.GetPropValue(CCLib.Const.MCRegKey_e.SESSION_TOKEN);
+        var currentToken = CCLib.Helpers.RegManager.GetPropValue(CCLib.Const.MCRegKey_e.Session);
 
         if (!string.IsNullOrEmpty(currentToken))
         {
@@ -120,7 +121,7 @@ public class ArautoClient : IAsyncDisposable
             try
             {
                 var renewalSucceeded = await MCContext.SERVICE?.CLIENT.AuthController.LogIn();
-                var newToken = CCLib.Helpers.RegManager.GetPropValue(CCLib.Const.MCRegKey_e.SESSION_TOKEN);
+                var newToken = CCLib.Helpers.RegManager.GetPropValue(CCLib.Const.MCRegKey_e.Session);
 
                 if (renewalSucceeded && !string.IsNullOrEmpty(newToken))
                 {
@@ -128,7 +129,7 @@ public class ArautoClient : IAsyncDisposable
 
                     await MCContext.SERVICE?.CLIENT.DataController.Load();
 
-                    CCLib.Helpers.RegManager.SetPropValue(CCLib.Const.MCRegKey_e.SESSION_TOKEN, newToken);
+                    CCLib.Helpers.RegManager.SetPropValue(CCLib.Const.MCRegKey_e.Session, newToken);
 
                     // 1. Dispose the old dead connection instance
                     await _connection.DisposeAsync();
@@ -194,7 +195,7 @@ public class ArautoClient : IAsyncDisposable
     private async Task OnNewClientConnected(Guid connectionId)
     {
         ArautoMessage message = new ArautoMessage { EventName = "device:sessionRenew" };
-        message.SetContent(CCLib.Helpers.RegManager.GetPropValue(CCLib.Const.MCRegKey_e.SESSION_TOKEN));
+        message.SetContent(CCLib.Helpers.RegManager.GetPropValue(CCLib.Const.MCRegKey_e.Session));
         await _passavanteTransmitter.SendMessageToInstanceAsync(connectionId, message);
     }
 
@@ -236,7 +237,7 @@ public class ArautoClient : IAsyncDisposable
             Console.WriteLine("Unauthorized! It might be expired. Attempting to refresh the session...");
 
             var renewalSuccessful = await MCContext.SERVICE?.CLIENT.AuthController.LogIn();
-            var newToken = CCLib.Helpers.RegManager.GetPropValue(CCLib.Const.MCRegKey_e.SESSION_TOKEN);
+            var newToken = CCLib.Helpers.RegManager.GetPropValue(CCLib.Const.MCRegKey_e.Session);
 
             if (renewalSuccessful && !string.IsNullOrEmpty(newToken))
             {
@@ -596,7 +597,7 @@ public class ArautoClient : IAsyncDisposable
                 }
             }
 
-            var token = CCLib.Helpers.RegManager.GetPropValue(CCLib.Const.MCRegKey_e.SESSION_TOKEN);
+            var token = CCLib.Helpers.RegManager.GetPropValue(CCLib.Const.MCRegKey_e.Session);
             if (!string.IsNullOrWhiteSpace(token))
             {
                 httpClient.DefaultRequestHeaders.Authorization = new System.Net.Http.Headers.AuthenticationHeaderValue("Bearer", token);

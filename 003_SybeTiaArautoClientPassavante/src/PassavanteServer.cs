@@ -76,11 +76,12 @@ namespace SybeTia.Arauto.Client.Passavante
             }
 
             /// <summary>
-            /// Writer and reader go before the pipe they wrap, and the lock goes last.
+            /// Writer and reader go before the pipe they wrap, and the lock goes last. The writer's
+            /// final flush fails on a pipe the client has closed; the pipe is disposed all the same.
             /// </summary>
             public async ValueTask DisposeAsync()
             {
-                await Writer.DisposeAsync();
+                try { Writer.Dispose(); } catch (IOException) { }
                 Reader.Dispose();
                 await _pipe.DisposeAsync();
                 _writeLock.Dispose();
@@ -141,7 +142,10 @@ namespace SybeTia.Arauto.Client.Passavante
                     var pipeServer = CreateServerStream();
 
                     // Wait for a client to connect
-                    await pipeServer.WaitForConnectionAsync(token);
+                    // Disposing the waiting stream on cancellation ends the wait where the token
+                    // alone does not (Mono's pipes ignore it once the wait has begun).
+                    using (token.Register(pipeServer.Dispose))
+                        await pipeServer.WaitForConnectionAsync(token);
 
                     var connection = new PipeConnection(pipeServer);
 
@@ -199,7 +203,7 @@ namespace SybeTia.Arauto.Client.Passavante
                 }
 
                 // Setting the final argument to zero adds no extra rights beyond the ACL.
-                return NamedPipeServerStreamAcl.Create(
+                return new NamedPipeServerStream(
                     _options.PipeName,
                     PipeDirection.InOut,
                     NamedPipeServerStream.MaxAllowedServerInstances,
@@ -207,7 +211,8 @@ namespace SybeTia.Arauto.Client.Passavante
                     PipeOptions.Asynchronous,
                     8192,
                     8192,
-                    security,
+                    // Mono has no pipe ACLs and refuses any; the pipe is then its own file's.
+                    OperatingSystem.IsWindows() ? security : null,
                     HandleInheritability.None,
                     (PipeAccessRights)0);
             }
@@ -218,7 +223,7 @@ namespace SybeTia.Arauto.Client.Passavante
                 PipeDirection.InOut,
                 NamedPipeServerStream.MaxAllowedServerInstances,
                 PipeTransmissionMode.Byte,
-                PipeOptions.CurrentUserOnly | PipeOptions.Asynchronous);
+                PipeOptions.Asynchronous);
         }
 
         /// <summary>

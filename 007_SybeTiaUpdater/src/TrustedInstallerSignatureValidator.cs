@@ -331,6 +331,6 @@ internal static class TrustedInstallerSignatureValidator
             return string.Empty;
         }
 
-        return thumbprint.Replace(" ", string.Empty, StringComparison.Ordinal).Trim();
+        return thumbprint.Replace(" ", string.Empty).Trim();
     }
 }

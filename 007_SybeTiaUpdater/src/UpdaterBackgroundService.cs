@@ -386,6 +386,6 @@ public sealed class UpdaterBackgroundService : BackgroundService
 
     internal static string QuoteArgument(string value)
     {
-        return "\"" + value.Replace("\"", "\\\"", StringComparison.Ordinal) + "\"";
+        return "\"" + value.Replace("\"", "\\\"") + "\"";
     }
 }

@@ -117,13 +117,4 @@ namespace SybeTia.AppInnerView
             }
         }
     }
-
-    public class MCAppInnerViewManager : IMCAppInnerView
-    {
-        public Task OpenNewIndowWindow(string BaseUrl)
-        {
-            ExeManager.ExecuteAppByName("AppInnerView", null, BaseUrl);
-            return Task.CompletedTask;
-        }
-    }
 }

@@ -19,16 +19,6 @@ public partial class UpdateFollowUpUI : Form
         Shown += OnShown;
 
         _processWatcher = new ProcessWatcher();
-        // Watchers start before AutoClose is subscribed, so a close raised immediately (process
-        // already gone) is not handled.
-        if (_runtimeOptions.MonitorPid.HasValue)
-        {
-            _processWatcher.WatchByPid(_runtimeOptions.MonitorPid.Value);
-        }
-        if (!string.IsNullOrWhiteSpace(_runtimeOptions.InstallerAppPath))
-        {
-            _processWatcher.WatchByPathOrName(_runtimeOptions.InstallerAppPath);
-        }
         _processWatcher.AutoClose += OnWatcherAutoClose;
 
         _receiver = new InstallerProgressReceiver(runtimeOptions);
@@ -40,18 +30,27 @@ public partial class UpdateFollowUpUI : Form
     // async void is acceptable for event handlers in WinForms as they cannot return Task.
     private async void OnShown(object? sender, EventArgs e)
     {
-        // Runs on Shown so the pipe listener starts only once the window is visible.
+        // Watchers and the pipe listener start on Shown, once the window handle exists, so a
+        // close raised at once (process already gone) can be marshalled to the UI thread.
+        if (_runtimeOptions.MonitorPid.HasValue)
+        {
+            _processWatcher.WatchByPid(_runtimeOptions.MonitorPid.Value);
+        }
+        if (!string.IsNullOrWhiteSpace(_runtimeOptions.InstallerAppPath))
+        {
+            _processWatcher.WatchByPathOrName(_runtimeOptions.InstallerAppPath);
+        }
         await ListenPipeLoopAsync().ConfigureAwait(false);
     }
 
     private void OnConnected(object? sender, EventArgs e)
     {
-        lblStatus.Text = "Connected to updater.";
+        BeginInvoke(new Action(() => lblStatus.Text = "Connected to updater."));
     }
 
     private void OnDisconnected(object? sender, EventArgs e)
     {
-        lblStatus.Text = "Disconnected from updater.";
+        BeginInvoke(new Action(() => lblStatus.Text = "Disconnected from updater."));
     }
 
     private async Task MonitorPidCompletionAsync(CancellationToken token)
@@ -103,7 +102,7 @@ public partial class UpdateFollowUpUI : Form
                 var value = Math.Clamp(msg.progress, 0, 100);
                 progressBarInstall.Value = value;
 
-                if (msg.done)
+                if (msg.done || msg.error)
                     CompleteAndExit(!msg.error, msg.status ?? "Update completed.");
             }));
         }
@@ -115,8 +114,8 @@ public partial class UpdateFollowUpUI : Form
 
     private void OnWatcherAutoClose(object? sender, AutoCloseEventArgs e)
     {
-        // Raised from a background thread while touching controls and calling Close.
-        CompleteAndExit(true, $"Monitored process exited. ProcessId: {e.ProcessId}, ProcessPath: {e.ProcessPath}, ExitTime: {e.ExitTime}");
+        // Raised from a background thread; controls and Close are used on the UI thread.
+        BeginInvoke(new Action(() => CompleteAndExit(true, $"Monitored process exited. ProcessId: {e.ProcessId}, ProcessPath: {e.ProcessPath}, ExitTime: {e.ExitTime}")));
     }
 
     private void CompleteAndExit(bool success, string status)

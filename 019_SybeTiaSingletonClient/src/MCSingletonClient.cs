@@ -66,8 +66,8 @@ public class MCSingletonClient : IMCSingletonClient
     {
 
         CleanupStaleFollowupArtifacts();
-        StorageManager.Instance.CONFIGS.SUPPORT_FILE_PATH = RegManager.GetPropValue(MCRegKey_e.SupportfileLocation);
-        RegManager.SetPropValue(MCRegKey_e.AppLocation, CGenerals.AppDirLocation);
+        StorageManager.Instance.CONFIGS.SUPPORT_FILE_PATH = RegManager.GetPropValue(MCRegKey_e.SupportFilePath);
+        RegManager.SetPropValue(MCRegKey_e.InstallationPath, CGenerals.AppDirLocation);
 
         if (HttpClient.BaseAddress != StorageManager.Instance.CONFIGS.SERVER_ENDPOINT_API_URI)
         {
@@ -396,7 +396,7 @@ public class MCSingletonClient : IMCSingletonClient
             {
                 requestFilter = new GetVersionRequestFilter
                 {
-                    FilterTypes = [RegManager.GetPropValue<MCVersionType_e>(MCRegKey_e.VersionType)]
+                    FilterTypes = [RegManager.GetPropValue<MCVersionType_e>(MCRegKey_e.UpdateType)]
                 };
             }
 
@@ -420,11 +420,11 @@ public class MCSingletonClient : IMCSingletonClient
                 if (wasStartupCheck)
                     SettingsManager.RecordStartupCheck(now);
 
-                var wasLastVersionSecurityUpdate = RegManager.GetPropValue<bool>(MCRegKey_e.IsLastVersionSecurityUpdate);
+                var automaticUpdatesEnabled = RegManager.GetPropValue<bool>(MCRegKey_e.AutomaticUpdatesVerification);
                 var decisionReason = string.Empty;
                 if (SettingsManager.CanNotifyVersion(
                     latestVersion,
-                    wasLastVersionSecurityUpdate,
+                    automaticUpdatesEnabled,
                     now,
                     wasStartupCheck,
                     out decisionReason))
@@ -435,9 +435,9 @@ public class MCSingletonClient : IMCSingletonClient
                                                                : LocalesManager.CurrentLocale.GENERAL.ON_UPDATE_AVAILABLE_TITLE,
                         Description = latestVersion.IsSecurityPatch ? LocalesManager.CurrentLocale.GENERAL.ON_SECURITY_UPDATE_AVAILABLE_MESSAGE
                                                                     : LocalesManager.CurrentLocale.GENERAL.ON_UPDATE_AVAILABLE_MESSAGE,
-                        Category = latestVersion.IsSecurityPatch ? NotificationCategories_e.SecurityPatchAvailable
-                                                                  : NotificationCategories_e.UpdateAvailable,
-                        Importance = latestVersion.IsSecurityPatch ? NotificationImportance_e.Elevated : NotificationImportance_e.Regular
+                        Category = latestVersion.IsSecurityPatch ? NotificationCategories_e.SYSTEM
+                                                                  : NotificationCategories_e.SYSTEM,
+                        Importance = latestVersion.IsSecurityPatch ? NotificationImportance_e.High : NotificationImportance_e.Normal
                     };
 
                     var versionType = ((int)latestVersion.Type).ToString();
@@ -452,7 +452,7 @@ public class MCSingletonClient : IMCSingletonClient
                             .AddArgument("SnoozeMinutes", "60")
                     };
 
-                    WINNotificationManager.ThrowNotification(notification, actionEvents: actionEvents);
+                    WINNotificationManager.ThrowNotification(notification, actionEvents);
                     SettingsManager.RecordNotificationShown(now);
                 }
             }
@@ -481,10 +481,10 @@ public class MCSingletonClient : IMCSingletonClient
             var requestPayload = message.GetContent<UpdateNowRequestPayload>();
             if (requestPayload == null || string.IsNullOrWhiteSpace(requestPayload.InstallerFilePath))
             {
-                MCVersionType_e versionType = payload?.VersionType ?? RegManager.GetPropValue<MCVersionType_e>(MCRegKey_e.VersionType);
+                MCVersionType_e versionType = payload?.VersionType ?? RegManager.GetPropValue<MCVersionType_e>(MCRegKey_e.UpdateType);
                 await GenerateNewInstallation(versionType);
 
-                var installerPath = RegManager.GetPropValue(MCRegKey_e.InstallerPath);
+                var installerPath = RegManager.GetPropValue(MCRegKey_e.PendingInstallationPath);
                 if (string.IsNullOrWhiteSpace(installerPath) || !File.Exists(installerPath))
                     throw new Exception("Downloaded file was not found. It may have been removed by antivirus.");
 
@@ -572,7 +572,7 @@ public class MCSingletonClient : IMCSingletonClient
             {
                 Title = "Update Failed",
                 Description = "Failed to download or execute installer: " + ex.Message,
-                Category = NotificationCategories_e.Error
+                Category = NotificationCategories_e.WARNING
             });
 
             await SendUpdateNowResponseToArautoAsync(message, response);
@@ -608,7 +608,7 @@ public class MCSingletonClient : IMCSingletonClient
                 if (ShowFocusedMessageBox(
                         LocalesManager.CurrentLocale.SECTIONS.SETTINGS.PENDING_OPENED_PROCESS_MESSAGE,
                         LocalesManager.CurrentLocale.SECTIONS.SETTINGS.PENDING_OPENED_PROCESS_TITLE,
-                        MessageBoxButton.RetryCancel,
+                        MessageBoxButton.OKCancel,
                         MessageBoxImage.Warning) == MessageBoxResult.Cancel)
                 {
                     return false;
@@ -775,16 +775,19 @@ public class MCSingletonClient : IMCSingletonClient
         }
     }
 
-    public bool IsLoggedIn { get => StorageManager.Instance.AUTH.CurrentDevice.Status == DeviceStatus_e.Online ||
-                            StorageManager.Instance.AUTH.CurrentDevice.Status == DeviceStatus_e.Offline; }
+    /// <summary>
+    /// A loaded device carries its licence status (set by SetValidSections) and stays logged in.
+    /// </summary>
+    public bool IsLoggedIn { get => StorageManager.Instance.AUTH.CurrentDevice.Status is DeviceStatus_e.ACTIVE or DeviceStatus_e.OFFLINE
+                            or DeviceStatus_e.NeedLicense or DeviceStatus_e.CustomLicense or DeviceStatus_e.FullLicensed; }
     public async Task<bool> LogIn()
     {
         try
         {
-            if (string.IsNullOrEmpty(RegManager.GetPropValue(MCRegKey_e.DeviceId)))
+            if (string.IsNullOrEmpty(RegManager.GetPropValue(MCRegKey_e.UID)))
                 await Signup().ConfigureAwait(false);
 
-            var SessionToken = RegManager.GetPropValue(MCRegKey_e.SessionToken);
+            var SessionToken = RegManager.GetPropValue(MCRegKey_e.Session);
             if (string.IsNullOrEmpty(SessionToken))
                 return await NewLogIn().ConfigureAwait(false);
 
@@ -836,7 +839,7 @@ public class MCSingletonClient : IMCSingletonClient
 
         _ = _mediator.SendToArautoAsync(message);
 
-        RegManager.SetPropValue(MCRegKey_e.SessionToken, token);
+        RegManager.SetPropValue(MCRegKey_e.Session, token);
     }
     public async Task<bool> LogOut()
     {
@@ -847,7 +850,7 @@ public class MCSingletonClient : IMCSingletonClient
 
             if (response.IsSuccessStatusCode)
             {
-                StorageManager.Instance.AUTH.CurrentDevice.Status = DeviceStatus_e.NoDeviceDetected;
+                StorageManager.Instance.AUTH.CurrentDevice.Status = DeviceStatus_e.INACTIVE;
                 return true;
             }
         }
@@ -865,7 +868,7 @@ public class MCSingletonClient : IMCSingletonClient
                 .ConfigureAwait(false);
             UpdateUserOnlineStatus(response.StatusCode);
 
-            if (StorageManager.Instance.AUTH.CurrentDevice.Status == DeviceStatus_e.Online && response.StatusCode != HttpStatusCode.Unauthorized)
+            if (StorageManager.Instance.AUTH.CurrentDevice.Status == DeviceStatus_e.ACTIVE && response.StatusCode != HttpStatusCode.Unauthorized)
             {
                 return true;
             }
@@ -967,11 +970,11 @@ public class MCSingletonClient : IMCSingletonClient
 
     async private Task<HttpResponseMessage> MCSendPostAsync(object Content, string endpointLocation)
     {
-        UpdateHeaderLocale();
-
+        // The headers are changed under the lock, so no request of another caller is being sent.
         await _requestLock.WaitAsync().ConfigureAwait(false);
         try
         {
+            UpdateHeaderLocale();
             return await HttpClient.PostAsJsonAsync(endpointLocation, Content, JsonOptions)
                 .ConfigureAwait(false);
         }
@@ -983,11 +986,11 @@ public class MCSingletonClient : IMCSingletonClient
 
     async private Task<HttpResponseMessage> MCSendGetAsync(string endpointLocation)
     {
-        UpdateHeaderLocale();
-
+        // The headers are changed under the lock, so no request of another caller is being sent.
         await _requestLock.WaitAsync().ConfigureAwait(false);
         try
         {
+            UpdateHeaderLocale();
             return await HttpClient.GetAsync(endpointLocation)
             .ConfigureAwait(false);
         }
@@ -1001,16 +1004,16 @@ public class MCSingletonClient : IMCSingletonClient
     {
         if (HttpStatusCode == HttpStatusCode.NotFound)
         {
-            StorageManager.Instance.AUTH.CurrentDevice.Status = DeviceStatus_e.NoDeviceDetected;
+            StorageManager.Instance.AUTH.CurrentDevice.Status = DeviceStatus_e.INACTIVE;
             return;
         }
         else if (HttpStatusCode == HttpStatusCode.Conflict)
         {
-            StorageManager.Instance.AUTH.CurrentDevice.Status = DeviceStatus_e.Banned;
+            StorageManager.Instance.AUTH.CurrentDevice.Status = DeviceStatus_e.BLOCKED;
             return;
         }
 
-        StorageManager.Instance.AUTH.CurrentDevice.Status = DeviceStatus_e.Online;
+        StorageManager.Instance.AUTH.CurrentDevice.Status = DeviceStatus_e.ACTIVE;
     }
 
     void UpdateHeaderLocale()
@@ -1040,7 +1043,7 @@ public class MCSingletonClient : IMCSingletonClient
                     if (contentResult.Length > 0)
                     {
                         File.WriteAllBytes(StorageManager.Instance.CONFIGS.SUPPORT_FILE_PATH, contentResult);
-                        RegManager.SetPropValue(MCRegKey_e.SupportfileLocation, StorageManager.Instance.CONFIGS.SUPPORT_FILE_PATH);
+                        RegManager.SetPropValue(MCRegKey_e.SupportFilePath, StorageManager.Instance.CONFIGS.SUPPORT_FILE_PATH);
                     }
                     else
                         await SendLog(new Log
@@ -1107,7 +1110,7 @@ public class MCSingletonClient : IMCSingletonClient
                 var content = await response.Content.ReadFromJsonAsync<string>(JsonOptions)
                     .ConfigureAwait(false)
                     ?? string.Empty;
-                RegManager.SetPropValue(MCRegKey_e.DeviceId, content);
+                RegManager.SetPropValue(MCRegKey_e.UID, content);
                 StorageManager.Instance.AUTH.CurrentDevice.Id = Guid.Parse(content);
             }
         }
@@ -1188,14 +1191,14 @@ public class MCSingletonClient : IMCSingletonClient
 
                     if (installerBytes != null && installerBytes.Length > 0)
                     {
-                        var prevInstallerPath = RegManager.GetPropValue(MCRegKey_e.InstallerPath);
+                        var prevInstallerPath = RegManager.GetPropValue(MCRegKey_e.PendingInstallationPath);
                         if (File.Exists(prevInstallerPath))
                             File.Delete(prevInstallerPath);
 
                         var tempInstallerPath = Path.Combine(Path.GetTempPath(), $"sybetia_setup_{Guid.NewGuid()}.exe");
                         File.WriteAllBytes(tempInstallerPath, installerBytes);
 
-                        RegManager.SetPropValue(MCRegKey_e.InstallerPath, tempInstallerPath);
+                        RegManager.SetPropValue(MCRegKey_e.PendingInstallationPath, tempInstallerPath);
                         return true;
                     }
                 }
@@ -1305,8 +1308,8 @@ public class MCSingletonClient : IMCSingletonClient
 
                     var notification = new Notification
                     {
-                        Category = NotificationCategories_e.Custom,
-                        Importance = NotificationImportance_e.Elevated,
+                        Category = NotificationCategories_e.ISSUES,
+                        Importance = NotificationImportance_e.High,
                         Title = issueTitle,
                         Description = LocalesManager.InjectPropertyValues(LocalesManager.CurrentLocale.SECTIONS.SUPPORT.ISSUE_REFUSED_AND_REOPENED_MESSAGE, keyValues)
                     };

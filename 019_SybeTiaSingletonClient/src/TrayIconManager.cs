@@ -14,7 +14,6 @@ using SybeTia.CCLib.Interface;
 using SybeTia.CCLib.Helpers;
 using SybeTia.CLib;
 using SybeTia.CLib.Helpers;
-using SybeTia.CLib.SettingsClasses;
 using SybeTia.Arauto.SharedLib;
 using SybeTia.CCLib;
 
@@ -375,13 +374,13 @@ namespace SybeTia.SingletonClient
                 {
                     // Assumes MCContext.SERVICE and its CLIENT are set; if not, the catch block
                     // below would hit the same null.
-                    await MCContext.SERVICE!.CLIENT!.Logger.RegisterNewLog(response.ErrorMessage ?? response.ToString() ?? "no error message", "MC-SERVICE-TRAYICONMANAGER-OPENAPP-RESPONSE", LogCategory_e.General);
+                    await MCContext.SERVICE!.CLIENT!.Logger.RegisterNewLog(response.ErrorMessage ?? response.ToString() ?? "no error message", "MC-SERVICE-TRAYICONMANAGER-OPENAPP-RESPONSE", LogCategory_e.Information);
                     ShowBalloonTip("Error", "Failed to open application", ToolTipIcon.Error);
                 }
             }
             catch (Exception ex)
             {
-                await MCContext.SERVICE!.CLIENT!.Logger.RegisterNewLog(ex.ToString(), "MC-SERVICE-TRAYICONMANAGER-OPENAPP", LogCategory_e.General);
+                await MCContext.SERVICE!.CLIENT!.Logger.RegisterNewLog(ex.ToString(), "MC-SERVICE-TRAYICONMANAGER-OPENAPP", LogCategory_e.Information);
                 ShowBalloonTip("Error", "Failed to open application", ToolTipIcon.Error);
             }
         }
@@ -419,13 +418,13 @@ namespace SybeTia.SingletonClient
                 }
                 else
                 {
-                    await MCContext.SERVICE!.CLIENT!.Logger.RegisterNewLog(response.ErrorMessage ?? response.ToString() ?? "no error message", "MC-SERVICE-TRAYICONMANAGER-RESTART-RESPONSE", LogCategory_e.General);
+                    await MCContext.SERVICE!.CLIENT!.Logger.RegisterNewLog(response.ErrorMessage ?? response.ToString() ?? "no error message", "MC-SERVICE-TRAYICONMANAGER-RESTART-RESPONSE", LogCategory_e.Information);
                     ShowBalloonTip("Error", "Failed to restart service", ToolTipIcon.Error);
                 }
             }
             catch (Exception ex)
             {
-                await MCContext.SERVICE!.CLIENT!.Logger.RegisterNewLog(ex.ToString(), "MC-SERVICE-TRAYICONMANAGER-RESTART", LogCategory_e.General);
+                await MCContext.SERVICE!.CLIENT!.Logger.RegisterNewLog(ex.ToString(), "MC-SERVICE-TRAYICONMANAGER-RESTART", LogCategory_e.Information);
                 ShowBalloonTip("Error", "Failed to restart service", ToolTipIcon.Error);
             }
         }
@@ -583,7 +582,7 @@ namespace SybeTia.SingletonClient
     // ViewModel for MVVM binding
     public class TrayIconViewModel : INotifyPropertyChanged
     {
-        private DeviceStatus_e _deviceStatus = DeviceStatus_e.NOT_LOGGED;
+        private DeviceStatus_e _deviceStatus = DeviceStatus_e.OFFLINE;
         private bool _arautoConnected;
         private int _runningAppInstances;
         private string _serviceStatus = "Initializing...";
@@ -610,9 +609,9 @@ namespace SybeTia.SingletonClient
         /// </summary>
         public string DeviceStatusText => _deviceStatus switch
         {
-            DeviceStatus_e.LOGGED_IN => "Active",
+            DeviceStatus_e.ACTIVE or DeviceStatus_e.NeedLicense or DeviceStatus_e.CustomLicense or DeviceStatus_e.FullLicensed => "Active",
             DeviceStatus_e.GUEST => "Guest",
-            DeviceStatus_e.NOT_LOGGED => "Offline",
+            DeviceStatus_e.OFFLINE => "Offline",
             DeviceStatus_e.OBSOLETE => "Obsolete",
             _ => "Unknown"
         };

@@ -11,7 +11,6 @@ namespace SybeTia.CCLib.Const
         CurrentLocale, Session, InstallationPath, SupportFilePath,
         PendingIssue, Favorites, AutomaticUpdatesVerification, UpdateType, PendingInstallationPath,
         LastIssuesEvaluationDates, LastCheckForUpdatesDate, LastCheckedDate, LastNotifiedDate, SnoozeUntilDate, DecoderCharSeparatorID,
-        IsLastVersionSecurityUpdate,
         DAMS_DIRECTORY //Folder opened by SettingsViewModel.UpdateNow
     }
 }

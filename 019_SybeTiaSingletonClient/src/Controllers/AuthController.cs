@@ -1,10 +1,8 @@
 using Microsoft.Toolkit.Uwp.Notifications;
-using SybeTia.CLib.Model.LogIn;
 using SybeTia.CCLib.Helpers;
 using SybeTia.CCLib.Interface;
 using System;
 using System.Threading.Tasks;
-using static SybeTia.CLib.Const.CModels;
 using Microsoft.Win32;
 using ToastNotificationManagerCompat = Microsoft.Toolkit.Uwp.Notifications.ToastNotificationManagerCompat;
 

@@ -38,7 +38,17 @@ namespace SybeTia.SingletonClient.Controllers {
             }
         }
 
+        /// <summary>
+        /// Asks the hub for the newest version of the chosen update type; the answer
+        /// (version:checkForUpdates:response) comes back to the singleton client.
+        /// </summary>
         public async Task CheckForUpdates() {
+            var request = new SybeTia.Arauto.SharedLib.ArautoMessage {
+                SenderName = "SingletonClient",
+                EventName = "version:checkForUpdates"
+            };
+            request.SetContent(new GetVersionRequestFilter { FilterTypes = [RegManager.GetPropValue<MCVersionType_e>(MCRegKey_e.UpdateType)] });
+            await _MCSingletonClient._mediator.SendToArautoAsync(request);
         }
 
         /// <summary>
@@ -84,7 +94,7 @@ namespace SybeTia.SingletonClient.Controllers {
 
                 if (parsedArgs.TryGetValue("UpdateAction", out var payloadAction)) {
                     if (string.Equals(payloadAction, "Now", StringComparison.OrdinalIgnoreCase)) {
-                        _ = RegManager.GetPropValue<MCVersionType_e>(MCRegKey_e.VersionType);
+                        _ = RegManager.GetPropValue<MCVersionType_e>(MCRegKey_e.UpdateType);
 
                         var updateMessage = new SybeTia.Arauto.SharedLib.ArautoMessage {
                             SenderName = "SingletonClient",

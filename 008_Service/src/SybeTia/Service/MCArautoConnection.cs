@@ -112,7 +112,7 @@ namespace SybeTia.Service
                 bool deviceIsOnline = false;
                 try
                 {
-                    // The device is ready only when it exists, its status is not AUT, and the
+                    // The device is ready only when it exists, its status is not OFFLINE, and the
                     // session holds a non-empty "Bearer" token. Anything else, including an
                     // exception while checking, means polling again after the short delay.
                     var currentDevice = SybeTia.CCLib.Storage.StorageManager.Instance.AUTH.CurrentDevice;
@@ -120,7 +120,7 @@ namespace SybeTia.Service
                     {
                         Console.WriteLine("CurrentDevice not yet initialized. Waiting...");
                     }
-                    else if (currentDevice.Status == SybeTia.CLib.Const.DeviceStatus_e.AUT)
+                    else if (currentDevice.Status == SybeTia.CLib.Const.DeviceStatus_e.OFFLINE)
                     {
                         Console.WriteLine("Device is OFFLINE. Waiting for authentication...");
                     }
@@ -133,7 +133,7 @@ namespace SybeTia.Service
                         string token = currentDevice.SessionContext["Bearer"];
                         // The token is written to the registry before connecting so it is in place
                         // when StartAsync runs.
-                        RegManager.SetPropValue(MCRegKey_e.AUTH_TOKEN, token);
+                        RegManager.SetPropValue(MCRegKey_e.Session, token);
                         deviceIsOnline = true;
                         Console.WriteLine($"Device is {currentDevice.Status}. Session token available. Ready to connect.");
                     }

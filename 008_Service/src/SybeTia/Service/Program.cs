@@ -10,7 +10,7 @@ namespace SybeTia.Service
 {
     public class Program
     {
-        public static async Task Main(string[] args)
+        public static void Main(string[] args)
         {
             // Named mutex so only one copy of the service runs. A second process finds it already
             // taken and exits at once.
@@ -21,7 +21,7 @@ namespace SybeTia.Service
             try
             {
                 // Add a delay to allow the application to be able to start in case of being launched automatically at system startup
-                await Task.Delay(TimeSpan.FromSeconds(30));
+                Thread.Sleep(TimeSpan.FromSeconds(30));
                 var builder = Host.CreateApplicationBuilder(args);
                 builder.Services.AddSingleton<IArautoMediator, ArautoMediator>();
                 builder.Services.AddSingleton<MCService>();
@@ -31,7 +31,8 @@ namespace SybeTia.Service
                 builder.Services.AddHostedService(sp => sp.GetRequiredService<MCService>());
                 builder.Services.AddHostedService<MCArautoConnection>();
                 var host = builder.Build();
-                await host.RunAsync();
+                // Run blocks on this thread, which owns the mutex released below.
+                host.Run();
             }
             finally
             {
