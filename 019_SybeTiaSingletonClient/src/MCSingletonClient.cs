@@ -495,7 +495,9 @@ public class MCSingletonClient : IMCSingletonClient
                 };
             }
 
-            if (!_updaterServiceManager.IsServiceInstalled())
+            // Off Windows there is no service manager: the updater runs as a console host and
+            // is reached through its pipe alone.
+            if (OperatingSystem.IsWindows() && !_updaterServiceManager.IsServiceInstalled())
             {
                 response.Message = "Updater service isn't intalled";
                 response.ErrorDetails = "Updater service not installed";
@@ -505,7 +507,7 @@ public class MCSingletonClient : IMCSingletonClient
                 return;
             }
 
-            if (!_updaterServiceManager.IsServiceRunning())
+            if (OperatingSystem.IsWindows() && !_updaterServiceManager.IsServiceRunning())
             {
                 _updaterServiceManager.StartService();
                 await Task.Delay(500);
@@ -671,6 +673,9 @@ public class MCSingletonClient : IMCSingletonClient
 
             var followupExePath = Path.Combine(tempRoot, Path.GetFileName(sourceExe));
             File.Copy(sourceExe, followupExePath, true);
+            // The window needs its configuration and the libraries it loads beside it.
+            foreach (var dependency in Directory.GetFiles(sourceFolder, "*.dll").Append(sourceExe + ".config").Where(File.Exists))
+                File.Copy(dependency, Path.Combine(tempRoot, Path.GetFileName(dependency)), true);
 
             var arguments = $"pipename={requestPayload.PipeName}";
             var followupProcess = ExeManager.ExecuteAppByPathAndGetProcess(
