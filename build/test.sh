@@ -9,6 +9,9 @@ export BACKEND_STUB_DATA_DIR="${BACKEND_STUB_DATA_DIR:-$HOME/.sybetia-backend-st
 
 dotnet build SybeTia.sln
 
+# The database tool's tests read from a local MariaDB (installed and started as root).
+bash build/start-mariadb.sh
+
 dotnet stubs/BackendServer/bin/Debug/net10.0/BackendServer.dll --urls http://127.0.0.1:5080 > /tmp/sybetia-backend.log 2>&1 &
 backend=$!
 trap 'kill $backend 2>/dev/null || true' EXIT

@@ -30,12 +30,9 @@ using SybeTia.CLib.Models;
 using SybeTia.CLib.Const;
 using SybeTia.CCLib.Const;
 using SybeTia.CCLib.Helpers;
-using SybeTia.UserInterface.Interface;
-using SybeTia.CCLib.Models.Client;
 using SybeTia.Addin.Helpers;
 using SybeTia.Addin.Views;
 using SybeTia.UserInterface.Helpers;
-using SybeTia.UserInterface.Views;
 
 namespace SybeTia.Addin
 {
@@ -198,9 +195,10 @@ namespace SybeTia.Addin
         private TaskpaneView mSybeTiaView;
         private TaskpaneView mSybeTiaWebView;
         private MCClient _Client;
-        private WpfInterface _UserInterface;
+        // Held by their non-WPF types, so that this class loads (and registers) where WPF is absent.
+        private IMCUserInterface _UserInterface;
         private UCWebView _UCWebView;
-        private ElementHost _elementHost;
+        private Control _elementHost;
         private MCAppInnerViewManager _AppInnerview;
 
         #endregion
@@ -305,7 +303,7 @@ namespace SybeTia.Addin
                 _Client.Logger.RegisterNewLog(new Log()
                 {
                     Name = $"MCA-MCERESOLVE",
-                    Category = LogCategory_e.ERROR,
+                    Category = LogCategory_e.Error,
                     Value = ex.ToString()
                 });
             }
@@ -382,13 +380,13 @@ namespace SybeTia.Addin
             _elementHost = new ElementHost
             {
                 Dock = DockStyle.Fill,
-                Child = _UserInterface
+                Child = (UIElement)_UserInterface.GetUIElement()
             };
             // The WPF interface is hosted in an ElementHost because the task pane accepts only a
             // native window handle.
             mSybeTiaView.DisplayWindowFromHandlex64(_elementHost.Handle.ToInt64());
 
-            await CLIENT.Connect(MCAppInstanceType_e.BASIC);
+            await CLIENT.Connect(MCAppInstanceType_e.SldWorksAddin);
             await _UserInterface.Connect();
 
             // Not awaited; the 3000 ms delay gives SolidWorks time to settle before the first

@@ -103,8 +103,9 @@ namespace SybeTia.UserInterface
             }
         }
 
-        public void InitializeView(Sections_e section, TabItem tabArea)
+        public void InitializeView(Sections_e section, object contentArea)
         {
+            var tabArea = (TabItem)contentArea;
             // Runs synchronously on the UI thread because tab content is WPF state. If APPINSTANCE
             // is null, nothing runs and the tab keeps its current content.
             MCContext.APPINSTANCE?.USERINTERFACE.Dispatcher.Invoke(() =>

@@ -64,6 +64,13 @@ namespace SybeTia.UserInterface
             SizeChanged += UserInterface_SizeChanged;
             StorageManager.Instance.AUTH.CurrentDevice.OnStatusChanged += OnAuthStatusUpdate;
         }    
+        /// <summary>
+        /// The interface shown as the content of the host window's content control (stand-alone app).
+        /// </summary>
+        public WpfInterface(ContentControl host) : this()
+        {
+            host.Content = this;
+        }
         private void UserInterface_SizeChanged(object sender, SizeChangedEventArgs e) => OnResize_Event(sender,e);      
         /// <summary>
         /// The status event may arrive off the UI thread, so visibility is recomputed through the
@@ -568,7 +575,7 @@ namespace SybeTia.UserInterface
         {
             await IntializeViews();
         }
-        public UIElement GetUIElement()
+        public object GetUIElement()
         {
             return this;
         }

@@ -4,6 +4,7 @@ using SybeTia.CCLib.Interface;
 using SybeTia.CCLib.Models;
 using SybeTia.CCLib.Models.solidworksapi;
 using SybeTia.CCLib.Services;
+using SybeTia.AppInnerView.Lib;
 using SybeTia.Client;
 using SybeTia.UserInterface;
 using SolidWorks.Interop.sldworks;
@@ -61,14 +62,17 @@ namespace SybeTia.App
         {
             var swCreator = new SWCreator();
 
-            mcClient = new MCClient(swCreator);
+            CLIENT = mcClient = new MCClient(swCreator);
+            APPINNERVIEW = new MCAppInnerViewManager();
             // ConfigureAwait(true) keeps the continuation on the UI thread, which the following
             // lines need because they create a WPF control wrapper over AppContent.
             _ = await mcClient.LoadOption().ConfigureAwait(true);
+            SWInstance = swCreator.SWInstance;
+            SWVersion = SWInstance == null ? null : new SWVersion(SWInstance);
             mcUi = new WpfInterface(AppContent);
-            // Publish the interface globally before the client loads, so anything reading
-            // MCContext.USERINTERFACE during mcClient.Load sees it.
-            MCContext.USERINTERFACE = mcUi;
+            // Publish the interface before the client loads, so anything reading
+            // MCContext.APPINSTANCE.USERINTERFACE during mcClient.Load sees it.
+            USERINTERFACE = mcUi;
 
             await mcClient.Load(mcUi).ConfigureAwait(true);
         }

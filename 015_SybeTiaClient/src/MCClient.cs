@@ -4,6 +4,7 @@ using SybeTia.CCLib;
 using SybeTia.CCLib.Const;
 using SybeTia.CCLib.Helpers;
 using SybeTia.CCLib.Interface;
+using SybeTia.CCLib.Services;
 using SybeTia.CCLib.Models;
 using SybeTia.CCLib.Storage;
 using SybeTia.Client.Controllers;
@@ -42,10 +43,39 @@ namespace SybeTia.Client
             Passavante = new PassavanteClient(null);
         }
 
+        private readonly SWCreator? _SWCreator;
+
+        /// <summary>
+        /// The stand-alone app's client, which gets its CAD session from the creator.
+        /// </summary>
+        public MCClient(SWCreator swCreator) : this()
+        {
+            _SWCreator = swCreator;
+        }
+
+        /// <summary>
+        /// Attaches to or starts the CAD application off the caller's thread; false when there is none.
+        /// </summary>
+        public Task<bool> LoadOption() => Task.Run(() =>
+        {
+            try { return _SWCreator?.GetOrCreateSWInstance() != null; }
+            catch (Exception) { return false; }
+        });
+
+        /// <summary>
+        /// Connects as the stand-alone app, then loads the interface's views.
+        /// </summary>
+        public async Task<bool> Load(IMCUserInterface userInterface)
+        {
+            bool connected = await Connect(MCAppInstanceType_e.StandAlone);
+            await userInterface.Connect();
+            return connected;
+        }
+
         public async Task<bool> Connect(MCAppInstanceType_e connType)
         {
-            // No interrumpir si esta siendo usado como Service o Settings
-            if (connType != MCAppInstanceType_e.SERVICE)
+            // No interrumpir si esta siendo usado como aplicación independiente (StandAlone)
+            if (connType != MCAppInstanceType_e.StandAlone)
             {
                 // Si la instancia de solidworks es nulla, salir
                 if (MCContext.APPINSTANCE?.SWInstance == null)
@@ -69,7 +99,7 @@ namespace SybeTia.Client
                     await SendLog(new CLib.Models.Log()
                     {
                         Name = "MCC-CONNECT-PASSAVANTE",
-                        Category = CLib.Const.LogCategory_e.ERROR,
+                        Category = CLib.Const.LogCategory_e.Error,
                         Value = "Failed to connect to MCService after multiple attempts"
                     });
                     return false;
@@ -90,8 +120,8 @@ namespace SybeTia.Client
                 await UpdateConnectionStatus("Loading controllers...");
                 await _DataController.Load();
 
-                // Load executer in solidworks and service apps
-                if (connType == MCAppInstanceType_e.SOLIDWORKS || connType == MCAppInstanceType_e.SERVICE)
+                // Load executer in the solidworks add-in and the stand-alone app
+                if (connType == MCAppInstanceType_e.SldWorksAddin || connType == MCAppInstanceType_e.StandAlone)
                 {
                     await UpdateConnectionStatus("Initializing Automations controller...");
                     _ExecutionController = new ExecutionController(this);
@@ -107,7 +137,7 @@ namespace SybeTia.Client
                 await SendLog(new CLib.Models.Log()
                 {
                     Name = "MCC-CONNECT",
-                    Category = CLib.Const.LogCategory_e.ERROR,
+                    Category = CLib.Const.LogCategory_e.Error,
                     Value = ex.ToString()
                 });
                 return false;
@@ -212,7 +242,7 @@ namespace SybeTia.Client
                     await SendLog(new CLib.Models.Log()
                     {
                         Name = "MCC-PASSAVANTE-CONNECT-ATTEMPT",
-                        Category = CLib.Const.LogCategory_e.WARNING,
+                        Category = CLib.Const.LogCategory_e.Warning,
                         Value = $"Attempt {currentAttempt} failed: {ex.Message}"
                     });
                 }
@@ -259,8 +289,9 @@ namespace SybeTia.Client
             get
             {
                 bool auth = Passavante != null && (
-                    StorageManager.Instance.AUTH.CurrentDevice.Status == CLib.Const.DeviceStatus_e.VALID
-                    || StorageManager.Instance.AUTH.CurrentDevice.Status == CLib.Const.DeviceStatus_e.UPDATING);
+                    StorageManager.Instance.AUTH.CurrentDevice.Status == CLib.Const.DeviceStatus_e.ACTIVE
+                    || StorageManager.Instance.AUTH.CurrentDevice.Status == CLib.Const.DeviceStatus_e.CustomLicense
+                    || StorageManager.Instance.AUTH.CurrentDevice.Status == CLib.Const.DeviceStatus_e.FullLicensed);
                 return auth;
             }
         }
@@ -304,7 +335,7 @@ namespace SybeTia.Client
                                 StorageManager.Instance.SECTIONS.Content.ToList());
 
                             // Adquirir configuraciones
-                            StorageManager.Instance.CONFIGS.SUPPORT_FILE_PATH = RegManager.GetPropValue(MCRegKey_e.LAST_CAD_SUPPORT_REPORT_FILEPATH);
+                            StorageManager.Instance.CONFIGS.SUPPORT_FILE_PATH = RegManager.GetPropValue(MCRegKey_e.SupportFilePath);
 
                         });
 
@@ -411,8 +442,8 @@ namespace SybeTia.Client
 
                         // Adquirir status
                         IssueCreateRequestStatus_e status = issueResponse?.Result != null ?
-                            IssueCreateRequestStatus_e.SUCCESS :
-                            IssueCreateRequestStatus_e.ERROR;
+                            IssueCreateRequestStatus_e.Success :
+                            IssueCreateRequestStatus_e.Failed;
 
                         // Alertar
                         if (issueReturned != null)
@@ -478,7 +509,7 @@ namespace SybeTia.Client
                                     if (favToolsIdx.Contains(toolRead.ID))
                                     {
                                         List<ToolsSections_e> updateList = [.. toolRead.AssociatedSections];
-                                        updateList.Add(ToolsSections_e.FAVORITES);
+                                        updateList.Add(ToolsSections_e.Favourite);
                                         toolRead.AssociatedSections = [.. updateList];
                                     }
                                 }
@@ -829,7 +860,7 @@ namespace SybeTia.Client
                 {
                     Title = LocalesManager.CurrentLocale.SECTIONS.SUPPORT.ISSUE_FORM_ONSUBMIT.NEW_ISSUE_PROCESSING_NOTIFICATION_TITLE,
                     Description = LocalesManager.CurrentLocale.SECTIONS.SUPPORT.ISSUE_FORM_ONSUBMIT.NEW_ISSUE_PROCESSING_NOTIFICATION_DESCRIPTION,
-                    Category = NotificationCategories_e.SUPPORT,
+                    Category = NotificationCategories_e.ISSUES,
                     RegistryDate = DateTime.Now
                 });
                 // Guardar el issue en memoria pendientes a la espera de confirmación

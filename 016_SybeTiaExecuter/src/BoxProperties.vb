@@ -663,18 +663,18 @@ Public Class BoxProperties
         AddCustomProp("Max-Y", Me.Length)
         AddCustomProp("Max-Z", Me.Width)
 
-        ' Values below 1 are written in grams: 0.75 is passed on as 750 with g, and 0 also takes
-        ' this branch.
+        ' Values below 1 are written in grams, rounded to four decimals: 0.75 is written "750 g", and
+        ' 0 also takes this branch.
         If Me.Weight >= 1 Then
-            AddCustomProp("GrossWeight", CStr(SWFunctions.FormatNumber(Me.Weight, "Kg")))
+            AddCustomProp("GrossWeight", CStr(SWFunctions.FormatNumber(Me.Weight)) & " Kg")
         Else
-            AddCustomProp("GrossWeight", CStr(SWFunctions.FormatNumber(Me.Weight * 1000, "g")))
+            AddCustomProp("GrossWeight", CStr(SWFunctions.FormatNumber(Me.Weight * 1000)) & " g")
         End If
 
         If Me.Mass >= 1 Then
-            AddCustomProp("RealWeight", CStr(SWFunctions.FormatNumber(Me.Mass, "Kg")))
+            AddCustomProp("RealWeight", CStr(SWFunctions.FormatNumber(Me.Mass)) & " Kg")
         Else
-            AddCustomProp("RealWeight", CStr(SWFunctions.FormatNumber(Me.Mass * 1000, "g")))
+            AddCustomProp("RealWeight", CStr(SWFunctions.FormatNumber(Me.Mass * 1000)) & " g")
         End If
     End Sub
 

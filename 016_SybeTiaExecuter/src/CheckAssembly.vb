@@ -46,7 +46,7 @@ Public Class CheckAssembly
         Try
             Dim SWDoc As SolidWorks.Interop.sldworks.ModelDoc2 = swApp.ActiveDoc
             If SWDoc.GetType() <> SolidWorks.Interop.swconst.swDocumentTypes_e.swDocASSEMBLY AndAlso SWDoc.GetType() <> SolidWorks.Interop.swconst.swDocumentTypes_e.swDocPART Then
-                _ConsoleView.AddMessage(ExecutionCommonErrorMessagesGenerator.OnlyAvaiableOnSwDocuments(SolidWorks.Interop.swconst.swDocumentTypes_e.swDocSDM))
+                _ConsoleView.AddMessage(ExecutionCommonErrorMessagesGenerator.OnlyAvaiableOnSwDocuments(SolidWorks.Interop.swconst.swDocumentTypes_e.swDocPART, SolidWorks.Interop.swconst.swDocumentTypes_e.swDocASSEMBLY))
             Else
                 _ConsoleView.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.EXECUTION_VERIFYING_CURRENT_DOCUMENT_SUCCEED_MESSAGE)
                 _ConsoleView.AddStep()

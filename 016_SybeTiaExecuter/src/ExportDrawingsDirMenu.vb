@@ -61,7 +61,7 @@ Public Class ExportDrawingsDirMenu
     ''' </summary>
     ''' <param name="SwApp">The SolidWorks instance</param>
     Public Sub Export(ByVal SwApp As SldWorks)
-        swApp = SwApp
+        Me.swApp = SwApp
         ' The total counts every row, ticked or not. AddStep runs for every row, so progress ends
         ' at the total.
         ConsoleView.Reset(dgvFiles.Rows.Count)

@@ -271,15 +271,14 @@ EndOfFile:
     End Sub
 
     Function ReplaceInvalidPathSymbols(path As String) As String
-        ' The first three characters, the drive prefix such as "D:\", are kept out of the
-        ' replacement so the drive colon survives. The path must therefore be at least three
-        ' characters long. Backslash is not in the list, so folder separators stay.
-        Dim nomina As String = Right(path, Len(path) - Len("X:\"))
-        Dim oesa As String = Left(path, Len("X:\"))
+        ' The path root, such as "D:\", is kept out of the replacement so the drive colon
+        ' survives. The folder separators are not replaced either.
+        Dim nomina As String = Right(path, Len(path) - Len(IO.Path.GetPathRoot(path)))
+        Dim oesa As String = Left(path, Len(IO.Path.GetPathRoot(path)))
 
         Dim simboles() As String = {"/", ":", "*", "?", Chr(34), "<", ">", "|"}
 
-        For Each simbol In simboles
+        For Each simbol In simboles.Where(Function(s) s <> IO.Path.DirectorySeparatorChar)
             nomina = Replace(nomina, simbol, "_")
         Next
 

@@ -83,13 +83,13 @@ Public Class IPFConfigInstance
 
     ''' <summary>
     ''' Not saved in the config JSON, so after loading, the getter supplies a fresh
-    ''' ConnectionModel.
+    ''' ConnectionModel, through the setter, so that its edits reset the connection too.
     ''' </summary>
     <JsonIgnore>
     Public Property ConnectionStringBuilder As ConnectionModel
         Get
             If _connectionStringBuilder Is Nothing Then
-                _connectionStringBuilder = New ConnectionModel()
+                Me.ConnectionStringBuilder = New ConnectionModel()
             End If
             Return _connectionStringBuilder
         End Get

@@ -58,7 +58,7 @@ Public Class ImportPropertiesFromDB
             Return _ToolData
         End Get
         Set(value As Tool)
-            value.Title = LocalesManager.CurrentLocale.SECTIONS.TOOLS.BlankDatums.TITLE
+            value.Title = LocalesManager.CurrentLocale.SECTIONS.TOOLS.ImportPropertiesFromDB.TITLE
             _ToolData = value
         End Set
     End Property

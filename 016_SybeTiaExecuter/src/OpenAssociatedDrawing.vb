@@ -136,10 +136,10 @@ Public Class OpenAssociatedDrawing
 
         swSelMgr = model.SelectionManager
 
-        ' This is the folder including its trailing backslash, so "D:\Proj\Top.sldasm" gives
+        ' This is the folder including its trailing separator, so "D:\Proj\Top.sldasm" gives
         ' "D:\Proj\". An unsaved document has an empty path, which makes this empty, and GetFiles
         ' then throws into Execute's Catch.
-        Dim dir As String = Left(model.GetPathName, InStrRev(model.GetPathName, "\"))
+        Dim dir As String = Left(model.GetPathName, InStrRev(model.GetPathName, IO.Path.DirectorySeparatorChar))
         ' Mark -1 counts selections of any mark. With nothing selected, drawings of the active
         ' document itself are searched.
         If swSelMgr.GetSelectedObjectCount2(-1) = 0 Then
@@ -179,7 +179,7 @@ Public Class OpenAssociatedDrawing
 
         ' This searches recursively, and every drawing found has its dependencies read, so run
         ' time grows with the number of drawings in the tree.
-        allDwgFiles = IO.Directory.GetFiles(rootDir, "*.slddrw", IO.SearchOption.AllDirectories).ToList
+        allDwgFiles = IO.Directory.GetFiles(rootDir, "*", IO.SearchOption.AllDirectories).Where(Function(f) f.EndsWith(".slddrw", StringComparison.OrdinalIgnoreCase)).ToList
         dwgFiles = CollectDrawingFilesFromFolder(allDwgFiles, filePath)
         If dwgFiles IsNot Nothing Then
             dwgPaths = dwgFiles
@@ -230,14 +230,14 @@ Public Class OpenAssociatedDrawing
         Dim resolvedPath As String
         Dim fragment As String
 
-        relPath = Split(refPath, "\")
+        relPath = Split(refPath, IO.Path.DirectorySeparatorChar)
         resolvedPath = rootDocPath
-        resolvedPath = Left(resolvedPath, InStrRev(resolvedPath, "\") - 1)
+        resolvedPath = Left(resolvedPath, InStrRev(resolvedPath, IO.Path.DirectorySeparatorChar) - 1)
         For i = UBound(relPath) To 1 Step -1
             ' fragment starts as Nothing, which compares equal to "", so the first piece gets no
             ' leading separator.
-            fragment = relPath(i) & IIf(fragment <> "", "\", "") & fragment
-            Dim candidatePath As String = resolvedPath & "\" & fragment
+            fragment = relPath(i) & IIf(fragment <> "", IO.Path.DirectorySeparatorChar, "") & fragment
+            Dim candidatePath As String = resolvedPath & IO.Path.DirectorySeparatorChar & fragment
             If Dir(candidatePath) <> "" Then
                 Return candidatePath
             End If

@@ -126,7 +126,7 @@ Public Class PartsCountSubAssembly : Implements IMCETool
                         ' If a column with the configured accumulated name already exists, no
                         ' column is inserted and its values are overwritten.
                         If Not AlreadyColumn Then
-                            boolstatus = theTableAnnotation.InsertColumn2(swTableItemInsertPosition_e.swTableItemInsertPosition_Before, PosQTY, AccumulatedQuantityColumnName, 0)
+                            boolstatus = theTableAnnotation.InsertColumn2(swTableItemInsertPosition_e.swTableItemInsertPosition_After, PosQTY, AccumulatedQuantityColumnName, 0)
                             boolstatus = theTableAnnotation.SetColumnType2(PosQTY + 1, 0, True)
                         End If
 

@@ -142,7 +142,7 @@ Class RenameAllParts
                             End If
 
 
-                            newFileName = Left(path, InStrRev(path, "\") - 1) & "\"
+                            newFileName = Left(path, InStrRev(path, IO.Path.DirectorySeparatorChar) - 1) & IO.Path.DirectorySeparatorChar
 
 
                             oldFileName = Replace(swChildComp.GetPathName, "SLDPRT", "SLDDRW")

@@ -98,8 +98,8 @@ Public Class SaveAsIndexingMenu
         If filesCollection.Count = 0 Then
             fileName = RemoveFileExtension(swModel.GetTitle)
         Else
-            ' Collection indexes start at 1, so this takes the last name that Dir returned.
-            fileName = RemoveFileExtension(filesCollection(filesCollection.Count))
+            ' The last name in order, as Dir returns them on Windows; elsewhere Dir keeps no order.
+            fileName = RemoveFileExtension(filesCollection.Cast(Of String).OrderBy(Function(n) n, StringComparer.OrdinalIgnoreCase).Last())
         End If
         convertName(fileName, docID, docVersion, docVariant)
         ' A part at 9999 or an assembly at 999 moves to the next ID letter, and Z wraps to A. For
@@ -144,7 +144,7 @@ Public Class SaveAsIndexingMenu
         If Not FolderPath = NewValue Then
             filesCollection = New Collection
             FolderPath = NewValue
-            ' FolderPath ends with "\", so this takes the last three characters of the folder
+            ' FolderPath ends with a separator, so this takes the last three characters of the folder
             ' name. For example, "C:\Work\XYZ\" gives "XYZ".
             docName = Mid(FolderPath, Len(FolderPath) - 3, 3)
 
@@ -202,7 +202,7 @@ Public Class SaveAsIndexingMenu
 
         ' Drawings and the case of no open document end here.
         If swModel Is Nothing = True OrElse swModel.GetType = swDocumentTypes_e.swDocDRAWING Then
-            ConsoleView.AddMessage(ExecutionCommonErrorMessagesGenerator.OnlyAvaiableOnSwDocuments(swDocumentTypes_e.swDocDRAWING), Color.Red)
+            ConsoleView.AddMessage(ExecutionCommonErrorMessagesGenerator.OnlyAvaiableOnSwDocuments(swDocumentTypes_e.swDocPART, swDocumentTypes_e.swDocASSEMBLY), Color.Red)
             Exit Sub
         End If
 
@@ -228,7 +228,7 @@ Public Class SaveAsIndexingMenu
                 objFolder = New System.IO.DirectoryInfo(fBrowser.SelectedPath)
 
                 If objFolder.Name.Length >= 3 Then
-                    FolderPath = objFolder.FullName & "\"
+                    FolderPath = objFolder.FullName & IO.Path.DirectorySeparatorChar
                     ' Here the first three characters are used, uppercased. The other paths take
                     ' the last three characters.
                     docName = UCase(objFolder.Name.ToString.Substring(0, 3))
@@ -240,7 +240,7 @@ Public Class SaveAsIndexingMenu
         Else
             ' For example, "C:\a\b.SLDPRT" gives ".SLDPRT".
             FileExtension = "." & Strings.Right(PathAux, Len(PathAux) - InStrRev(PathAux, ".", , vbBinaryCompare))
-            FolderPath = Strings.Left(PathAux, InStrRev(PathAux, "\", , vbBinaryCompare))
+            FolderPath = Strings.Left(PathAux, InStrRev(PathAux, IO.Path.DirectorySeparatorChar, , vbBinaryCompare))
             docName = Mid(FolderPath, Len(FolderPath) - 3, 3)
             result = -1
             fileNameAUX = Dir(FolderPath & "*" & FileExtension, vbNormal)

@@ -184,29 +184,25 @@ END_LABEL:
         If Right(outDir, 1) = "\" Then
             outDir = Left(outDir, Len(outDir) - 1)
         End If
-        Dim ReturnValue = ReplaceInvalidPathSymbols($"{outDir}\{body.Name}.sldprt")
+        Dim ReturnValue = IO.Path.Combine(outDir, ReplaceInvalidPathSymbols($"{body.Name}.sldprt"))
         Return ReturnValue
     End Function
     ''' <summary>
-    ''' Expects a drive-rooted path. The first three characters, such as "C:\", are kept unchanged,
-    ''' because the colon there must survive. For example, "C:\Out\Cut&lt;1&gt;.sldprt" becomes
-    ''' "C:\Out\Cut_1_.sldprt".
+    ''' Replaces the characters a file name may not hold. For example, "Cut&lt;1&gt;.sldprt" becomes
+    ''' "Cut_1_.sldprt".
     ''' </summary>
     Public Function ReplaceInvalidPathSymbols(path As String) As String
-        Dim fileName As String = Right(path, Len(path) - Len("X:\"))
-        Dim dirName As String = Left(path, Len("X:\"))
-        ' Backslash is not in this list, so folder separators after the root are kept.
+        Dim fileName As String = path
         Dim invalidSymbols = New List(Of String) From {"/", ":", "*", "?", Chr(34), "<", ">", "|"}
         For Each Symbol In invalidSymbols
             fileName = Replace(fileName, Symbol, "_")
         Next
-        Dim ReturnValue As String = dirName & fileName
-        Return ReturnValue
+        Return fileName
     End Function
 
 
     Public Sub Load(SwApp As SldWorks) Implements IMCETool.Load
-        swApp = SwApp
+        Me.swApp = SwApp
     End Sub
     Public Function GetConsoleView() As Object Implements IMCETool.GetConsoleView
         Return _ConsoleView

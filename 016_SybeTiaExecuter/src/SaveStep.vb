@@ -170,7 +170,7 @@ Class SaveSTEP : Implements IMCETool
         _ConsoleView.Finish()
     End Sub
     Public Sub Load(SwApp As SldWorks) Implements IMCETool.Load
-        swApp = SwApp
+        Me.swApp = SwApp
     End Sub
     Public Function GetConsoleView() As Object Implements IMCETool.GetConsoleView
         Return _ConsoleView

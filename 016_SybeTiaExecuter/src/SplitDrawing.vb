@@ -147,7 +147,7 @@ Public Class SplitDrawing
                     _ConsoleView.AddMessage(LocalesManager.InjectPropertyValues(LocalesManager.CurrentLocale.SECTIONS.TOOLS.TREATMENT_IN_PROGRESS, TrgtMsg))
 
                     ' Get base name without sheet
-                    Dim pureName = Right(DrawPath, Len(DrawPath) - InStrRev(DrawPath, "\"))
+                    Dim pureName = Path.GetFileName(DrawPath)
                     ' Example: "C:\Jobs\Frame.SLDDRW" gives "Frame", and sheet "Sheet2" then
                     ' gives OUTPUT_FOLDER & "Frame-Sheet2.SLDDRW".
                     pureName = Replace(pureName, ".SLDDRW", "")

@@ -106,21 +106,6 @@ Partial Class UserControlExportProjectFiles
         ' 4. Bind the DataGridView control to the BindingSource
         ' component.
         dgFiles.DataSource = BINDING_PART_FILES_SOURCE
-        ' The lookups below find columns by property name, so they rely on the columns already
-        ' created from the data source.
-        dgFiles.AutoGenerateColumns = False
-        SetColumnsReadOnlyBasedOnAttributes()
-
-        ' Configurar os cabeçalhos das colunas conforme o dicionário em EPPartFile
-        Dim HEADER_INSTANCES = EPPartFile.GetColumnHeaders()
-
-
-        '******************************************************************************
-        For Each column As DataGridViewColumn In dgFiles.Columns
-            If HEADER_INSTANCES.ContainsKey(column.DataPropertyName) Then
-                column.HeaderText = HEADER_INSTANCES(column.DataPropertyName)
-            End If
-        Next
     End Sub
 
     Sub SetColumnsReadOnlyBasedOnAttributes()
@@ -767,6 +752,23 @@ Partial Class UserControlExportProjectFiles
     End Sub
 
     Private Async Sub UserControl_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        ' The columns are set once the grid sits in its window: Mono builds the bound columns
+        ' again when the grid is placed, and keeps them only while AutoGenerateColumns is on.
+        ' The lookups below find columns by property name, so they rely on the columns already
+        ' created from the data source.
+        dgFiles.AutoGenerateColumns = False
+        SetColumnsReadOnlyBasedOnAttributes()
+
+        ' Configurar os cabeçalhos das colunas conforme o dicionário em EPPartFile
+        Dim HEADER_INSTANCES = EPPartFile.GetColumnHeaders()
+
+
+        '******************************************************************************
+        For Each column As DataGridViewColumn In dgFiles.Columns
+            If HEADER_INSTANCES.ContainsKey(column.DataPropertyName) Then
+                column.HeaderText = HEADER_INSTANCES(column.DataPropertyName)
+            End If
+        Next
 
         gbSelFiles.Text = LocalesManager.CurrentLocale.SECTIONS.TOOLS.ExportProjectFiles.FILES_TO_EXPORT_TITLE
         rbSelected.Text = LocalesManager.CurrentLocale.SECTIONS.TOOLS.ExportProjectFiles.LIST_SELECTED_FILES_TITLE

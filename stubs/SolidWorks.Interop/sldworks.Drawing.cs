@@ -51,7 +51,9 @@ namespace SolidWorks.Interop.sldworks
         public int GetNoteCount() => Notes.Count;
         public object GetBendLines() => Sw.Arr(BendLines);
 
-        private IEnumerable<Component2> Components() => (ReferencedDocument as AssemblyDoc)?.AllComponents() ?? Enumerable.Empty<Component2>();
+        /// <summary>An assembly's components; a part shows as its own root component.</summary>
+        private IEnumerable<Component2> Components() => (ReferencedDocument as AssemblyDoc)?.AllComponents()
+            ?? (ReferencedDocument is PartDoc part ? new[] { (Component2)part.ConfigurationManager.ActiveConfiguration.GetRootComponent3(true) } : Enumerable.Empty<Component2>());
         public object GetVisibleComponents() => Sw.Arr(Components().Where(c => !c.IsHidden(true)));
         public int GetVisibleComponentCount() => Components().Count(c => !c.IsHidden(true));
         public object GetVisibleDrawingComponents() => Sw.Arr(Components().Where(c => !c.IsHidden(true)).Select(c => new DrawingComponent { Component = c, View = this }));
@@ -72,6 +74,7 @@ namespace SolidWorks.Interop.sldworks
             if (!(ReferencedDocument is AssemblyDoc assembly)) return null;
             var table = BomTableAnnotation.Of(assembly.AllComponents(), bomType);
             Tables.Add(table);
+            Sheet?.Drawing?.AddFeature(table.BomFeature);
             return table;
         }
 

@@ -119,7 +119,8 @@ namespace SolidWorks.Interop.sldworks
         public string Name { get; set; }
         internal Body2 Body { get; set; }
         public bool Select2(bool append, int mark) => Body?.Document?.SelectionManager.Add(this, append, mark) ?? false;
-        public bool Select4(bool append, SelectData data) => Body?.Document?.SelectionManager.Add(this, append, data?.Mark ?? 0, data?.View) ?? false;
+        /// <summary>Selects the entity in its part, or in the drawing of the view given.</summary>
+        public bool Select4(bool append, SelectData data) => ((ModelDoc2)data?.View?.Sheet?.Drawing ?? Body?.Document)?.SelectionManager.Add(this, append, data?.Mark ?? 0, data?.View) ?? false;
         public object GetBody() => Body;
 
         /// <summary>A point of a selected object, for measuring and dimensioning.</summary>
@@ -388,7 +389,14 @@ namespace SolidWorks.Interop.sldworks
             return _doc.AddFeature(feature);
         }
 
-        public Feature InsertWeldmentFeature() => _doc.AllFeatures().Any(f => f.TypeName == "WeldmentFeature") ? null : _doc.AddFeature(new Feature { Name = "Weldment", TypeName = "WeldmentFeature" });
+        /// <summary>Makes the part a weldment: its bodies outside a cut list are grouped by geometry into cut-list folders.</summary>
+        public Feature InsertWeldmentFeature()
+        {
+            if (_doc.AllFeatures().Any(f => f.TypeName == "WeldmentFeature")) return null;
+            var feature = _doc.AddFeature(new Feature { Name = "Weldment", TypeName = "WeldmentFeature" });
+            (_doc as PartDoc)?.AddCutListFolders();
+            return feature;
+        }
 
         /// <summary>Extrudes the active sketch into a body as deep as given, and closes the sketch.</summary>
         public Feature FeatureExtrusion2(bool sd, bool flip, bool dir, int t1, int t2, double d1, double d2, bool dchk1, bool dchk2, bool ddir1, bool ddir2, double dang1, double dang2, bool offsetReverse1, bool offsetReverse2, bool translateSurface1, bool translateSurface2, bool merge, bool useFeatScope, bool useAutoSelect, int t0, double startOffset, bool flipStartOffset)
@@ -401,6 +409,7 @@ namespace SolidWorks.Interop.sldworks
             box[5] = Math.Max(box[5], box[2] + d1);
             var feature = _doc.AddFeature(new Feature { Name = "Boss-Extrude" + (_doc.Features.Count(f => f.TypeName == "Extrusion") + 1), TypeName = "Extrusion" });
             if (_doc is PartDoc part) feature.Bodies.Add(part.AddBody(new Body2 { Name = feature.Name, Box = box }));
+            _doc.SelectionManager.Add(feature, false, 0);
             return feature;
         }
     }
@@ -411,7 +420,8 @@ namespace SolidWorks.Interop.sldworks
         public List<string> Equations { get; } = new List<string>();
         /// <summary>The indexes of the equations that don't solve.</summary>
         public HashSet<int> Broken { get; } = new HashSet<int>();
-        public int Status => Broken.Count > 0 ? -1 : 0;
+        /// <summary>-1 when the equation last read through Value doesn't solve.</summary>
+        public int Status { get; internal set; }
         public int GetCount() => Equations.Count;
         public string get_Equation(int index) => Equations[index];
         public EquationValues Value => new EquationValues(this);
@@ -430,7 +440,14 @@ namespace SolidWorks.Interop.sldworks
         private readonly EquationMgr _equations;
         internal EquationValues(EquationMgr equations) { _equations = equations; }
         /// <summary>The equation's value; NaN when it doesn't solve.</summary>
-        public double this[int index] => _equations.Broken.Contains(index) ? double.NaN : double.TryParse(_equations.Equations[index].Split('=').Last().Trim(), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out var value) ? value : double.NaN;
+        public double this[int index]
+        {
+            get
+            {
+                _equations.Status = _equations.Broken.Contains(index) ? -1 : 0;
+                return _equations.Broken.Contains(index) ? double.NaN : double.TryParse(_equations.Equations[index].Split('=').Last().Trim(), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out var value) ? value : double.NaN;
+            }
+        }
     }
 
     /// <summary>Mass properties of the document's solid bodies, from their boxes and the document's density.</summary>
@@ -549,7 +566,7 @@ namespace SolidWorks.Interop.sldworks
         public bool PreserveGeometryReferences { get; set; }
     }
 
-    /// <summary>PDF export settings: which sheets.</summary>
+    /// <summary>PDF export settings: which sheets. The PDF has a blank page per sheet; its subject names the sheets.</summary>
     public partial class ExportPdfData
     {
         private object _sheets;
@@ -567,8 +584,15 @@ namespace SolidWorks.Interop.sldworks
                 : _which == (int)swExportDataSheetsToExport_e.swExportData_ExportCurrentSheet ? new List<string> { drawing.IGetCurrentSheet()?.Name }
                 : _which == (int)swExportDataSheetsToExport_e.swExportData_ExportSpecifiedSheets ? (_sheets as System.Collections.IEnumerable)?.Cast<object>().Select(s => s.ToString()).ToList() ?? new List<string>()
                 : drawing.Sheets.Select(s => s.Name).ToList();
+            if (names.Count == 0) return false;
             Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(path)));
-            File.WriteAllLines(path, new[] { $"{doc.GetTitle()}" }.Concat(names.Select(n => $"page {n}")));
+            using (var pdf = new PdfSharp.Pdf.PdfDocument())
+            {
+                pdf.Info.Title = doc.GetTitle();
+                pdf.Info.Subject = string.Join(", ", names);
+                foreach (var name in names) pdf.AddPage();
+                pdf.Save(path);
+            }
             return true;
         }
     }
@@ -583,7 +607,8 @@ namespace SolidWorks.Interop.sldworks
 
         private void Toggle(bool is3D)
         {
-            if (ActiveSketch != null) { ActiveSketch = null; return; }
+            // Closing leaves the sketch selected, as the CAD system does.
+            if (ActiveSketch != null) { _doc.SelectionManager.Add(ActiveSketch, false, 0); ActiveSketch = null; return; }
             var kind = is3D ? "3DProfileFeature" : "ProfileFeature";
             var sketch = new Sketch { Name = (is3D ? "3DSketch" : "Sketch") + (_doc.Features.Count(f => f.TypeName == kind) + 1), TypeName = kind, ThreeD = is3D };
             _doc.AddFeature(sketch);
@@ -631,11 +656,11 @@ namespace SolidWorks.Interop.sldworks
             return Enumerable.Range(0, 4).Select(i => (object)CreateLine(corners[i][0], corners[i][1], corners[i][2], corners[(i + 1) % 4][0], corners[(i + 1) % 4][1], corners[(i + 1) % 4][2])).ToArray();
         }
 
-        /// <summary>Copies the selected edges into the active sketch.</summary>
+        /// <summary>Copies the selected edges and sketch segments into the active sketch.</summary>
         public bool SketchUseEdge3(bool chain, bool innerLoops)
         {
-            var edges = _doc.SelectionManager.Objects.OfType<Edge>().Where(e => e.Curve != null).ToList();
-            foreach (var edge in edges) Add(new SketchSegment { Curve = edge.Curve });
+            var edges = _doc.SelectionManager.Objects.Select(o => (o as Edge)?.Curve ?? (o as SketchSegment)?.Curve).Where(c => c != null).ToList();
+            foreach (var edge in edges) Add(new SketchSegment { Curve = edge });
             return edges.Count > 0 && ActiveSketch != null;
         }
     }

@@ -9,7 +9,7 @@ namespace SolidWorks.Interop.sldworks
     public partial class SldWorks
     {
         public List<ModelDoc2> Documents { get; } = new List<ModelDoc2>();
-        public object ActiveDoc { get; set; }
+        public object ActiveDoc { get => _activeDoc; set { if (_activeDoc == value) return; _activeDoc = value; OnActiveDocChanged(); } }
         public Dictionary<string, object> AddIns { get; } = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
         public Dictionary<int, int> UserPreferenceIntegerValues { get; } = new Dictionary<int, int>();
         public Dictionary<int, bool> UserPreferenceToggles { get; } = new Dictionary<int, bool>();
@@ -53,13 +53,15 @@ namespace SolidWorks.Interop.sldworks
         public ModelDoc2 OpenDoc6(string fileName, int type, int options, string configuration, ref int errors, ref int warnings)
         {
             var doc = Find(fileName);
+            var opened = doc == null;
             if (doc == null)
             {
                 if (!File.Exists(fileName)) { errors = 2; return null; }
-                doc = ModelDoc2.Create((swDocumentTypes_e)type, fileName);
+                doc = ModelDoc2.Read((swDocumentTypes_e)type, fileName);
             }
             errors = 0;
             AddDocument(doc);
+            if (opened) NotifyFileOpened(doc, fileName);
             if (!string.IsNullOrEmpty(configuration)) doc.ShowConfiguration2(configuration);
             return doc;
         }
@@ -97,6 +99,7 @@ namespace SolidWorks.Interop.sldworks
             if (doc == null) return;
             Documents.Remove(doc);
             if (ActiveDoc == doc) ActiveDoc = Documents.LastOrDefault();
+            NotifyFileClosed(doc, name);
         }
 
         public void QuitDoc(string name) => CloseDoc(name);
@@ -109,15 +112,19 @@ namespace SolidWorks.Interop.sldworks
             var doc = ModelDoc2.Create(type, "");
             doc.Title = (type == swDocumentTypes_e.swDocPART ? "Part" : type == swDocumentTypes_e.swDocASSEMBLY ? "Assem" : "Draw") + (Documents.Count + 1);
             if (doc is DrawingDoc drawing) drawing.Sheets.Add(new Sheet { Name = "Sheet1" });
-            return AddDocument(doc);
+            AddDocument(doc);
+            NotifyFileNew(doc, templateName);
+            return doc;
         }
 
         public ModelDoc2 INewDocument2(string templateName, int paperSize, double width, double height) => NewDocument(templateName, paperSize, width, height);
 
-        /// <summary>Name and path of each document that the open document at the path references.</summary>
+        /// <summary>Name and path of each document that the document at the path references, open or as saved by this stand-in.</summary>
         public object GetDocumentDependencies2(string document, bool traverseFlag, bool searchFlag, bool addReadOnlyInfo)
         {
             var doc = Find(document);
+            if (doc == null && File.Exists(document))
+                return Sw.Arr(File.ReadAllLines(document).Where(l => l.StartsWith("reference ")).Select(l => l.Substring(10)).SelectMany(p => new[] { Path.GetFileName(p), p }));
             if (doc == null) return null;
             var refs = doc.References().Where(r => r != null).Distinct().ToList();
             return refs.Count == 0 ? null : refs.SelectMany(r => new[] { r.GetTitle(), r.GetPathName() }).ToArray();
@@ -279,10 +286,11 @@ namespace SolidWorks.Interop.sldworks
 
         public void ClearSelection2(bool all) => SelectionManager.Clear();
 
-        /// <summary>Hides or shows the selected features of a kind.</summary>
+        /// <summary>Hides or shows the selected features of a kind; an assembly's selection holds the features of its components selected through it.</summary>
         private void SetSelectedVisible(Func<Feature, bool> kind, bool visible)
         {
-            foreach (var feature in SelectionManager.Objects.OfType<Feature>().Where(kind))
+            var docs = new[] { this }.Concat((this as AssemblyDoc)?.AllComponents().Select(c => c.ModelDoc).Where(d => d != null).Distinct() ?? Enumerable.Empty<ModelDoc2>());
+            foreach (var feature in docs.SelectMany(d => d.SelectionManager.Objects).OfType<Feature>().Where(kind))
                 feature.Visible = (int)(visible ? swVisibilityState_e.swVisibilityStateShown : swVisibilityState_e.swVisibilityStateHide);
         }
 
@@ -299,6 +307,7 @@ namespace SolidWorks.Interop.sldworks
             {
                 switch (obj)
                 {
+                    case BomFeature bom: RemoveFeature(bom); (this as DrawingDoc)?.Sheets.ForEach(s => s.Views.Concat(new[] { s.SheetView }).ToList().ForEach(v => v.Tables.Remove(bom.Table))); break;
                     case Feature feature: RemoveFeature(feature); break;
                     case Component2 component: (component.Parent?.Children ?? (this as AssemblyDoc)?.Components)?.Remove(component); break;
                     case View view: view.Sheet?.Views.Remove(view); break;
@@ -366,7 +375,7 @@ namespace SolidWorks.Interop.sldworks
         public bool SetUserPreferenceStringValue(int preference, string value) { UserPreferenceStringValues[preference] = value; return true; }
         public bool SetUserPreferenceToggle(int preference, bool value) { UserPreferenceToggles[preference] = value; return true; }
 
-        public void GraphicsRedraw2() { }
+        public void GraphicsRedraw2() { foreach (var view in ModelViews) view.Repaint(); }
         public void ViewZoomtofit2() { }
         public void ShowNamedView2(string name, int id) => NamedView = name;
         public bool SetDisplayWhenAdded(bool display) { var previous = DisplayWhenAdded; DisplayWhenAdded = display; return previous; }
@@ -455,7 +464,8 @@ namespace SolidWorks.Interop.sldworks
                 foreach (var name in (object[])configuration.CustomPropertyManager.GetNames() ?? new object[0])
                     text.AppendLine($"  property {name} = {configuration.CustomPropertyManager.Value((string)name)}");
             }
-            foreach (var body in SolidBodies()) text.AppendLine($"body {body.Name}");
+            foreach (var (name, body) in NamedSolidBodies()) text.AppendLine($"body {name}").AppendLine($"  box {string.Join(" ", body.Box.Select(v => v.ToString("R", System.Globalization.CultureInfo.InvariantCulture)))}");
+            foreach (var sheet in (this as DrawingDoc)?.Sheets ?? new List<Sheet>()) text.AppendLine($"sheet {sheet.Name}");
             foreach (var reference in References()) text.AppendLine($"reference {reference.GetPathName()}");
             var folder = Path.GetDirectoryName(Path.GetFullPath(path));
             Directory.CreateDirectory(folder);
@@ -469,13 +479,15 @@ namespace SolidWorks.Interop.sldworks
             errors = string.IsNullOrEmpty(PathName) ? 1 : 0;
             if (errors != 0) return false;
             SaveFlag = false;
+            if ((options & (int)swSaveAsOptions_e.swSaveAsOptions_SaveReferenced) != 0)
+                foreach (var reference in References().Where(r => !string.IsNullOrEmpty(r?.PathName))) reference.Write(reference.PathName);
             return Write(PathName);
         }
 
-        /// <summary>Writes the document at the path; a native format moves the document there unless saved as a copy.</summary>
+        /// <summary>Writes the document at the path, whose extension names the format; a native format moves the document there unless saved as a copy.</summary>
         internal bool SaveAsFile(string path, int options)
         {
-            if (string.IsNullOrEmpty(path) || !Write(path)) return false;
+            if (!Path.HasExtension(path) || !Write(path)) return false;
             var native = TypeOf(path) == (swDocumentTypes_e)GetType() && Path.GetExtension(path).StartsWith(".SLD", StringComparison.OrdinalIgnoreCase);
             if (native && (options & (int)swSaveAsOptions_e.swSaveAsOptions_Copy) == 0) PathName = path;
             return true;
@@ -603,8 +615,11 @@ namespace SolidWorks.Interop.sldworks
         /// <summary>Resolves the lightweight components.</summary>
         public int ResolveAllLightWeightComponents(bool warnUser)
         {
-            foreach (var component in AllComponents().Where(c => c.Suppression == (int)swComponentSuppressionState_e.swComponentLightweight))
+            foreach (var component in AllComponents().Where(c => c.Suppression == (int)swComponentSuppressionState_e.swComponentLightweight).ToList())
+            {
                 component.Suppression = (int)swComponentSuppressionState_e.swComponentFullyResolved;
+                ComponentStateChangeNotify2?.Invoke(component.ModelDoc, component.Name2, (short)swComponentSuppressionState_e.swComponentLightweight, (short)swComponentSuppressionState_e.swComponentFullyResolved);
+            }
             return 0;
         }
 
@@ -759,11 +774,12 @@ namespace SolidWorks.Interop.sldworks
 
         public bool RemoveMaterialProperty(int configOption, object configNames) { _doc.MaterialPropertyValues = null; return true; }
 
-        /// <summary>Renames the document file, keeping its folder and extension.</summary>
+        /// <summary>Renames the file of the selected component's document, else of this one, keeping its folder and extension.</summary>
         public int RenameDocument(string newName)
         {
-            if (string.IsNullOrEmpty(_doc.PathName)) return 1;
-            _doc.PathName = Path.Combine(Path.GetDirectoryName(_doc.PathName), newName + Path.GetExtension(_doc.PathName));
+            var doc = _doc.SelectionManager.Objects.OfType<Component2>().FirstOrDefault()?.ModelDoc ?? _doc;
+            if (string.IsNullOrEmpty(doc.PathName)) return 1;
+            doc.PathName = Path.Combine(Path.GetDirectoryName(doc.PathName), newName + Path.GetExtension(doc.PathName));
             return 0;
         }
 

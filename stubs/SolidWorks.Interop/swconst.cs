@@ -23,7 +23,7 @@ namespace SolidWorks.Interop.swconst
     public enum swCustomInfoType_e { swCustomInfoUnknown = 0, swCustomInfoNumber = 3, swCustomInfoDouble = 5, swCustomInfoYesOrNo = 11, swCustomInfoText = 30, swCustomInfoDate = 64, swCustomInfoNumberUnknown = 65 }
     public enum swCustomPropertyAddOption_e { swCustomPropertyOnlyIfNew = 0, swCustomPropertyDeleteAndAdd = 1, swCustomPropertyReplaceValue = 2 }
     public enum swCustomPropAddOption_e { swCustomPropertyOnlyIfNew = 0, swCustomPropertyDeleteAndAdd = 1, swCustomPropertyReplaceValue = 2 }
-    public enum swCutListType_e { swSolidBodyCutList = 0, swWeldmentCutlist = 1, swSheetmetalCutlist = 2, swGenericCutlist = 3 }
+    public enum swCutListType_e { swSolidBodyCutList = 1, swSheetmetalCutlist = 2, swWeldmentCutlist = 3, swGenericCutlist = 4 }
     public enum swDeleteSelectionOptions_e { swDelete_Absorbed = 1, swDelete_Children = 2 }
     public enum swDimensionTextParts_e { swDimensionTextAll = 0, swDimensionTextPrefix = 1, swDimensionTextSuffix = 2, swDimensionTextCalloutAbove = 3, swDimensionTextCalloutBelow = 4 }
     public enum swDrawingViewTypes_e { swDrawingSheet = 1, swDrawingSectionView = 2, swDrawingDetailView = 3, swDrawingProjectedView = 4, swDrawingAuxiliaryView = 5, swDrawingStandardView = 6, swDrawingNamedView = 7, swDrawingRelativeView = 8 }

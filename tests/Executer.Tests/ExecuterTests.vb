@@ -12,6 +12,10 @@ Imports SybeTia.CLib.Models
 Imports SybeTia.Executer
 Imports Xunit
 
+' The tests share process-wide state (MCContext.APPINSTANCE, the application data folder), so
+' they run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class ExecuterTests
     Private Const SaveStlId As String = "596DC10E-8882-4716-8D73-CE4F018CD296"
     Private Const SaveStepId As String = "FE8DF96C-AA01-49C8-B602-9D70A3048702"
@@ -119,6 +123,7 @@ Public Class TestHost
 
     Public Sub New(app As SldWorks)
         Me.app = app
+        SWVersion = New SWVersion(app)
     End Sub
 
     Public ReadOnly Property CLIENT As IMCClient Implements IMCAppInstance.CLIENT

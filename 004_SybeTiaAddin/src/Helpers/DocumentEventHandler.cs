@@ -136,6 +136,20 @@ namespace SybeTia.Addin.Helpers
         {
             doc = (PartDoc)document;
         }
+
+        public override bool AttachEventHandlers()
+        {
+            doc.DestroyNotify2 += OnDestroy;
+            ConnectModelViews();
+            return true;
+        }
+
+        public override bool DetachEventHandlers()
+        {
+            doc.DestroyNotify2 -= OnDestroy;
+            DisconnectModelViews();
+            return true;
+        }
     }
     [Guid("4DA019F5-16D1-43F8-8F18-1713DB9F2CBC")]
     public class AssemblyEventHandler : DocumentEventHandler
@@ -146,6 +160,22 @@ namespace SybeTia.Addin.Helpers
             : base(modDoc, addin)
         {
             doc = (AssemblyDoc)document;
+        }
+
+        public override bool AttachEventHandlers()
+        {
+            doc.DestroyNotify2 += OnDestroy;
+            doc.ComponentStateChangeNotify2 += ComponentStateChangeNotify2;
+            ConnectModelViews();
+            return true;
+        }
+
+        public override bool DetachEventHandlers()
+        {
+            doc.DestroyNotify2 -= OnDestroy;
+            doc.ComponentStateChangeNotify2 -= ComponentStateChangeNotify2;
+            DisconnectModelViews();
+            return true;
         }
 
         protected int ComponentStateChange(object componentModel, short newCompState)
@@ -202,6 +232,20 @@ namespace SybeTia.Addin.Helpers
         {
             doc = (DrawingDoc)document;
         }
+
+        public override bool AttachEventHandlers()
+        {
+            doc.DestroyNotify2 += OnDestroy;
+            ConnectModelViews();
+            return true;
+        }
+
+        public override bool DetachEventHandlers()
+        {
+            doc.DestroyNotify2 -= OnDestroy;
+            DisconnectModelViews();
+            return true;
+        }
     }
 
 
@@ -230,6 +274,20 @@ namespace SybeTia.Addin.Helpers
         #endregion
 
         #region Event Handlers
+
+        public bool AttachEventHandlers()
+        {
+            mView.DestroyNotify2 += OnDestroy;
+            mView.RepaintNotify += OnRepaint;
+            return true;
+        }
+
+        public bool DetachEventHandlers()
+        {
+            mView.DestroyNotify2 -= OnDestroy;
+            mView.RepaintNotify -= OnRepaint;
+            return true;
+        }
 
         #endregion
 

@@ -2,6 +2,7 @@ using System;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
+using SybeTia.CCLib;
 using SybeTia.UserInterface;
 using System.Runtime.InteropServices;
 using System.Security.Permissions;
@@ -38,6 +39,13 @@ namespace SybeTia.Addin.Views
             this.Controls.Add(elementHost);
 
             #endregion
+        }
+
+        private void UCTaskpaneUI_Load(object sender, EventArgs e)
+        {
+            // Hosts the interface of the running add-in once the control is shown.
+            WpfInstance = MCContext.APPINSTANCE?.USERINTERFACE?.GetUIElement() as WpfInterface;
+            elementHost.Child = WpfInstance;
         }
 
         private void elementHost_PreviewKeyDown(object sender, PreviewKeyDownEventArgs e)

@@ -200,10 +200,13 @@ namespace SybeTia.CLib.Helpers
 
         /// <summary>
         /// "C:\x" counts as absolute; "C:x" and "\x" do not. A UNC path needs at least three
-        /// segments.
+        /// segments. Where "/" separates folders, "/x" counts as absolute too.
         /// </summary>
         private static bool IsAbsoluteWindowsPath(string path)
         {
+            if (Path.DirectorySeparatorChar == '/' && path.StartsWith("/"))
+                return true;
+
             // Case A: classic local path  C:\something
             if (path.Length >= 3 &&
                 char.IsLetter(path[0]) &&

@@ -11,6 +11,7 @@ namespace SybeTia.CCLib.Const
         CurrentLocale, Session, InstallationPath, SupportFilePath,
         PendingIssue, Favorites, AutomaticUpdatesVerification, UpdateType, PendingInstallationPath,
         LastIssuesEvaluationDates, LastCheckForUpdatesDate, LastCheckedDate, LastNotifiedDate, SnoozeUntilDate, DecoderCharSeparatorID,
-        DAMS_DIRECTORY //Folder opened by SettingsViewModel.UpdateNow
+        DAMS_DIRECTORY, //Folder opened by SettingsViewModel.UpdateNow
+        AddinTitle, AddinDescription, StartAtStartup //The add-in's own values, reset at registration
     }
 }

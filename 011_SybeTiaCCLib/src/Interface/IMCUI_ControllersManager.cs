@@ -39,6 +39,6 @@ namespace SybeTia.CCLib.Interface
         /// <summary>
         /// Puts the section's view into the given WPF tab item.
         /// </summary>
-        public void InitializeView(Sections_e section, System.Windows.Controls.TabItem contentArea);
+        public void InitializeView(Sections_e section, object contentArea);
     }
 }

@@ -30,7 +30,7 @@ namespace SybeTia.CCLib.Interface
         /// <summary>
         /// Returns the root WPF element so the host can place it inside its own window.
         /// </summary>
-        public System.Windows.UIElement GetUIElement();
+        public object GetUIElement();
         public void UpdateConnectionStatusMessage(string message);
     }
 }

@@ -7,8 +7,8 @@ using SybeTia.CCLib.Interface;
 namespace SybeTia.Client.Controllers
 {
     /// <summary>
-    /// Sign-in state is held only in AuthStatus; nothing in this class sets it, so LogOut reports
-    /// true only if it is set elsewhere.
+    /// Sign-in state is held only in AuthStatus: the service signs the device in, so LogIn only
+    /// marks the client as signed in and LogOut reports whether it was.
     /// </summary>
     internal class AuthController : IMCClient_AuthController
     {
@@ -24,13 +24,17 @@ namespace SybeTia.Client.Controllers
         #region external
         public async Task<bool> LogIn()
         {
+            this.AuthStatus = true;
             return true;
         }
 
         public async Task<bool> LogOut()
         {            
             if(this.AuthStatus)
+            {
+                this.AuthStatus = false;
                 return true;
+            }
             return false;
         }
         #endregion

@@ -35,34 +35,34 @@ namespace SybeTia.Client.Controllers
         {
             switch (targetSection)
             {
-                case Sections_e.LISCENSES:
+                case Sections_e.Licenses:
                     await RefMCClient.GetLicenses();
                     break;
-                case Sections_e.WEBINARS:
+                case Sections_e.Webinars:
                     await RefMCClient.GetWebinars();
                     break;
-                case Sections_e.TRAINING:
+                case Sections_e.Training:
                     await RefMCClient.GetTrainings();
                     break;
-                case Sections_e.BLOG:
+                case Sections_e.Blog:
                     await RefMCClient.GetBlog();
                     break;
-                case Sections_e.SOLUTIONS:
+                case Sections_e.Solutions:
                     await RefMCClient.GetSolutions();
                     break;
-                case Sections_e.TOOLS:
+                case Sections_e.Tools:
                     await RefMCClient.GetTools();
                     break;
-                case Sections_e.ISSUES:
+                case Sections_e.Support:
                     await RefMCClient.GetIssues();
                     break;
-                case Sections_e.VERSIONS:
+                case Sections_e.Settings:
                     // Versions and locales are fetched together; both requests start before either
                     // is awaited, and a fault in either one faults the whole await.
                     await Task.WhenAll(new Task<bool>[]
                     {
                         RefMCClient.GetAllVersions(new GetVersionRequestFilter
-                        {   FilterTypes = [RegManager.GetPropValue<MCVersionType_e>(MCRegKey_e.VERSIONS_TARGET_UPDATE)]
+                        {   FilterTypes = [RegManager.GetPropValue<MCVersionType_e>(MCRegKey_e.UpdateType)]
                         }),
                         RefMCClient.GetLocales()
                     });
@@ -76,7 +76,7 @@ namespace SybeTia.Client.Controllers
         /// </summary>
         public async Task SendSectionInformation(Sections_e targetSection, object? DataToSend = null)
         {
-            if(targetSection == Sections_e.ISSUES && DataToSend is MCIssueCreateRequest)
+            if(targetSection == Sections_e.Support && DataToSend is MCIssueCreateRequest)
             {
                 MCIssueCreateRequest data = (MCIssueCreateRequest)DataToSend;
                 await RefMCClient.CreateIssue(data.requestedIssue);
@@ -106,7 +106,7 @@ namespace SybeTia.Client.Controllers
             {
                 await RefMCClient.Logger.RegisterNewLog(new CLib.Models.Log()
                 {
-                    Category = LogCategory_e.CRITICAL,
+                    Category = LogCategory_e.Error,
                     Name = "MCC-DATACONTROLLER-UPDATENOW",
                     Value = ex.ToString()
                 });
@@ -127,7 +127,7 @@ namespace SybeTia.Client.Controllers
             // target.
             req.SetContent(new GetVersionRequestFilter
             {
-                FilterTypes = [RegManager.GetPropValue<MCVersionType_e>(MCRegKey_e.VERSIONS_TARGET_UPDATE)]
+                FilterTypes = [RegManager.GetPropValue<MCVersionType_e>(MCRegKey_e.UpdateType)]
             });
 
             await RefMCClient.Passavante.SendMessageAsync(req);

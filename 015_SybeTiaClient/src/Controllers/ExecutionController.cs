@@ -136,7 +136,7 @@ namespace SybeTia.Client.Controllers
 
             switch (data.Type)
             {
-                case ExecutionRequestType_e.LOAD_TOOL:
+                case ExecutionRequestType_e.Load:
                 {
                     if (toolData == null)
                     {
@@ -147,7 +147,7 @@ namespace SybeTia.Client.Controllers
                     break;
                 }
 
-                case ExecutionRequestType_e.EXECUTE:
+                case ExecutionRequestType_e.Execute:
                 {
                     if (toolData == null)
                     {
@@ -174,7 +174,7 @@ namespace SybeTia.Client.Controllers
                     break;
                 }
 
-                case ExecutionRequestType_e.SAVE_SPECIFIC_TOOL_CONFIG:
+                case ExecutionRequestType_e.SetConfig:
                 {
                     object dataObj = data.Data;
                     if (dataObj is MCEToolConfig tCfg)
@@ -190,7 +190,7 @@ namespace SybeTia.Client.Controllers
                     break;
                 }
 
-                case ExecutionRequestType_e.GET_FAVOURITE_TOOLS:
+                case ExecutionRequestType_e.FavoriteToggle:
                     // Toggles favourite status: a tool already in favourites is removed, otherwise
                     // added; the manager's result is returned.
                     bool isFavourite = (await ToolFavouritesManager.GetAll()).ToList().Contains(data.ToolID);
@@ -198,7 +198,7 @@ namespace SybeTia.Client.Controllers
                         ? await ToolFavouritesManager.Remove(data.ToolID)
                         : await ToolFavouritesManager.Add(data.ToolID);
 
-                case ExecutionRequestType_e.GET_TOOL_VIEW:
+                case ExecutionRequestType_e.MainView:
                     {
                         if (toolData == null)
                         {
@@ -209,7 +209,7 @@ namespace SybeTia.Client.Controllers
                         return result;
                     }
 
-                case ExecutionRequestType_e.GET_TOOL_LOCALE:
+                case ExecutionRequestType_e.Locale:
                     {
                         if (toolData == null)
                         {
@@ -221,7 +221,7 @@ namespace SybeTia.Client.Controllers
                         return toolData!.toolExecuteInstance.GetLocale();
                     }
 
-                case ExecutionRequestType_e.GET_TOOL_CONSOLE_VIEW:
+                case ExecutionRequestType_e.ConsoleView:
                     {
                         if (toolData == null)
                         {
@@ -232,7 +232,7 @@ namespace SybeTia.Client.Controllers
                         return result;
                     }
 
-                case ExecutionRequestType_e.GET_TOOL_CONFIG_VIEW:
+                case ExecutionRequestType_e.ConfigView:
                     {
                         if (toolData == null)
                         {
@@ -243,7 +243,7 @@ namespace SybeTia.Client.Controllers
                         return result;
                     }
 
-                case ExecutionRequestType_e.CHANGE_TOOL_TAB_BY_REQUEST:
+                case ExecutionRequestType_e.ChangeTab:
                 {
                     object dataObj = data.Data;
                     // The payload must be an MCUIToolTab_e; any other payload skips the tab

@@ -1,0 +1,45 @@
+using Microsoft.Win32;
+using SybeTia.Addin;
+using SybeTia.CCLib.Const;
+using SybeTia.CCLib.Helpers;
+using Xunit;
+
+namespace SybeTia.Addin.Tests;
+
+public class AddinRegistrationTests
+{
+    [Fact]
+    public void RegisterWritesTheAddinKeysAndUnregisterDeletesThem()
+    {
+        RegManager.SetPropValue(MCRegKey_e.AddinTitle, "old");
+
+        MCAddin.RegisterFunction(typeof(MCAddin));
+
+        foreach (var root in new[] { Registry.CurrentUser, Registry.LocalMachine })
+        {
+            using var key = root.OpenSubKey(RegManager.SWAddinKeyName);
+            Assert.Equal("SybeTia", key?.GetValue("Title"));
+            Assert.Equal("Addin By VALRITOR.COM", key?.GetValue("Description"));
+            Assert.Equal(1, key?.GetValue(null));
+        }
+        using (var startup = Registry.CurrentUser.OpenSubKey(RegManager.SWAddinStartupKeyName))
+            Assert.Equal(1, startup?.GetValue(null));
+        using (var key = Registry.LocalMachine.OpenSubKey(RegManager.SWAddinKeyName))
+            Assert.True(File.Exists((string)key!.GetValue("Icon Path 20")));
+        Assert.Equal("", RegManager.GetPropValue(MCRegKey_e.AddinTitle));
+
+        MCAddin.UnregisterFunction(typeof(MCAddin));
+
+        Assert.Null(Registry.LocalMachine.OpenSubKey(RegManager.SWAddinKeyName));
+        Assert.Null(Registry.CurrentUser.OpenSubKey(RegManager.SWAddinStartupKeyName));
+    }
+
+    [Fact]
+    public void UnregisteringWhatIsNotRegisteredDoesNotFail()
+    {
+        MCAddin.UnregisterFunction(typeof(MCAddin));
+        MCAddin.UnregisterFunction(typeof(MCAddin));
+
+        Assert.Null(Registry.LocalMachine.OpenSubKey(RegManager.SWAddinKeyName));
+    }
+}
