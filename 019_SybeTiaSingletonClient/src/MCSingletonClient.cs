@@ -27,7 +27,7 @@ using System.Text.Json;
 using System.Text.Json.Serialization;
 using System.Threading;
 using System.Threading.Tasks;
-using System.Windows;
+using System.Windows.Forms;
 
 namespace SybeTia.SingletonClient;
 
@@ -581,21 +581,13 @@ public class MCSingletonClient : IMCSingletonClient
         }
     }
 
-    private MessageBoxResult ShowFocusedMessageBox(string message, string title, MessageBoxButton buttons, MessageBoxImage image = MessageBoxImage.Warning)
+    /// <summary>
+    /// The service has no main window of its own (its UI is the tray), so the box is shown on the
+    /// desktop, in front.
+    /// </summary>
+    private DialogResult ShowFocusedMessageBox(string message, string title, MessageBoxButtons buttons, MessageBoxIcon image = MessageBoxIcon.Warning)
     {
-        var mainWindow = System.Windows.Application.Current?.MainWindow;
-        if (mainWindow == null)
-            return MessageBox.Show(message, title, buttons, image, MessageBoxResult.None, MessageBoxOptions.DefaultDesktopOnly);
-
-        if (mainWindow.WindowState == WindowState.Minimized)
-            mainWindow.WindowState = WindowState.Normal;
-
-        mainWindow.Activate();
-        mainWindow.Topmost = true;
-        mainWindow.Topmost = false;
-        mainWindow.Focus();
-
-        return MessageBox.Show(mainWindow, message, title, buttons, image);
+        return MessageBox.Show(message, title, buttons, image, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly);
     }
 
     private async Task<bool> PreparePendingOpenedProcessesForUpdateAsync()
@@ -610,8 +602,8 @@ public class MCSingletonClient : IMCSingletonClient
                 if (ShowFocusedMessageBox(
                         LocalesManager.CurrentLocale.SECTIONS.SETTINGS.PENDING_OPENED_PROCESS_MESSAGE,
                         LocalesManager.CurrentLocale.SECTIONS.SETTINGS.PENDING_OPENED_PROCESS_TITLE,
-                        MessageBoxButton.OKCancel,
-                        MessageBoxImage.Warning) == MessageBoxResult.Cancel)
+                        MessageBoxButtons.OKCancel,
+                        MessageBoxIcon.Warning) == DialogResult.Cancel)
                 {
                     return false;
                 }
@@ -627,8 +619,8 @@ public class MCSingletonClient : IMCSingletonClient
                 if (ShowFocusedMessageBox(
                         LocalesManager.CurrentLocale.SECTIONS.SETTINGS.PENDING_OPENED_PROCESS_FORCE_CLOSESURE_CONFIRMATION_MESSAGE,
                         LocalesManager.CurrentLocale.SECTIONS.SETTINGS.PENDING_OPENED_PROCESS_FORCE_CLOSESURE_CONFIRMATION_TITLE,
-                        MessageBoxButton.YesNo,
-                        MessageBoxImage.Warning) == MessageBoxResult.Yes)
+                        MessageBoxButtons.YesNo,
+                        MessageBoxIcon.Warning) == DialogResult.Yes)
                 {
                     foreach (var process in System.Diagnostics.Process.GetProcessesByName("SLDWORKS"))
                     {
