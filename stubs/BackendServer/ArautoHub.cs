@@ -43,17 +43,28 @@ public sealed class ArautoHub(Backend backend) : Hub
     }
 
     [HubMethodName("section:appLoad")] public Task SectionAppLoad(ArautoMessage m) => ReplyCatalogue(m, "section:appLoad", "sections");
-    [HubMethodName("license:getOwn")] public Task LicenseGetOwn(ArautoMessage m) => ReplyCatalogue(m, "license:getOwn", "licenses");
     [HubMethodName("solution:getAll")] public Task SolutionGetAll(ArautoMessage m) => ReplyCatalogue(m, "solution:getAll", "solutions");
     [HubMethodName("training:getAll")] public Task TrainingGetAll(ArautoMessage m) => ReplyCatalogue(m, "training:getAll", "trainings");
     [HubMethodName("webinar:getAll")] public Task WebinarGetAll(ArautoMessage m) => ReplyCatalogue(m, "webinar:getAll", "webinars");
     [HubMethodName("blog:getAll")] public Task BlogGetAll(ArautoMessage m) => ReplyCatalogue(m, "blog:getAll", "blog");
 
+    // The vendor's server decides which products a device holds; the stand-in grants none.
+    [HubMethodName("license:getOwn")]
+    public Task LicenseGetOwn(ArautoMessage m)
+    {
+        Caller();
+        return Reply(m, "license:getOwn:response", Array.Empty<object>());
+    }
+
     [HubMethodName("device:load")]
     public Task DeviceLoad(ArautoMessage m) => Reply(m, "device:statusUpdate", backend.Load(Caller(), Payload(m)));
 
     [HubMethodName("tool:getOwn")]
-    public Task ToolGetOwn(ArautoMessage m) => Reply(m, "tool:getOwn:response", backend.Tools(Caller()));
+    public Task ToolGetOwn(ArautoMessage m)
+    {
+        Caller();
+        return Reply(m, "tool:getOwn:response", backend.Tools());
+    }
 
     [HubMethodName("issue:own")]
     public Task IssueOwn(ArautoMessage m) => Reply(m, "issue:own:response", backend.IssuesOf(Caller()));
@@ -62,7 +73,11 @@ public sealed class ArautoHub(Backend backend) : Hub
     public Task IssueCreateRequest(ArautoMessage m) => Reply(m, "issue:createRequest:response", backend.CreateIssue(Caller(), Payload(m)));
 
     [HubMethodName("issue:notListedProducts")]
-    public Task IssueNotListedProducts(ArautoMessage m) => Reply(m, "issue:notListedProducts:response", backend.NotListedProducts(Caller()));
+    public Task IssueNotListedProducts(ArautoMessage m)
+    {
+        Caller();
+        return Reply(m, "issue:notListedProducts:response", backend.NotListedProducts());
+    }
 
     [HubMethodName("version:getAll")]
     public Task VersionGetAll(ArautoMessage m)

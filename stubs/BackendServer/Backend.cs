@@ -11,7 +11,6 @@ public sealed class Device
     public Guid Id { get; set; }
     public string WindowsId { get; set; } = "";
     public Dictionary<string, string> Hardware { get; set; } = [];
-    public List<int> ReportedProducts { get; set; } = [];
     public string Locale { get; set; } = "";
     public string CurrentVersion { get; set; } = "";
     public int Status { get; set; } = 4; // DeviceStatus_e.ACTIVE
@@ -128,55 +127,35 @@ public sealed class Backend
         }
     }
 
-    // Products granted to a device: those with a licence in the catalogue still in force, and those the device reports.
-    HashSet<int> Granted(Device device)
-    {
-        var granted = Cat("licenses").Where(l => (DateTime?)l!["EndDate"] > DateTime.Now).Select(l => (int)l!["Product"]!).ToHashSet();
-        granted.UnionWith(device.ReportedProducts);
-        return granted;
-    }
-
     static void UpdateDevice(Device device, JsonNode? body)
     {
         if (body?["HardwareData"] is JsonArray hw)
             device.Hardware = hw.Where(p => p?["Key"] != null).ToDictionary(p => (string)p!["Key"]!, p => p!["Value"]?.ToString() ?? "");
-        if (body?["LicenseData"] is JsonArray lic)
-            device.ReportedProducts = lic.Select(p => p?["Key"] is JsonValue k && k.TryGetValue<int>(out var n) ? n : -1).Where(n => n >= 0).Distinct().ToList();
         if (body?["Locale"] is JsonValue locale) device.Locale = locale.ToString();
         if (ParseVersion(body?["CurrentVersion"]?["Version"]) is { } v) device.CurrentVersion = v.ToString();
     }
 
-    // LoadClient / device:load -> LoadResponse {Updated, Loaded, DeviceStatus}. Loaded[i] is prime when product i is granted.
+    // LoadClient / device:load -> LoadResponse {Updated, Loaded, DeviceStatus}. Loaded[i] would be prime for a granted
+    // product i: the stand-in grants none, so every entry is a product of two primes.
     public object Load(Device device, JsonNode? request)
     {
-        HashSet<int> granted;
         lock (_lock)
         {
             UpdateDevice(device, request);
             Save();
-            granted = Granted(device);
         }
         int[] primes = [2, 3, 5, 7, 11, 13, 17, 19, 23, 29];
-        var loaded = Enumerable.Range(0, 128).Select(i => granted.Contains(i)
-            ? primes[Random.Shared.Next(primes.Length)]
-            : primes[Random.Shared.Next(primes.Length)] * primes[Random.Shared.Next(primes.Length)]).ToArray();
+        var loaded = Enumerable.Range(0, 128).Select(_ => primes[Random.Shared.Next(primes.Length)] * primes[Random.Shared.Next(primes.Length)]).ToArray();
         var current = Version.TryParse(device.CurrentVersion, out var cv) ? cv : new Version(0, 0, 0, 0);
         var newest = Versions([1, 2]).Select(v => ParseVersion(v["Version"])).Max();
         return new { Updated = newest == null || current >= newest, Loaded = loaded, DeviceStatus = device.Status };
     }
 
-    public JsonArray Tools(Device device)
-    {
-        var granted = Granted(device);
-        return new JsonArray(Cat("tools").Where(t => t!["AvailabledInProducts"] is not JsonArray p || p.Count == 0 || p.Any(x => granted.Contains((int)x!)))
-            .Select(t => t!.DeepClone()).ToArray());
-    }
+    // No product is granted: only the tools that need none are listed.
+    public JsonArray Tools() =>
+        new(Cat("tools").Where(t => t!["AvailabledInProducts"] is not JsonArray p || p.Count == 0).Select(t => t!.DeepClone()).ToArray());
 
-    public List<int> NotListedProducts(Device device)
-    {
-        var granted = Granted(device);
-        return Cat("notListedProducts").Select(p => (int)p!).Where(p => !granted.Contains(p)).ToList();
-    }
+    public List<int> NotListedProducts() => Cat("notListedProducts").Select(p => (int)p!).ToList();
 
     // Version types from a GetVersionRequestFilter (numbers or names); Undefined (0) means the default, Stable.
     public static int[] ParseTypes(IEnumerable<string?> values) => values

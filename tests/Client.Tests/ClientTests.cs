@@ -205,15 +205,28 @@ public class ClientTests : IAsyncLifetime
     public async Task DisposeAsync() => await Client.Disconnect();
 
     [Fact]
-    public async Task ConnectLoadsTheDeviceAndDisconnectClosesThePipe()
+    public async Task ConnectLoadsTheRefusedDeviceAndDisconnectClosesThePipe()
     {
         Assert.True(host.Called("Successfully connected to SybeTia service!"));
         Assert.True(host.Called("OnFinishLoading"));
-        Assert.NotEmpty(Stores.SECTIONS.Content);
-        Assert.Equal(DeviceStatus_e.FullLicensed, Stores.AUTH.CurrentDevice.Status);
         Assert.True(Client.IsLoggedIn);
-        await Until.Done(() => Stores.LICENSES.Content.Count > 0 && host.Called("UpdateLicenseStatusIcon"));
+        // The stand-in grants no product: the sections that require one stay closed and no tool is listed.
+        var device = Stores.AUTH.CurrentDevice;
+        Assert.Equal(DeviceStatus_e.CustomLicense, device.Status);
+        Assert.NotEmpty(device.ProductsAccess);
+        Assert.DoesNotContain(true, device.ProductsAccess.Values);
+        Assert.NotEmpty(Stores.SECTIONS.Content);
+        Assert.All(Stores.SECTIONS.Content, s => Assert.Equal(s.RequiredLicenses.Length == 0, device.SectionsAccess[s.Id]));
+        Assert.Contains(Stores.SECTIONS.Content, s => s.RequiredLicenses.Length > 0);
+        await Until.Done(() => host.Called("UpdateLicenseStatusIcon"));
+        Assert.Empty(Stores.LICENSES.Content);
         await Until.Done(() => Stores.NOTLISTEDPRODUCTS.Content.Count > 0);
+        Stores.TOOLS.Clear();
+        Stores.SOLUTIONS.Clear();
+        await Client.DataController.GetSectionInformation(Sections_e.Tools);
+        await Client.DataController.GetSectionInformation(Sections_e.Solutions);
+        await Until.Done(() => Stores.SOLUTIONS.Content.Count > 0);
+        Assert.Empty(Stores.TOOLS.Content);
 
         Assert.True(await Client.Disconnect());
         Assert.False(await Client.GetLicenses());
@@ -229,8 +242,6 @@ public class ClientTests : IAsyncLifetime
             await Until.Done(() => store.Content.Count > 0);
         }
 
-        await Fills(Sections_e.Licenses, Stores.LICENSES);
-        await Fills(Sections_e.Tools, Stores.TOOLS);
         await Fills(Sections_e.Solutions, Stores.SOLUTIONS);
         await Fills(Sections_e.Training, Stores.TRAININGS);
         await Fills(Sections_e.Webinars, Stores.WEBINARS);
@@ -283,9 +294,9 @@ public class ClientTests : IAsyncLifetime
     {
         Task<object> Request(ExecutionRequestType_e type, object? data = null) =>
             Client.ExecuterController.Request(new MCExecutionRequest { ToolID = SaveStlId, Type = type, Data = data });
-        Stores.TOOLS.Clear();
-        await Client.DataController.GetSectionInformation(Sections_e.Tools);
-        await Until.Done(() => Stores.TOOLS.Content.Any(t => t.ID == SaveStlId));
+        // The tool list a licensed device would receive, given here behind the licence check.
+        await Client.ExecuterController.Load([new Tool { ID = SaveStlId, Title = "SaveSTL", RequiredSWVersion = "2020", ModuleID = "SaveSTL", AvailabledInProducts = [Products_e.SOLIDWORKS] }]);
+        Assert.Contains(Stores.TOOLS.Content, t => t.ID == SaveStlId);
 
         await Request(ExecutionRequestType_e.Load);
         var entry = ExecuterSingleton.instance.ToolsData.Single(d => d.toolExecuteInstance.ToolData.ID == SaveStlId);

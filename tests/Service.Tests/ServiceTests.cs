@@ -204,7 +204,8 @@ public class ServiceRelayTests
             var answer = askingInbox.Next("license:getOwn:response", TimeSpan.FromSeconds(90));
             Assert.NotNull(answer);
             Assert.True(Guid.TryParse(answer!.ContextReference, out _));
-            Assert.NotEmpty(answer.GetContent<List<License>>()!);
+            // The stand-in refuses every licence: the answer holds none.
+            Assert.Empty(answer.GetContent<List<License>>()!);
             Assert.Null(otherInbox.Next("license:getOwn:response", TimeSpan.FromSeconds(2)));
         }
         finally
