@@ -608,6 +608,7 @@ Public Class BoxProperties
         'cria plano base
         Me.CriaPlanoBase()
         'inseri sketch in plane created
+        Me.Doc.SketchManager.InsertSketch(True)
         Dim CirSeg As SolidWorks.Interop.sldworks.SketchSegment = Me.Doc.SketchManager.CreateCircleByRadius(Me.SkPoint(4).X, Me.SkPoint(4).Y, Me.SkPoint(4).Z, Me.Diameter / 2)
         swFeature = Me.Doc.SketchManager.ActiveSketch
         swFeature.Name = "Stock_Box_Sketch" & Me.Num

@@ -96,11 +96,11 @@ Public Class ExportBOMToExcel
                     New CCLib.Models.MCProperty With {
                     .Name = "BOM_TYPE_PARTS_ONLY_OPT",
                     .Type = CCLib.Const.MCPropertyType_e.IntNumber,
-                    .Value = swBomType_e.swBomType_TopLevelOnly},
+                    .Value = swBomType_e.swBomType_PartsOnly},
                     New CCLib.Models.MCProperty With {
                     .Name = "BOM_TYPE_TOP_LEVEL_ONLY_OPT",
                     .Type = CCLib.Const.MCPropertyType_e.IntNumber,
-                    .Value = swBomType_e.swBomType_PartsOnly}},
+                    .Value = swBomType_e.swBomType_TopLevelOnly}},
                 .Value = .Options.Where(Function(p) (p.Name = "BOM_TYPE_INDENTED_OPT")).FirstOrDefault()
                 },
                 New CCLib.Models.MCProperty With {.Name = "BOM_INDENTED_NUMBERING_TYPE",

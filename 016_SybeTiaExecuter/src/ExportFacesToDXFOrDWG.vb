@@ -70,7 +70,7 @@ Public Class ExportFacesToDXFOrDWG
         Return New MCEToolConfig With {
             .Name = LocalesManager.CurrentLocale.SECTIONS.TOOLS.DEFAULT_CONFIGURATION_TITLE,
             .Properties = New List(Of MCProperty) From {
-                New MCProperty With {.Name = NameOf(DWG_OUTPUT_NAME_CODE), .Type = MCPropertyType_e.Text, .Value = "<SW·DOC·Name>",
+                New MCProperty With {.Name = NameOf(DWG_OUTPUT_NAME_CODE), .Type = MCPropertyType_e.Text, .Value = $"<SW{DecoderManager.SeparatorCharString}DOC{DecoderManager.SeparatorCharString}Name>",
                     .DecoderAllowedSWObjects = {MCDAllowedSWObjectInstanceBlock_e.Part}.ToList},
                 New MCProperty With {.Name = NameOf(OUTPUT_FOLDER_PATH), .Type = MCPropertyType_e.FolderPath, .Value = ""},
                 New MCProperty With {

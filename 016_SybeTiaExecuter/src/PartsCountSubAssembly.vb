@@ -128,6 +128,9 @@ Public Class PartsCountSubAssembly : Implements IMCETool
                         If Not AlreadyColumn Then
                             boolstatus = theTableAnnotation.InsertColumn2(swTableItemInsertPosition_e.swTableItemInsertPosition_After, PosQTY, AccumulatedQuantityColumnName, 0)
                             boolstatus = theTableAnnotation.SetColumnType2(PosQTY + 1, 0, True)
+                            For j = 0 To CountHiddenColumn - 1
+                                If HiddenColumn(j) > PosQTY Then HiddenColumn(j) += 1
+                            Next
                         End If
 
                         _ConsoleView.AddMessage($"{Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.COLUMN_TITLE} '{AccumulatedQuantityColumnName}' {Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.PartsCountSubAssembly.SUCCESSFULLY_INSERTED_TITLE} ")
@@ -176,7 +179,8 @@ Public Class PartsCountSubAssembly : Implements IMCETool
 
                         _ConsoleView.AddMessage(Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.TREATMENT_IN_PROGRESS)
                         ' This re-hides the columns and rows that DisplayTableColumnProps unhid,
-                        ' using the indices it recorded. On an exception this step is skipped and
+                        ' using the indices it recorded (a column right of the inserted one is
+                        ' recorded one further on). On an exception this step is skipped and
                         ' they stay visible.
                         If CountHiddenColumn = 1 Then
                             theTableAnnotation.ColumnHidden(HiddenColumn(0)) = True

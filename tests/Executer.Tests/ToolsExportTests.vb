@@ -204,7 +204,12 @@ Public Class ToolsExportTests
         assembly.AddComponent(part)
         app.AddDocument(assembly)
         Dim output = Path.Combine(folder, "faces")
-        Dim tool = LoadTool("60AF71C7-5E27-4C07-A1FC-E0E5EA8545DD", {swDocumentTypes_e.swDocPART, swDocumentTypes_e.swDocASSEMBLY}, Sub(c) c.SetPropertyValue("OUTPUT_FOLDER_PATH", output))
+        ' The default name code, with a suffix added: the file is named after the part.
+        Dim tool = LoadTool("60AF71C7-5E27-4C07-A1FC-E0E5EA8545DD", {swDocumentTypes_e.swDocPART, swDocumentTypes_e.swDocASSEMBLY},
+            Sub(c)
+                c.SetPropertyValue("OUTPUT_FOLDER_PATH", output)
+                c.SetPropertyValue("DWG_OUTPUT_NAME_CODE", CStr(c.GetPropertyValue("DWG_OUTPUT_NAME_CODE")) & "-top")
+            End Sub)
 
         ' Nothing selected: nothing written.
         tool.Execute()
@@ -212,7 +217,7 @@ Public Class ToolsExportTests
 
         assembly.Extension.MultiSelect2({top, curved}, False, Nothing)
         tool.Execute()
-        Dim lines = File.ReadAllLines(Path.Combine(output, "Lid.DXF"))
+        Dim lines = File.ReadAllLines(Path.Combine(output, "Lid-top.DXF"))
         Assert.Contains("face 1", lines)
         Assert.DoesNotContain("face 2", lines)
         Assert.Same(assembly, app.ActiveDoc)
@@ -268,8 +273,12 @@ Public Class ToolsExportTests
         Dim wheel = SavedPart("Wheel")
         assembly.AddComponent(wheel)
         assembly.AddComponent(wheel)
-        assembly.AddComponent(SavedPart("Axle"))
-        Dim tool = LoadTool("8DEAEAC0-068D-40AA-9D8B-B5507392FD02", {swDocumentTypes_e.swDocASSEMBLY, swDocumentTypes_e.swDocDRAWING}, Sub(c) c.SetPropertyValue("BOM_TEMPLATE", template))
+        assembly.AddComponent(SavedPart("Pin"), assembly.AddComponent(New AssemblyDoc(Path.Combine(folder, "Hinge.SLDASM"))))
+        Dim tool = LoadTool("8DEAEAC0-068D-40AA-9D8B-B5507392FD02", {swDocumentTypes_e.swDocASSEMBLY, swDocumentTypes_e.swDocDRAWING},
+            Sub(c)
+                c.SetPropertyValue("BOM_TEMPLATE", template)
+                SetOption(c, "BOM_TYPE", "BOM_TYPE_PARTS_ONLY_OPT")
+            End Sub)
 
         ' A part is refused.
         tool.Execute()
@@ -281,6 +290,8 @@ Public Class ToolsExportTests
         tool.Execute()
         Assert.Equal({"ITEM NO.", "PART NUMBER", "QTY."}, File.ReadAllLines(target).First().Split(vbTab))
         Assert.Contains("Wheel" & vbTab & "2", File.ReadAllText(target))
+        ' Parts only: the sub-assembly's part is listed, the sub-assembly is not.
+        Assert.Equal({"Wheel", "Pin"}, File.ReadAllLines(target).Skip(1).Select(Function(l) l.Split(vbTab)(1)))
         Assert.DoesNotContain(assembly.Features, Function(f) f.TypeName = "BomFeat")
     End Sub
 
@@ -292,6 +303,8 @@ Public Class ToolsExportTests
         Dim bom As New BomTableAnnotation(5, 3)
         bom.Cells.Clear()
         bom.Cells.AddRange({({"ITEM NO.", "PART NUMBER", "QTY."}), ({"1", "Axle set", "2"}), ({"1.1", "Wheel", "2"}), ({"1.1.1", "Bolt", "4"}), ({"2", "Frame", "1"})}.Select(Function(r) r.ToList()))
+        bom.InsertColumn2(swTableItemInsertPosition_e.swTableItemInsertPosition_After, 2, "NOTE", 0)
+        bom.ColumnHidden(3) = True
         Dim tool = LoadTool("BE4C71EB-4E4E-4EAD-BBF4-AD5BFCD4A19F", {swDocumentTypes_e.swDocASSEMBLY, swDocumentTypes_e.swDocDRAWING})
 
         ' No table selected: refused.
@@ -301,6 +314,8 @@ Public Class ToolsExportTests
         drawing.Extension.MultiSelect2({bom}, False, Nothing)
         tool.Execute()
         Assert.Equal({"QTY ACU", "2", "4", "16", "1"}, bom.Cells.Select(Function(r) r(3)))
+        ' The hidden NOTE column, now right of QTY ACU, stays hidden.
+        Assert.Equal({False, True}, {bom.ColumnHidden(3), bom.ColumnHidden(4)})
     End Sub
 
     <Fact>

@@ -596,6 +596,13 @@ Public Class ToolsModelTests
         Dim value As String = Nothing
         part.Extension.CustomPropertyManager("Config_Stock_Box1").Get5("RealWeight", False, Nothing, value, False)
         Assert.Equal("785 g", value)
+
+        ' A cylindrical stock, as the second box.
+        Run(StockBoxId, PartOnly, Sub(c)
+                                      Dim shape = c.Properties.Single(Function(p) p.Name = "STOCK_SHAPE")
+                                      shape.Value = shape.Options.Last()
+                                  End Sub)
+        Assert.Contains(part.Features, Function(f) f.Name = "Stock_Box_Ext2")
     End Sub
 
     <Theory>
