@@ -27,7 +27,7 @@ using System.Text.Json;
 using System.Text.Json.Serialization;
 using System.Threading;
 using System.Threading.Tasks;
-using System.Windows.Forms;
+using System.Windows;
 
 namespace SybeTia.SingletonClient;
 
@@ -481,7 +481,7 @@ public class MCSingletonClient : IMCSingletonClient
             var requestPayload = message.GetContent<UpdateNowRequestPayload>();
             if (requestPayload == null || string.IsNullOrWhiteSpace(requestPayload.InstallerFilePath))
             {
-                MCVersionType_e versionType = payload?.VersionType ?? RegManager.GetPropValue<MCVersionType_e>(MCRegKey_e.UpdateType);
+                MCVersionType_e versionType = payload?.versionType ?? RegManager.GetPropValue<MCVersionType_e>(MCRegKey_e.UpdateType);
                 await GenerateNewInstallation(versionType);
 
                 var installerPath = RegManager.GetPropValue(MCRegKey_e.PendingInstallationPath);
@@ -581,13 +581,21 @@ public class MCSingletonClient : IMCSingletonClient
         }
     }
 
-    /// <summary>
-    /// The service has no main window of its own (its UI is the tray), so the box is shown on the
-    /// desktop, in front.
-    /// </summary>
-    private DialogResult ShowFocusedMessageBox(string message, string title, MessageBoxButtons buttons, MessageBoxIcon image = MessageBoxIcon.Warning)
+    private MessageBoxResult ShowFocusedMessageBox(string message, string title, MessageBoxButton buttons, MessageBoxImage image = MessageBoxImage.Warning)
     {
-        return MessageBox.Show(message, title, buttons, image, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly);
+        var mainWindow = System.Windows.Application.Current?.MainWindow;
+        if (mainWindow == null)
+            return MessageBox.Show(message, title, buttons, image, MessageBoxResult.None, MessageBoxOptions.DefaultDesktopOnly);
+
+        if (mainWindow.WindowState == WindowState.Minimized)
+            mainWindow.WindowState = WindowState.Normal;
+
+        mainWindow.Activate();
+        mainWindow.Topmost = true;
+        mainWindow.Topmost = false;
+        mainWindow.Focus();
+
+        return MessageBox.Show(mainWindow, message, title, buttons, image);
     }
 
     private async Task<bool> PreparePendingOpenedProcessesForUpdateAsync()
@@ -602,8 +610,9 @@ public class MCSingletonClient : IMCSingletonClient
                 if (ShowFocusedMessageBox(
                         LocalesManager.CurrentLocale.SECTIONS.SETTINGS.PENDING_OPENED_PROCESS_MESSAGE,
                         LocalesManager.CurrentLocale.SECTIONS.SETTINGS.PENDING_OPENED_PROCESS_TITLE,
-                        MessageBoxButtons.OKCancel,
-                        MessageBoxIcon.Warning) == DialogResult.Cancel)
+                        // .NET Framework's WPF has no RetryCancel: OK tries again.
+                        MessageBoxButton.OKCancel,
+                        MessageBoxImage.Warning) == MessageBoxResult.Cancel)
                 {
                     return false;
                 }
@@ -619,8 +628,8 @@ public class MCSingletonClient : IMCSingletonClient
                 if (ShowFocusedMessageBox(
                         LocalesManager.CurrentLocale.SECTIONS.SETTINGS.PENDING_OPENED_PROCESS_FORCE_CLOSESURE_CONFIRMATION_MESSAGE,
                         LocalesManager.CurrentLocale.SECTIONS.SETTINGS.PENDING_OPENED_PROCESS_FORCE_CLOSESURE_CONFIRMATION_TITLE,
-                        MessageBoxButtons.YesNo,
-                        MessageBoxIcon.Warning) == DialogResult.Yes)
+                        MessageBoxButton.YesNo,
+                        MessageBoxImage.Warning) == MessageBoxResult.Yes)
                 {
                     foreach (var process in System.Diagnostics.Process.GetProcessesByName("SLDWORKS"))
                     {

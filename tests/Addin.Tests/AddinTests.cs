@@ -1,4 +1,8 @@
+using System.Collections;
+using System.Reflection;
+using System.Runtime.Serialization;
 using Microsoft.Win32;
+using SolidWorks.Interop.sldworks;
 using SybeTia.Addin;
 using SybeTia.CCLib.Const;
 using SybeTia.CCLib.Helpers;
@@ -41,5 +45,27 @@ public class AddinRegistrationTests
         MCAddin.UnregisterFunction(typeof(MCAddin));
 
         Assert.Null(Registry.LocalMachine.OpenSubKey(RegManager.SWAddinKeyName));
+    }
+}
+
+public class AddinDocumentTests
+{
+    [Fact]
+    public void ClosingADocumentUntracksIt()
+    {
+        var app = new SldWorks();
+        // The add-in as ConnectToSW leaves it; its constructor makes the WPF interface, which Mono has not.
+        var addin = (MCAddin)FormatterServices.GetUninitializedObject(typeof(MCAddin));
+        typeof(MCAddin).GetField("openDocs", BindingFlags.NonPublic | BindingFlags.Instance)!.SetValue(addin, new Hashtable());
+        typeof(MCAddin).GetProperty(nameof(MCAddin.SWInstance))!.SetValue(addin, app);
+        var part = app.AddDocument(new PartDoc(Path.Combine(Path.GetTempPath(), "Bracket.SLDPRT")));
+        var drawing = app.AddDocument(new DrawingDoc(Path.Combine(Path.GetTempPath(), "Bracket.SLDDRW")));
+        addin.AttachEventsToAllDocuments();
+        Assert.Equal(2, addin.OpenDocs.Count);
+
+        app.CloseDoc(part.GetPathName());
+
+        Assert.False(addin.OpenDocs.Contains(part));
+        Assert.True(addin.OpenDocs.Contains(drawing));
     }
 }

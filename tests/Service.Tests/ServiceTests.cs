@@ -1,6 +1,7 @@
 using System.Collections.Concurrent;
 using System.Net;
 using System.Net.Http.Headers;
+using System.Net.Sockets;
 using SybeTia.Arauto.Client.Passavante;
 using SybeTia.Arauto.Passavante.Client;
 using SybeTia.Arauto.SharedLib;
@@ -215,6 +216,50 @@ public class ServiceRelayTests
             stop.Cancel();
             await connection.StopAsync(CancellationToken.None);
             await service.StopAsync(CancellationToken.None);
+        }
+    }
+}
+
+public class UpdateNowTests
+{
+    [Fact]
+    public async Task TheInstallerOfTheTypeTheClientSendsIsDownloaded()
+    {
+        // A server of the test's own, which tells which installer the service asks for.
+        var port = new TcpListener(IPAddress.Loopback, 0);
+        port.Start();
+        var endpoint = $"http://127.0.0.1:{((IPEndPoint)port.LocalEndpoint).Port}/";
+        port.Stop();
+        using var server = new HttpListener();
+        server.Prefixes.Add(endpoint);
+        server.Start();
+        var asked = Task.Run(async () =>
+        {
+            var context = await server.GetContextAsync();
+            context.Response.OutputStream.Write([1], 0, 1);
+            context.Response.Close();
+            return context.Request.Url.AbsolutePath;
+        });
+        var configs = StorageManager.Instance.CONFIGS;
+        var standIn = configs.SERVER_ENDPOINT;
+        configs.SERVER_ENDPOINT = endpoint;
+        try
+        {
+            RegManager.SetPropValue(MCRegKey_e.UpdateType, MCVersionType_e.Stable.ToString());
+            StorageManager.Instance.AUTH.CurrentDevice.Status = DeviceStatus_e.ACTIVE;
+            var mediator = new ArautoMediator();
+            _ = new MCSingletonClient(mediator);
+            // As the client's DataController.UpdateNow sends it.
+            var request = new ArautoMessage { SenderName = "DataController", EventName = "version:updatenow" };
+            request.SetContent(new { versionType = (int)MCVersionType_e.Latest });
+
+            await mediator.ForwardArautoMessageToServiceAsync(request);
+
+            Assert.Equal("/api/Installer/GetInstallationSetup/1", await asked);
+        }
+        finally
+        {
+            configs.SERVER_ENDPOINT = standIn;
         }
     }
 }

@@ -57,6 +57,9 @@ namespace SybeTia.Addin.Helpers
 
         public int OnDestroy(int DestroyType)
         {
+            // A closed document's handlers are detached and it stops being tracked.
+            DetachEventHandlers();
+            userAddin.DetachModelEventHandler(document);
             return 0;
         }
 

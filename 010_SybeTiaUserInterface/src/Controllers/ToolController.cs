@@ -18,7 +18,7 @@ namespace SybeTia.UserInterface.Controllers
     /// <summary>
     /// The tools: category buttons over the list of tool rows. A row's open and config buttons ask
     /// the client for a tab change, and the client answers through ChangeToolTab, which shows the
-    /// tool's view from the Executer under the row.
+    /// tool's views from the Executer under the row (and runs the tool when it is opened).
     /// </summary>
     internal class ToolController : IMCUI_ToolController
     {
@@ -112,7 +112,7 @@ namespace SybeTia.UserInterface.Controllers
         }
 
         /// <summary>
-        /// Asking again for the tab already shown collapses it. A tab's view is asked from the
+        /// Asking again for the tab already shown collapses it. A tab's views are asked from the
         /// Executer the first time the tab is shown in the row.
         /// </summary>
         public async Task ChangeToolTab(string ToolID, MCUIToolTab_e tab)
@@ -138,20 +138,38 @@ namespace SybeTia.UserInterface.Controllers
             if (tabItem == null)
                 return;
 
-            if (tabItem.Content == null)
+            // Opening runs the tool: it is loaded on the active document, its main and console views
+            // are shown in the Opened tab, then it is executed.
+            bool opened = tool.CurrentTabStatus == MCUIToolTab_e.Opened;
+            if (opened)
+                await Request(ToolID, ExecutionRequestType_e.Load);
+
+            if (tabItem.Content == null && opened)
             {
-                object toolView = await MCContext.APPINSTANCE.CLIENT.ExecuterController.Request(new MCExecutionRequest()
-                {
-                    ToolID = ToolID,
-                    Type = tool.CurrentTabStatus == MCUIToolTab_e.Configurations ? ExecutionRequestType_e.ConfigView : ExecutionRequestType_e.MainView
-                });
-                // The Executer's tools build Windows Forms views.
-                tabItem.Content = toolView is System.Windows.Forms.Control formsView ? new WindowsFormsHost { Child = formsView } : toolView as UIElement;
+                StackPanel views = new StackPanel();
+                foreach (UIElement? view in new[] { AsView(await Request(ToolID, ExecutionRequestType_e.MainView)), AsView(await Request(ToolID, ExecutionRequestType_e.ConsoleView)) })
+                    if (view != null)
+                        views.Children.Add(view);
+                tabItem.Content = views;
             }
+            else if (tabItem.Content == null)
+                tabItem.Content = AsView(await Request(ToolID, ExecutionRequestType_e.ConfigView));
 
             tabArea.SelectedItem = tabItem;
             tabArea.Visibility = Visibility.Visible;
+
+            if (opened)
+                await Request(ToolID, ExecutionRequestType_e.Execute);
         }
+
+        private static Task<object> Request(string toolID, ExecutionRequestType_e type) =>
+            MCContext.APPINSTANCE.CLIENT.ExecuterController.Request(new MCExecutionRequest() { ToolID = toolID, Type = type });
+
+        /// <summary>
+        /// The Executer's tools build Windows Forms views.
+        /// </summary>
+        private static UIElement? AsView(object toolView) =>
+            toolView is System.Windows.Forms.Control formsView ? new WindowsFormsHost { Child = formsView } : toolView as UIElement;
 
         /// <summary>
         /// The row built by Tool.GetView carries its tool in the tag.

@@ -299,7 +299,7 @@ namespace SybeTia.UserInterface.Events
                                 NewPendingIssue.RelatedProduct = relatedProduct;
                                 // The panel shows for any product in NotListedProducts, but the
                                 // custom name box only for Unknown.
-                                UIStaticFunctions.MainInstance.stckSupportNewIssueForm_NotListedPanel.Visibility = CGenerals.NotListedProducts.Contains(relatedProduct) ? Visibility.Visible : Visibility.Collapsed;
+                                UIStaticFunctions.MainInstance.stckSupportNewIssueForm_NotListedPanel.Visibility = CCLib.Storage.StorageManager.Instance.NOTLISTEDPRODUCTS.Content.Any(p => p.Product == relatedProduct) ? Visibility.Visible : Visibility.Collapsed;
                                 UIStaticFunctions.MainInstance.tbSupportNewIssueForm_NotListed_CustomName.Visible = UIStaticFunctions.MainInstance.stckSupportNewIssueForm_NotListedPanel.Visibility == Visibility.Visible && relatedProduct == CLib.Const.Products_e.NotListed;
                             }
                         }

@@ -42,8 +42,6 @@ namespace SybeTia.CCLib.Helpers
 
         public static KeyValuePair<Sections_e, string> DefaultSectionIdentifier { get; set; }
 
-        public static List<Products_e> NotListedProducts { get; set; } = new List<Products_e>();
-
         private static readonly int[] IconSizes = { 20, 32, 40, 64, 96, 128 };
 
         private static string IconsFolder => Path.Combine(AppDataFolder, "Icons");
