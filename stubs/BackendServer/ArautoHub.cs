@@ -36,11 +36,14 @@ public sealed class ArautoHub(Backend backend) : Hub
         JSONPayload = JsonSerializer.Serialize(content, Backend.Wire)
     });
 
-    Task ReplyCatalogue(ArautoMessage m, string eventName, string name)
+    // A reply that needs only a known session: the content is made once the caller is checked.
+    Task ReplyToKnown(ArautoMessage m, string eventName, Func<object?> content)
     {
         Caller();
-        return Reply(m, eventName + ":response", backend.Section(name));
+        return Reply(m, eventName, content());
     }
+
+    Task ReplyCatalogue(ArautoMessage m, string eventName, string name) => ReplyToKnown(m, eventName + ":response", () => backend.Section(name));
 
     [HubMethodName("section:appLoad")] public Task SectionAppLoad(ArautoMessage m) => ReplyCatalogue(m, "section:appLoad", "sections");
     [HubMethodName("solution:getAll")] public Task SolutionGetAll(ArautoMessage m) => ReplyCatalogue(m, "solution:getAll", "solutions");
@@ -50,21 +53,13 @@ public sealed class ArautoHub(Backend backend) : Hub
 
     // The vendor's server decides which products a device holds; the stand-in grants none.
     [HubMethodName("license:getOwn")]
-    public Task LicenseGetOwn(ArautoMessage m)
-    {
-        Caller();
-        return Reply(m, "license:getOwn:response", Array.Empty<object>());
-    }
+    public Task LicenseGetOwn(ArautoMessage m) => ReplyToKnown(m, "license:getOwn:response", () => Array.Empty<object>());
 
     [HubMethodName("device:load")]
     public Task DeviceLoad(ArautoMessage m) => Reply(m, "device:statusUpdate", backend.Load(Caller(), Payload(m)));
 
     [HubMethodName("tool:getOwn")]
-    public Task ToolGetOwn(ArautoMessage m)
-    {
-        Caller();
-        return Reply(m, "tool:getOwn:response", backend.Tools());
-    }
+    public Task ToolGetOwn(ArautoMessage m) => ReplyToKnown(m, "tool:getOwn:response", backend.Tools);
 
     [HubMethodName("issue:own")]
     public Task IssueOwn(ArautoMessage m) => Reply(m, "issue:own:response", backend.IssuesOf(Caller()));
@@ -73,26 +68,16 @@ public sealed class ArautoHub(Backend backend) : Hub
     public Task IssueCreateRequest(ArautoMessage m) => Reply(m, "issue:createRequest:response", backend.CreateIssue(Caller(), Payload(m)));
 
     [HubMethodName("issue:notListedProducts")]
-    public Task IssueNotListedProducts(ArautoMessage m)
-    {
-        Caller();
-        return Reply(m, "issue:notListedProducts:response", backend.NotListedProducts());
-    }
+    public Task IssueNotListedProducts(ArautoMessage m) => ReplyToKnown(m, "issue:notListedProducts:response", backend.NotListedProducts);
 
     [HubMethodName("version:getAll")]
-    public Task VersionGetAll(ArautoMessage m)
-    {
-        Caller();
-        return Reply(m, "version:getAll:response", backend.Versions(Backend.ParseTypes(Payload(m))));
-    }
+    public Task VersionGetAll(ArautoMessage m) =>
+        ReplyToKnown(m, "version:getAll:response", () => backend.Versions(Backend.ParseTypes(Payload(m))));
 
     // The newest version of the asked types; the client decides whether it is newer than the one it runs.
     [HubMethodName("version:checkForUpdates")]
-    public Task VersionCheckForUpdates(ArautoMessage m)
-    {
-        Caller();
-        return Reply(m, "version:checkForUpdates:response", backend.Versions(Backend.ParseTypes(Payload(m))).FirstOrDefault());
-    }
+    public Task VersionCheckForUpdates(ArautoMessage m) =>
+        ReplyToKnown(m, "version:checkForUpdates:response", () => backend.Versions(Backend.ParseTypes(Payload(m))).FirstOrDefault());
 
     // Reports with no reply (the clients register no handler for one): kept per device.
     [HubMethodName("version:updatenow")] public Task VersionUpdateNow(ArautoMessage m) => Record(m);
