@@ -660,8 +660,8 @@ Public Class BoxProperties
         ' The numbers are turned into text with the current culture, so the decimal separator
         ' follows the system settings.
         AddCustomProp("StockSize", Me.Length & " x " & Me.Height & " x " & Me.Width)
-        AddCustomProp("Max-X", Me.Height)
-        AddCustomProp("Max-Y", Me.Length)
+        AddCustomProp("Max-X", Me.Length)
+        AddCustomProp("Max-Y", Me.Height)
         AddCustomProp("Max-Z", Me.Width)
 
         ' Values below 1 are written in grams, rounded to four decimals: 0.75 is written "750 g", and

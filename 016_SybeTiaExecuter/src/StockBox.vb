@@ -194,7 +194,7 @@ Friend Class StockBox
 
         SKETCH_ACTION = currentConfig.GetPropertyValue("SKETCH_ACTION", True)
         CILINDRIC_DIAMETER = CInt(CDbl(currentConfig.GetPropertyValue("CILINDRIC_DIAMETER", False)))
-        CILINDRIC_Z_MINUS = CInt(CDbl(currentConfig.GetPropertyValue("CILINDRIC_Z_MINUS", False)) * -1)
+        CILINDRIC_Z_MINUS = CInt(CDbl(currentConfig.GetPropertyValue("CILINDRIC_Z_MINUS", False)))
         CILINDRIC_Z_PLUS = CInt(CDbl(currentConfig.GetPropertyValue("CILINDRIC_Z_PLUS", False)))
         CILINDRIC_AXE_DIRECTION = currentConfig.GetPropertyValue("CILINDRIC_AXE_DIRECTION", True)
 

@@ -596,6 +596,10 @@ Public Class ToolsModelTests
         Dim value As String = Nothing
         part.Extension.CustomPropertyManager("Config_Stock_Box1").Get5("RealWeight", False, Nothing, value, False)
         Assert.Equal("785 g", value)
+        part.Extension.CustomPropertyManager("Config_Stock_Box1").Get5("Max-X", False, Nothing, value, False)
+        Assert.Equal(0.105, CDbl(value), 4)
+        part.Extension.CustomPropertyManager("Config_Stock_Box1").Get5("Max-Y", False, Nothing, value, False)
+        Assert.Equal(0.05, CDbl(value), 4)
 
         ' A cylindrical stock, as the second box.
         Run(StockBoxId, PartOnly, Sub(c)
@@ -603,6 +607,20 @@ Public Class ToolsModelTests
                                       shape.Value = shape.Options.Last()
                                   End Sub)
         Assert.Contains(part.Features, Function(f) f.Name = "Stock_Box_Ext2")
+
+        ' A pin 62.5 x 62.5 x 125 mm along Z: the minus-end allowance lengthens its stock.
+        Dim pin = OpenPart("Pin", "Body1")
+        pin.Bodies(0).AddFace(New Face2 With {.TessTriangles = {0, 0, 0, 0.0625F, 0, 0.125F, 0, 0.0625F, 0.125F}})
+        Run(StockBoxId, PartOnly, Sub(c)
+                                      For Each name In {"STOCK_SHAPE", "CILINDRIC_AXE_DIRECTION"}
+                                          Dim choice = c.Properties.Single(Function(p) p.Name = name)
+                                          choice.Value = choice.Options.Last()
+                                      Next
+                                      c.SetPropertyValue("CUBIC_EXCESS_X_PLUS", 0)
+                                      c.SetPropertyValue("CILINDRIC_Z_MINUS", 5)
+                                  End Sub)
+        pin.Extension.CustomPropertyManager("Config_Stock_Box1").Get5("StockSize", False, Nothing, value, False)
+        Assert.Equal("Ø62.5mm - 130mm  ", value)
     End Sub
 
     <Theory>
