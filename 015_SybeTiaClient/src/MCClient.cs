@@ -301,6 +301,7 @@ namespace SybeTia.Client
             // Start passavante
             if (!Passavante.IsStarted)
             {
+                Passavante.MessageReceived -= this.OnReceiveMessage;
                 Passavante.MessageReceived += this.OnReceiveMessage;
                 Passavante.Start();
             }
