@@ -168,6 +168,15 @@ namespace SybeTia.Arauto.Client.Passavante
                 }
                 catch (Exception)
                 {
+                    // Pause before the next attempt so a persistent failure does not spin the loop.
+                    try
+                    {
+                        await Task.Delay(TimeSpan.FromSeconds(1), token);
+                    }
+                    catch (OperationCanceledException)
+                    {
+                        break;
+                    }
                 }
             }
         }
