@@ -63,7 +63,7 @@ namespace SybeTia.Addin.Views
                 Keyboard.PrimaryDevice,
                 PresentationSource.FromVisual(elementHost.Child),
                 0,
-                (System.Windows.Input.Key)e.KeyCode);
+                System.Windows.Input.KeyInterop.KeyFromVirtualKey((int)e.KeyCode));
             eventArgs.RoutedEvent = Keyboard.KeyDownEvent;
             //#3
             m_element.RaiseEvent(eventArgs);
