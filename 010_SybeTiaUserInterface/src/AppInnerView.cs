@@ -22,9 +22,16 @@ namespace SybeTia.UserInterface
 
         async void InitializeAsync(string url)
         {
-            var env = await SharedWebView2Manager.GetOrCreateSharedEnvironmentAsync();
-            await browser.EnsureCoreWebView2Async(env);
-            browser.Source = new Uri(url);
+            try
+            {
+                var env = await SharedWebView2Manager.GetOrCreateSharedEnvironmentAsync();
+                await browser.EnsureCoreWebView2Async(env);
+                browser.Source = new Uri(url);
+            }
+            catch (Exception ex)
+            {
+                System.Diagnostics.Debug.WriteLine(ex);
+            }
         }
     }
 }

@@ -31,9 +31,16 @@ namespace SybeTia.Addin.Views
         {
             // A shared environment lets every WebView2 use one browser process and profile; it is
             // released on unload with CleanupAllAsync.
-            var env = await SharedWebView2Manager.GetOrCreateSharedEnvironmentAsync();
-            await browser.EnsureCoreWebView2Async(env);
-            browser.Source = new Uri("https://cloudpanel.example");
+            try
+            {
+                var env = await SharedWebView2Manager.GetOrCreateSharedEnvironmentAsync();
+                await browser.EnsureCoreWebView2Async(env);
+                browser.Source = new Uri("https://cloudpanel.example");
+            }
+            catch (Exception ex)
+            {
+                System.Diagnostics.Debug.WriteLine(ex);
+            }
         }
 
         private void InitializeComponent()
