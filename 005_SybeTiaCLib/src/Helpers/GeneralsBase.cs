@@ -85,7 +85,7 @@ namespace SybeTia.CLib.Helpers
 			string[] keywords = possibleMatchText.Split(" ");
 			// One matching word is enough. Against "Drawing Export", the search "pdf draw" gives
 			// true.
-			return search.Split(" ").Any(
+			return search.Split(" ", StringSplitOptions.RemoveEmptyEntries).Any(
 				word => keywords.Any(
 					target => target.IndexOf(word, StringComparison.OrdinalIgnoreCase) >= 0)
 		);
