@@ -77,7 +77,7 @@ namespace SybeTia.CLib.Helpers
                     DateTime dt => dt.ToString("o"), // formato ISO 8601
                     DateTimeOffset dto => dto.ToString("o"),
                     bool b => b ? "true" : "false",
-                    _ => obj.ToString()
+                    _ => Convert.ToString(obj, System.Globalization.CultureInfo.InvariantCulture)
                 };
 
                 if (!string.IsNullOrEmpty(value))
