@@ -17,6 +17,10 @@ public class ChatMessage
 
     public ChatMessage()
     {
+    }
+
+    public void Validate()
+    {
         // Validação: pelo menos um dos dois deve existir
         if (!UserId.HasValue && !DeviceId.HasValue)
         {
