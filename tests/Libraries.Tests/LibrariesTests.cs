@@ -112,4 +112,14 @@ public class CLibTests
         Assert.Null(target.Description);          // [ForceClean]: a null clears it
         Assert.Equal("kept", target.TaskOrTicketTitle); // no ForceClean: a null leaves it
     }
+
+    [Fact]
+    public void ParallelIsWithinTheToleranceInDegrees()
+    {
+        var x = new MCVector3(1, 0, 0);
+        double Rad(double deg) => deg * Math.PI / 180.0;
+
+        Assert.Equal(MCVectorRelation_e.Parallel, x.RelationTo(new MCVector3(Math.Cos(Rad(0.5)), Math.Sin(Rad(0.5)), 0)));
+        Assert.Equal(MCVectorRelation_e.Oblique, x.RelationTo(new MCVector3(Math.Cos(Rad(5)), Math.Sin(Rad(5)), 0)));
+    }
 }

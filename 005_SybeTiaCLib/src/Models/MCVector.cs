@@ -259,14 +259,14 @@ namespace SybeTia.CLib.Models
 
             // For unit vectors the dot product is the cosine of the angle between them.
             double dot = a.Dot(b);
-            // Parallel accepts |cos| ≥ 1 − tol. With the default that is ≈ 0.98255, about 10.7°
-            // either side of 0° or 180°. Perpendicular accepts |cos| ≤ tol, exactly 90° ±
-            // toleranceDeg. From 30° upward the two bands meet, and Parallel wins because it is
+            // Parallel accepts |cos| ≥ cos(toleranceDeg), within toleranceDeg either side of 0°
+            // or 180°. Perpendicular accepts |cos| ≤ tol, exactly 90° ±
+            // toleranceDeg. From 45° upward the two bands meet, and Parallel wins because it is
             // tested first.
             dot = Math.Max(-1.0, Math.Min(1.0, dot));
 
             // Paralelo se |dot| ~ 1
-            if (Math.Abs(Math.Abs(dot) - 1.0) <= tol)
+            if (Math.Abs(dot) >= Math.Cos(toleranceDeg * Math.PI / 180.0))
                 return Const.MCVectorRelation_e.Parallel;
 
             // Perpendicular se dot ~ 0
