@@ -1,4 +1,4 @@
-// Stand-in for the WinRT API (Windows.UI.Notifications, Windows.Data.Xml.Dom, Windows.Foundation.Metadata)
+// Stand-in for the WinRT API (Windows.UI.Notifications, Windows.Data.Xml.Dom)
 // that the toast code uses; WinRT is not on this platform.
 namespace Windows.Data.Xml.Dom
 {
@@ -24,13 +24,5 @@ namespace Windows.UI.Notifications
         public Windows.Data.Xml.Dom.XmlDocument Content { get; }
 
         public string Tag { get; set; }
-    }
-}
-
-namespace Windows.Foundation.Metadata
-{
-    [AttributeUsage(AttributeTargets.Method)]
-    public sealed class OverridableAttribute : Attribute
-    {
     }
 }

@@ -44,7 +44,6 @@ namespace SybeTia.CLib.Models
         public string Date { get; set; } = String.Empty;
 
 
-        [Windows.Foundation.Metadata.OverridableAttribute]
         public override string ToString() => this.Version.ToString();
     }
 }

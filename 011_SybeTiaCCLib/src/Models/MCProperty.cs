@@ -302,7 +302,6 @@ namespace SybeTia.CCLib.Models
         /// Refreshes the Title property based on the provided locales object.
         /// </summary>
         /// <param name="updatedLocales">The locales object containing localized strings.</param>
-        [Windows.Foundation.Metadata.Overridable]
         public void RefreshTitle(object updatedLocales)
         {
             // Lookup order: the config key, then the action-data key, then the bare upper-cased
