@@ -198,6 +198,15 @@ public sealed class UpdaterBackgroundService : BackgroundService
         }
         catch (Exception ex)
         {
+            try
+            {
+                File.Delete(secureInstallerPath);
+            }
+            catch
+            {
+                // Ignore file cleanup errors; best effort cleanup.
+            }
+
             response.Message = "Failed to stage installer file.";
             response.ErrorDetails = ex.Message;
             await SendUpdateProgressAsync(senderId, sourceMessage, false, 100, response.Message, request.InstallerFilePath).ConfigureAwait(false);
@@ -211,6 +220,15 @@ public sealed class UpdaterBackgroundService : BackgroundService
         TrustedInstallerSignatureValidator.SignatureValidationResult signatureValidation = TrustedInstallerSignatureValidator.Validate(secureInstallerPath);
         if (!signatureValidation.IsValid)
         {
+            try
+            {
+                File.Delete(secureInstallerPath);
+            }
+            catch
+            {
+                // Ignore file cleanup errors; best effort cleanup.
+            }
+
             response.Message = "Installer signature validation failed.";
             response.ErrorDetails = signatureValidation.Error;
             await SendUpdateProgressAsync(senderId, sourceMessage, false, 100, response.Message, secureInstallerPath).ConfigureAwait(false);

@@ -77,6 +77,8 @@ public class UpdaterPipeTests : IAsyncLifetime
         Assert.Equal(new[] { 5, 15, 35, 100 }, steps.Select(s => s.Percentage));
         Assert.DoesNotContain(steps, s => s.Message == "Launching installer.");
         Assert.False(File.Exists(Path.Combine(_dir, "ran")));
+        // The refused copy does not stay in the service's own Updates folder.
+        Assert.False(File.Exists(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "SybeTia", "Updates", "setup.exe")));
     }
 
     [Fact]
