@@ -196,7 +196,7 @@ namespace SybeTia.UserInterface.Helpers
                 var tcs = new TaskCompletionSource<bool>();
 
                 // Asegurar que el CoreWebView2 no esté pausado
-                await MCContext.APPINSTANCE.USERINTERFACE.Dispatcher.InvokeAsync(async () =>
+                await MCContext.APPINSTANCE.USERINTERFACE.Dispatcher.InvokeAsync(() =>
                 {
                     // Suscribirse al evento de finalización
                     _sharedWebView.CoreWebView2.NavigationCompleted += NavigationCompletedHandler;
@@ -359,10 +359,6 @@ namespace SybeTia.UserInterface.Helpers
 
             // Si ya está inicializado, retornar
             if (_sharedWebView.CoreWebView2 != null)
-                return true;
-
-            // Si ya pasó por este flujo, no hacer nada
-            if (_sharedEnvironment != null)
                 return true;
 
             try
