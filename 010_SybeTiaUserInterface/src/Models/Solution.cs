@@ -176,12 +176,12 @@ namespace SybeTia.UserInterface.Models
             // build childs keywords
             string childsKeywords = string.Empty;
 
-            // The foreach casts each child to this derived Solution and throws
-            // InvalidCastException if a child is only the base type, unlike GetView, which
-            // converts.
-            foreach (Solution x in this.Childs)
+            // Each child is converted to this derived Solution, as in GetView; a child that
+            // fails to convert is skipped.
+            foreach (CLib.Models.Solution x in this.Childs)
             {
-                childsKeywords += x.GetSearchKeywords();
+                Solution? convertedType = CLib.Helpers.ObjectHelper.GetConvertedObject<Solution>(x);
+                childsKeywords += convertedType?.GetSearchKeywords();
             }
 
             return $" {this.Title} {this.Description} {childsKeywords}";
