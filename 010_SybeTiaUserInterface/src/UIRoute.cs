@@ -196,12 +196,12 @@ namespace SybeTia.UserInterface
             {
                 await Task.Delay(TimeSpan.FromSeconds(WaitSeconds));
                 attempts--;
-                // Reading Result is non-blocking here because IsCompleted is checked first. A
+                // Reading Result is non-blocking here because RanToCompletion is checked first. A
                 // controller counts only if its Load finished and returned true. The skippable
                 // sections are added as if they had loaded, so with 12 controllers and 4
                 // skippable, 8 successful loads are enough.
                 if(loadedControllers
-                    .Where(task => task.IsCompleted && task.Result)
+                    .Where(task => task.Status == TaskStatus.RanToCompletion && task.Result)
                     .Count() + SKIPABLELOADING_CONTROLLERS.Count()
                     >= CONTROLLERS.Count())
                 {
