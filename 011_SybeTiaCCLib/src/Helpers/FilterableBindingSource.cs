@@ -21,6 +21,7 @@ namespace SybeTia.CCLib.Helpers {
         public void SetSource(IList list) {
             _masterList = list;
             DataSource = list;
+            ApplyFilter();
         }
 
         /// <summary>
