@@ -108,8 +108,7 @@ namespace SybeTia.CCLib.Helpers
         }
 
         /// <summary>
-        /// The result of StopService is ignored, so a failed stop still goes on to the start
-        /// attempt.
+        /// A failed stop returns false without going on to the start attempt.
         /// </summary>
         public bool RestartService()
         {
@@ -119,7 +118,10 @@ namespace SybeTia.CCLib.Helpers
 
                 if (serviceController.Status != System.ServiceProcess.ServiceControllerStatus.Stopped)
                 {
-                    StopService();
+                    if (!StopService())
+                    {
+                        return false;
+                    }
                 }
 
                 // One second pause between stop and start before StartService checks the status
