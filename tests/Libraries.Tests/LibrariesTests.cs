@@ -85,6 +85,18 @@ public class CCLibTests
         Assert.Equal(DeviceStatus_e.CustomLicense, device.Status);
         Assert.Equal(Sections_e.Licenses, CGenerals.DefaultSection);
     }
+
+    [Fact]
+    public void OptionWithSuggestionKeepsTheTypedText()
+    {
+        var view = new MCProperty { Name = "JPEG_VIEW_TYPE", Type = MCPropertyType_e.Option, OptionsLogic = MCPropertyOptionsLogic_e.SingleSuggestion,
+            Options = [new MCProperty { Name = "BACK", Type = MCPropertyType_e.Text, Value = "*Back" }] };
+
+        view.Value = "*Custom";
+        Assert.Equal("*Custom", view.Value);
+        view.Value = view.Options[0];
+        Assert.Equal("BACK", ((MCProperty)view.Value).Name);
+    }
 }
 
 public class CLibTests

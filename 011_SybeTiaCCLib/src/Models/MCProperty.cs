@@ -30,10 +30,10 @@ namespace SybeTia.CCLib.Models
         public bool IsList { get; set; } = false;
         public bool IsEqualTo(MCProperty other)
         {
-            var mcPropertyFromOther = this.GetConvertedObject<MCProperty>();
+            var mcPropertyFromOther = other.GetConvertedObject<MCProperty>();
             if (mcPropertyFromOther == null) return false;
-            mcPropertyFromOther.ID = other.ID;
-            return mcPropertyFromOther != null && mcPropertyFromOther == this;
+            mcPropertyFromOther.ID = ID;
+            return JsonConvert.SerializeObject(mcPropertyFromOther) == JsonConvert.SerializeObject(this);
         }
 
         /// <summary>
@@ -166,6 +166,15 @@ namespace SybeTia.CCLib.Models
             }
             catch
             {
+                try
+                {
+                    // A free-text suggestion is kept as the typed string.
+                    if (OptionsLogic == MCPropertyOptionsLogic_e.SingleSuggestion && JsonConvert.DeserializeObject<string>(SerializedValue) is string tmpSuggestion)
+                        return tmpSuggestion;
+                }
+                catch
+                {
+                }
             }
 
             // With no options, an empty Text placeholder is returned so callers never receive
