@@ -447,8 +447,8 @@ namespace SybeTia.Client
                             IssueCreateRequestStatus_e.Failed;
 
                         // Alertar
-                        if (issueReturned != null)
-                            await USERINTERFACE.CONTROLLERS_MANAGER.SupportController.SetNewIssue_StatusChange(status, issueResponse.Message);
+                        if (issueReturned != null || status == IssueCreateRequestStatus_e.Failed)
+                            await USERINTERFACE.CONTROLLERS_MANAGER.SupportController.SetNewIssue_StatusChange(status, issueResponse?.Message);
                     });
                     break;
 
@@ -875,8 +875,23 @@ namespace SybeTia.Client
                 requestCreateIssue.SetContent(issue);
                 await Passavante.SendMessageAsync(requestCreateIssue);
             }
-            catch
+            catch (Exception ex)
             {
+                Issue? pendingIssue = StorageManager.Instance.PENDING_ISSUES
+                    .FirstOrDefault(i => i.Title == issue.Title
+                                         && i.Description == issue.Description
+                                         && i.PhoneContact == issue.PhoneContact
+                                         && i.RequesterName == issue.RequesterName);
+                if (pendingIssue != null) StorageManager.Instance.PENDING_ISSUES.Remove(pendingIssue);
+
+                var USERINTERFACE = MCContext.APPINSTANCE?.USERINTERFACE;
+                if (USERINTERFACE?.Dispatcher != null)
+                {
+                    await USERINTERFACE.Dispatcher.InvokeAsync(async () =>
+                    {
+                        await USERINTERFACE.CONTROLLERS_MANAGER.SupportController.SetNewIssue_StatusChange(IssueCreateRequestStatus_e.Failed, ex.Message);
+                    });
+                }
                 return;
             }
         }
