@@ -260,6 +260,10 @@ Public Class ToolsExportTests
         tool.Execute()
 
         Assert.NotEmpty(Find(Of TreeView)(view, "tvMCDModelTree").Nodes)
+        ' The part is expanded again under the cut list's PARENTDOC, whose codes are picked there.
+        Dim sw = Find(Of TreeView)(view, "tvMCDModelTree").Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text.StartsWith("SW "))
+        Dim cutListNode = sw.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text.StartsWith("CUTLIST "))
+        Assert.NotEmpty(cutListNode.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text.StartsWith("PARENTDOC ")).Nodes)
         Find(Of TextBox)(view, "tbInsertCode").Text = Code("SW", "DOC", "Name") & "-" & Code("SW", "CUTLIST", "NAME")
         Assert.Equal("Frame-Tube<1>", Find(Of TextBox)(view, "tbInsertedCodePreview").Text)
         Assert.DoesNotContain(ErrorMark, ConsoleText(tool))

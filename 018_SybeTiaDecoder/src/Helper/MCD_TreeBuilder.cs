@@ -51,7 +51,11 @@ namespace SybeTia.Decoder.Helper
             // Mémorise les objets de type référence visités
             if (!type.IsValueType)
             {
-                visited.Add(obj);
+                if (!visited.Add(obj))
+                {
+                    node.Text += " : " + type.Name + " (already shown)";
+                    return node;
+                }
             }
 
             // Ajoute le type de l'objet dans le label (ex: Point3D : Point3D)
@@ -96,6 +100,10 @@ namespace SybeTia.Decoder.Helper
                 node.Nodes.Add(BuildNode(value, property.Name, visited));
             }
 
+            // Only the objects on the path to this node stay marked, so an object met again on
+            // another branch (the document under DOC and under CUTLIST.PARENTDOC) is expanded
+            // there too, and only a loop back to an ancestor stops.
+            visited.Remove(obj);
             return node;
         }
 
@@ -103,8 +111,11 @@ namespace SybeTia.Decoder.Helper
         {
             var properties = new List<PropertyInfo>();
 
-            // Static properties are listed here too, not only instance ones.
-            properties.AddRange(type.GetProperties(BindingFlags.Public | BindingFlags.Instance | BindingFlags.Static));
+            // Static properties are listed here too, not only instance ones. On a struct, those
+            // returning the struct itself (DateTime.Now, DateTime.Date) are left out: value types
+            // are not tracked as visited, so they would be expanded without end.
+            properties.AddRange(type.GetProperties(BindingFlags.Public | BindingFlags.Instance | BindingFlags.Static)
+                .Where(p => !(type.IsValueType && p.PropertyType == type)));
 
             foreach (var iface in type.GetInterfaces())
             {
