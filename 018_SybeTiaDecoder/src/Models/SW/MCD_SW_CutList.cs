@@ -54,7 +54,7 @@ namespace SybeTia.Decoder.Models.SW
             // The cast throws when the parent model is not a part, failing construction.
             _ = (PartDoc)(docasPartDoc.SwModel);
             ITEM_NUMBER = 1;
-            for (Feature feature = (Feature)docasPartDoc.SwModel.FirstFeature(); (feature != null); feature = (Feature)feature.GetNextFeature())
+            foreach (Feature feature in (object[])docasPartDoc.SwModel.FeatureManager.GetFeatures(false))
             {
                 if (feature.GetTypeName2() == "CutListFolder")
                 {
