@@ -12,7 +12,7 @@ namespace SybeTia.SingletonClient.Controllers
     {
         private bool AuthStatus;
 
-        public IMCClient MCClient => MCClient;
+        public IMCSingletonClient MCClient => _MCCLient;
 
         public MCSingletonClient _MCCLient { get; set; }
 
