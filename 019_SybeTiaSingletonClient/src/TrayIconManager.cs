@@ -88,6 +88,8 @@ namespace SybeTia.SingletonClient
 
                 // Build context menu
                 _contextMenu = new ContextMenuStrip();
+                // Create the menu's handle here so it is owned by this thread from the start.
+                _ = _contextMenu.Handle;
                 BuildContextMenu();
                 // The menu is attached only after BuildContextMenu has filled it, because
                 // BuildContextMenu relies on _contextMenu already being non-null.
