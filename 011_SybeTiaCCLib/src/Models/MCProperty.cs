@@ -286,20 +286,20 @@ namespace SybeTia.CCLib.Models
                     // Allowed extensions come from Dependencies only under
                     // FilePathAllowedExtension logic; otherwise the filter gets no extensions.
                     var openFileDialog = new OpenFileDialog() { Filter = TextUtil.GetSelectFilePathFilter(DependencyLogic == MCPropertyDependencyLogic_e.FilePathAllowedExtension ? Dependencies : []) };
-                    var aaa = openFileDialog.ShowDialog();
-                    if (aaa == DialogResult.OK) { tuiSender.Text = openFileDialog.FileName; }
+                    var dialogResult = openFileDialog.ShowDialog();
+                    if (dialogResult == DialogResult.OK) { tuiSender.Text = openFileDialog.FileName; }
                 }
                 else if (Type == MCPropertyType_e.SaveFilePath)
                 {
-                    var openFileDialog = new SaveFileDialog() { Filter = TextUtil.GetSelectFilePathFilter(DependencyLogic == MCPropertyDependencyLogic_e.FilePathAllowedExtension ? Dependencies : []) };
-                    var aaa = openFileDialog.ShowDialog();
-                    if (aaa == DialogResult.OK) { tuiSender.Text = openFileDialog.FileName; }
+                    var saveFileDialog = new SaveFileDialog() { Filter = TextUtil.GetSelectFilePathFilter(DependencyLogic == MCPropertyDependencyLogic_e.FilePathAllowedExtension ? Dependencies : []) };
+                    var dialogResult = saveFileDialog.ShowDialog();
+                    if (dialogResult == DialogResult.OK) { tuiSender.Text = saveFileDialog.FileName; }
                 }
                 else if (Type == MCPropertyType_e.FolderPath)
                 {
                     var folderOpenFileDialog = new FolderBrowserDialog();
-                    var bbb = folderOpenFileDialog.ShowDialog();
-                    if (bbb == DialogResult.OK) { tuiSender.Text = folderOpenFileDialog.SelectedPath; }
+                    var dialogResult = folderOpenFileDialog.ShowDialog();
+                    if (dialogResult == DialogResult.OK) { tuiSender.Text = folderOpenFileDialog.SelectedPath; }
                 }
         }
         /// <summary>
