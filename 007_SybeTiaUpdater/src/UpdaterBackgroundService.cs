@@ -198,14 +198,7 @@ public sealed class UpdaterBackgroundService : BackgroundService
         }
         catch (Exception ex)
         {
-            try
-            {
-                File.Delete(secureInstallerPath);
-            }
-            catch
-            {
-                // Ignore file cleanup errors; best effort cleanup.
-            }
+            TryDeleteFile(secureInstallerPath);
 
             response.Message = "Failed to stage installer file.";
             response.ErrorDetails = ex.Message;
@@ -220,14 +213,7 @@ public sealed class UpdaterBackgroundService : BackgroundService
         TrustedInstallerSignatureValidator.SignatureValidationResult signatureValidation = TrustedInstallerSignatureValidator.Validate(secureInstallerPath);
         if (!signatureValidation.IsValid)
         {
-            try
-            {
-                File.Delete(secureInstallerPath);
-            }
-            catch
-            {
-                // Ignore file cleanup errors; best effort cleanup.
-            }
+            TryDeleteFile(secureInstallerPath);
 
             response.Message = "Installer signature validation failed.";
             response.ErrorDetails = signatureValidation.Error;
@@ -301,6 +287,21 @@ public sealed class UpdaterBackgroundService : BackgroundService
         }
 
         return process.ExitCode;
+    }
+
+    /// <summary>
+    /// Removes a staged installer that is not run; a file that can't be deleted is left.
+    /// </summary>
+    private static void TryDeleteFile(string path)
+    {
+        try
+        {
+            File.Delete(path);
+        }
+        catch
+        {
+            // Ignore file cleanup errors; best effort cleanup.
+        }
     }
 
     private static void CleanupUpdatesFolder(string targetFolder)
