@@ -431,13 +431,7 @@ namespace SybeTia.Client
                         // trataremos de traer de donde vino
                         if (issueResponse?.Result != null)
                         {
-                            issueReturned = StorageManager.Instance.PENDING_ISSUES
-                                .FirstOrDefault(i => i.Title == issueResponse.Result.Title
-                                                     && i.Description == issueResponse.Result.Description
-                                                     && i.PhoneContact == issueResponse.Result.PhoneContact
-                                                     && i.RequesterName == issueResponse.Result.RequesterName);
-                            if (issueReturned != null)
-                                StorageManager.Instance.PENDING_ISSUES.Remove(issueReturned);
+                            issueReturned = RemovePendingIssue(issueResponse.Result);
                             StorageManager.Instance.ISSUES.Add(issueResponse.Result);
                         }
 
@@ -877,23 +871,30 @@ namespace SybeTia.Client
             }
             catch (Exception ex)
             {
-                Issue? pendingIssue = StorageManager.Instance.PENDING_ISSUES
-                    .FirstOrDefault(i => i.Title == issue.Title
-                                         && i.Description == issue.Description
-                                         && i.PhoneContact == issue.PhoneContact
-                                         && i.RequesterName == issue.RequesterName);
-                if (pendingIssue != null) StorageManager.Instance.PENDING_ISSUES.Remove(pendingIssue);
+                RemovePendingIssue(issue);
 
+                // The status change dispatches itself onto the UI thread.
                 var USERINTERFACE = MCContext.APPINSTANCE?.USERINTERFACE;
                 if (USERINTERFACE?.Dispatcher != null)
-                {
-                    await USERINTERFACE.Dispatcher.InvokeAsync(async () =>
-                    {
-                        await USERINTERFACE.CONTROLLERS_MANAGER.SupportController.SetNewIssue_StatusChange(IssueCreateRequestStatus_e.Failed, ex.Message);
-                    });
-                }
+                    await USERINTERFACE.CONTROLLERS_MANAGER.SupportController.SetNewIssue_StatusChange(IssueCreateRequestStatus_e.Failed, ex.Message);
                 return;
             }
+        }
+
+        /// <summary>
+        /// A pending issue is matched by its title, description, phone contact and requester name;
+        /// the match, if any, is taken out of the pending list and returned.
+        /// </summary>
+        private static Issue? RemovePendingIssue(Issue issue)
+        {
+            Issue? pendingIssue = StorageManager.Instance.PENDING_ISSUES
+                .FirstOrDefault(i => i.Title == issue.Title
+                                     && i.Description == issue.Description
+                                     && i.PhoneContact == issue.PhoneContact
+                                     && i.RequesterName == issue.RequesterName);
+            if (pendingIssue != null)
+                StorageManager.Instance.PENDING_ISSUES.Remove(pendingIssue);
+            return pendingIssue;
         }
 
         internal async Task<bool> GetNotListedProducts()
