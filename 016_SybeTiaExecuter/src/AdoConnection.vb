@@ -104,8 +104,7 @@ Friend Class AdoComDbCommand
     End Sub
 
     Public Overrides Function ExecuteNonQuery() As Integer
-        ExecuteInternal(False)
-        Return -1
+        Return Convert.ToInt32(ExecuteInternal(False))
     End Function
 
     Public Overrides Function ExecuteScalar() As Object
@@ -172,7 +171,7 @@ Friend Class AdoComDbCommand
             Dim paramValue = If(param.Value IsNot Nothing AndAlso param.Value IsNot DBNull.Value, param.Value, Nothing)
             ' paramValue holds Nothing for both Nothing and DBNull, so a null value with an
             ' unlisted DbType maps to adVariant.
-            Dim adoParamType = MapDbTypeToAdoType(param.DbType, paramValue)
+            Dim adoParamType = MapDbTypeToAdoType(If(param.DbType = DbType.AnsiString AndAlso Not TypeOf paramValue Is String AndAlso param.Size <= 0, DbType.Object, param.DbType), paramValue)
             ' An explicit Size above zero wins; otherwise a string's length is used with a
             ' floor of 1, e.g. "abc" gives 3 and "" gives 1; any other value gets -1.
             Dim paramSize = If(param.Size > 0, param.Size, If(TypeOf paramValue Is String, Math.Max(CType(paramValue, String).Length, 1), -1))
@@ -187,8 +186,8 @@ Friend Class AdoComDbCommand
 
         adoCommand.CommandText = commandTextProcessed
         Dim recordsAffected As Object = 0
-        ' The affected-row count ADO writes into recordsAffected is not read; ExecuteNonQuery
-        ' returns -1 in every case.
+        ' ADO writes the affected-row count into recordsAffected; it is returned when no
+        ' reader is expected.
         Dim result = adoCommand.Execute(recordsAffected,, -1)
 
         If Not expectReader Then
@@ -208,7 +207,7 @@ Friend Class AdoComDbCommand
                 End Try
             End If
 
-            Return Nothing
+            Return recordsAffected
         End If
 
         Return result
@@ -216,9 +215,10 @@ Friend Class AdoComDbCommand
 
 
     Private Shared Function MapDbTypeToAdoType(dbType As DbType, value As Object) As Interop.ADODB.DataTypeEnum
-        ' A DbType that was never set stays 0, which is DbType.AnsiString, so it takes the
-        ' string branch; the value-based inference below is reached only for types not listed
-        ' here, such as DbType.Object.
+        ' A DbType that was never set stays 0, which is DbType.AnsiString; the caller passes
+        ' DbType.Object for it when the value is not a string and no Size is set. The
+        ' value-based inference below is reached only for types not listed here, such as
+        ' DbType.Object.
         Select Case dbType
             Case DbType.String, DbType.AnsiString, DbType.StringFixedLength, DbType.AnsiStringFixedLength
                 Return Interop.ADODB.DataTypeEnum.adVarWChar
