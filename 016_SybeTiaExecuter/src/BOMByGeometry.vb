@@ -61,75 +61,77 @@ Public Class BOMByGeometry
                 Dim firstView As ModelDoc2 = Nothing
                 Dim bomTableAnnotation As BomTableAnnotation = Nothing
                 Dim partDoc As ModelDoc2 = Nothing
-                ' firstView and bomTableAnnotation are filled in by this call. If firstView stays
-                ' Nothing, no message is written and no processing happens, but the table cleanup
-                ' below still runs if a table was returned.
-                BBGInstance.ProcessSelectedDrawingViewDoc(swDoc, firstView, bomTableAnnotation)
-                If firstView IsNot Nothing Then
-                    If bomTableAnnotation Is Nothing Then
-                        Me.ConsoleView.AddMessage(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.BOMByGeometry.FAILURE_INSERTING_ORIGINAL_BOM_TABLE_MESSAGE, Color.Red)
-                    Else
-                        Dim bomTable As TableAnnotation = bomTableAnnotation ' Necessary cast to TableAnnotation to avoid a bug with Solidworks functions
-                        BBGInstance.BuildGeneralTableContent(bomTable, firstView.ConfigurationManager.ActiveConfiguration.Name) ' Set General Table with original BOM Content
-                        bomTableAnnotation = bomTable ' Cast to BomTableAnnotation to recover compatibility with soliworks original BOM
-
-                        ' The configured quantity header must match a header in the original table
-                        ' exactly. Without it quantities cannot be summed. Checking here, before
-                        ' conversion, avoids creating the temporary part.
-                        If Not BBGInstance.InProgressTableData.ColumnsHeaders.Contains(BBGInstance.QUANTITY_PROPERTY_NAME) Then
-                            Dim placerholders As Dictionary(Of String, String) = New Dictionary(Of String, String) From {
-                                    {"COLUMN_NAME", BBGInstance.QUANTITY_PROPERTY_NAME}
-                                }
-                            Me.ConsoleView.AddMessage(CCLib.Helpers.LocalesManager.InjectPropertyValues(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.BOMByGeometry.QUANTITY_COLUMN_NAME_WERENT_FOUND_ERROR_MESSAGE, placerholders), Color.Red)
+                Try
+                    ' firstView and bomTableAnnotation are filled in by this call. If firstView stays
+                    ' Nothing, no message is written and no processing happens, but the table cleanup
+                    ' below still runs if a table was returned.
+                    BBGInstance.ProcessSelectedDrawingViewDoc(swDoc, firstView, bomTableAnnotation)
+                    If firstView IsNot Nothing Then
+                        If bomTableAnnotation Is Nothing Then
+                            Me.ConsoleView.AddMessage(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.BOMByGeometry.FAILURE_INSERTING_ORIGINAL_BOM_TABLE_MESSAGE, Color.Red)
                         Else
-                            BBGInstance.ConvertAssemblyToPart(swDoc, firstView, partDoc) ' partDoc variable get value inside ConvertAssemblyToPart
-                            If partDoc Is Nothing Then
-                                Me.ConsoleView.AddMessage(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.BOMByGeometry.SAVE_ASSEMBLY_AS_PART_FAIL_MESSAGE, Color.Red)
+                            Dim bomTable As TableAnnotation = bomTableAnnotation ' Necessary cast to TableAnnotation to avoid a bug with Solidworks functions
+                            BBGInstance.BuildGeneralTableContent(bomTable, firstView.ConfigurationManager.ActiveConfiguration.Name) ' Set General Table with original BOM Content
+                            bomTableAnnotation = bomTable ' Cast to BomTableAnnotation to recover compatibility with soliworks original BOM
+
+                            ' The configured quantity header must match a header in the original table
+                            ' exactly. Without it quantities cannot be summed. Checking here, before
+                            ' conversion, avoids creating the temporary part.
+                            If Not BBGInstance.InProgressTableData.ColumnsHeaders.Contains(BBGInstance.QUANTITY_PROPERTY_NAME) Then
+                                Dim placerholders As Dictionary(Of String, String) = New Dictionary(Of String, String) From {
+                                        {"COLUMN_NAME", BBGInstance.QUANTITY_PROPERTY_NAME}
+                                    }
+                                Me.ConsoleView.AddMessage(CCLib.Helpers.LocalesManager.InjectPropertyValues(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.BOMByGeometry.QUANTITY_COLUMN_NAME_WERENT_FOUND_ERROR_MESSAGE, placerholders), Color.Red)
                             Else
-                                Dim geometriesData As Dictionary(Of Guid, List(Of String)) = New Dictionary(Of Guid, List(Of String))
-                                BBGInstance.GetPartCutListGeometryGroups(partDoc, geometriesData)
-                                ' An empty group dictionary is treated as a failure, and no table
-                                ' is inserted.
-                                If geometriesData.Count = 0 Then
-                                    Me.ConsoleView.AddMessage(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.BOMByGeometry.GEOMETRY_GROUPS_CALCULATION_FAIL_MESSAGE, Color.Red)
+                                BBGInstance.ConvertAssemblyToPart(swDoc, firstView, partDoc) ' partDoc variable get value inside ConvertAssemblyToPart
+                                If partDoc Is Nothing Then
+                                    Me.ConsoleView.AddMessage(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.BOMByGeometry.SAVE_ASSEMBLY_AS_PART_FAIL_MESSAGE, Color.Red)
                                 Else
-                                    ' Rows must be regrouped before insertion, because the insert
-                                    ' writes whatever the in-progress table data holds.
-                                    BBGInstance.UpdateGeneralTableContentAccordingToGeometryGroups(geometriesData)
-                                    BBGInstance.InsertGeneralTableContent(swDoc)
+                                    Dim geometriesData As Dictionary(Of Guid, List(Of String)) = New Dictionary(Of Guid, List(Of String))
+                                    BBGInstance.GetPartCutListGeometryGroups(partDoc, geometriesData)
+                                    ' An empty group dictionary is treated as a failure, and no table
+                                    ' is inserted.
+                                    If geometriesData.Count = 0 Then
+                                        Me.ConsoleView.AddMessage(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.BOMByGeometry.GEOMETRY_GROUPS_CALCULATION_FAIL_MESSAGE, Color.Red)
+                                    Else
+                                        ' Rows must be regrouped before insertion, because the insert
+                                        ' writes whatever the in-progress table data holds.
+                                        BBGInstance.UpdateGeneralTableContentAccordingToGeometryGroups(geometriesData)
+                                        BBGInstance.InsertGeneralTableContent(swDoc)
+                                    End If
                                 End If
                             End If
                         End If
                     End If
-                End If
 
-                ' An exception in any step above goes straight to Catch and skips this whole
-                ' cleanup, leaving the temporary documents open and the original table in place.
-                Me.ConsoleView.AddMessage(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.BOMByGeometry.CLEANING_USELESS_DATA_MESSAGE) ' For cleaing section
-                ' Brings the drawing back to the front before the temporary documents are closed.
-                Me.swApp.ActivateDoc3(swDoc.GetPathName(), False, swRebuildOnActivation_e.swDontRebuildActiveDoc, Nothing)
-                If Not firstView Is Nothing Then
-                    Dim firstViewPath As String = firstView.GetPathName()
-                    Me.swApp.CloseDoc(firstViewPath)
-                End If
-                If Not partDoc Is Nothing Then
-                    Dim partDocPath As String = partDoc.GetPathName()
-                    ' Closed before deletion so the file is no longer held open when it is
-                    ' deleted.
-                    Me.swApp.CloseDoc(partDocPath) ' Close converted part assembly model
-                    System.IO.File.Delete(partDocPath) ' Delete converted part
-                End If
-
-                ' Runs whenever a table was obtained, including when the quantity check, the
-                ' conversion or the grouping failed. If selecting it by name fails, the table is
-                ' left in the drawing.
-                If Not bomTableAnnotation Is Nothing Then ' Delete Temporal original bom
-                    Dim bomTableAnnotationName As String = bomTableAnnotation.BomFeature.Name
-                    Dim bomTableAnnotationSelected As Boolean = swDoc.Extension.SelectByID2(bomTableAnnotationName, "BOMFEATURE", 0, 0, 0, False, 0, Nothing, 0)
-                    If bomTableAnnotationSelected Then
-                        swDoc.EditDelete()
+                Finally
+                    ' Runs even when a step above throws, before the exception reaches Catch.
+                    Me.ConsoleView.AddMessage(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.BOMByGeometry.CLEANING_USELESS_DATA_MESSAGE) ' For cleaing section
+                    ' Brings the drawing back to the front before the temporary documents are closed.
+                    Me.swApp.ActivateDoc3(swDoc.GetPathName(), False, swRebuildOnActivation_e.swDontRebuildActiveDoc, Nothing)
+                    If Not firstView Is Nothing Then
+                        Dim firstViewPath As String = firstView.GetPathName()
+                        Me.swApp.CloseDoc(firstViewPath)
                     End If
-                End If
+                    If Not partDoc Is Nothing Then
+                        Dim partDocPath As String = partDoc.GetPathName()
+                        ' Closed before deletion so the file is no longer held open when it is
+                        ' deleted.
+                        Me.swApp.CloseDoc(partDocPath) ' Close converted part assembly model
+                        System.IO.File.Delete(partDocPath) ' Delete converted part
+                    End If
+
+                    ' Runs whenever a table was obtained, including when the quantity check, the
+                    ' conversion or the grouping failed. If selecting it by name fails, the table is
+                    ' left in the drawing.
+                    If Not bomTableAnnotation Is Nothing Then ' Delete Temporal original bom
+                        Dim bomTableAnnotationName As String = bomTableAnnotation.BomFeature.Name
+                        Dim bomTableAnnotationSelected As Boolean = swDoc.Extension.SelectByID2(bomTableAnnotationName, "BOMFEATURE", 0, 0, 0, False, 0, Nothing, 0)
+                        If bomTableAnnotationSelected Then
+                            swDoc.EditDelete()
+                        End If
+                    End If
+                End Try
             End If
 
         Catch ex As Exception
