@@ -66,12 +66,12 @@ Public Class ConvertBodyToSurfaces
         Dim modler As Modeler = swApp.GetModeler()
         Dim FacesArr As Object = body.GetFaces()
 
-        ' For a body with 6 faces, UBound is 5. The loop runs 6 times and the messages read 0 / 5
-        ' through 5 / 5.
-        _View.Reset(UBound(FacesArr))
+        ' For a body with 6 faces, UBound is 5. The loop runs 6 times and the messages read 1 / 6
+        ' through 6 / 6.
+        _View.Reset(UBound(FacesArr) + 1)
         For thisFaceIndex As Integer = 0 To UBound(FacesArr)
             _View.AddStep()
-            _View.AddMessage($"{LocalesManager.CurrentLocale.SECTIONS.TOOLS.ConvertBodyToSurfaces.FACE_TREATMENT_PROGRESS_MESSAGE}: {thisFaceIndex} / {UBound(FacesArr)}")
+            _View.AddMessage($"{LocalesManager.CurrentLocale.SECTIONS.TOOLS.ConvertBodyToSurfaces.FACE_TREATMENT_PROGRESS_MESSAGE}: {thisFaceIndex + 1} / {UBound(FacesArr) + 1}")
             Dim currentFace As Face2 = FacesArr(thisFaceIndex)
             ' CreateSheetFromFaces takes an array, so a one-element array yields one sheet per
             ' face.
