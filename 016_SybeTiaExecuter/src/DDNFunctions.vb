@@ -78,8 +78,6 @@ Module DDNFunctions
             Catch ex As Exception
                 ErrorReadingCode = True
             End Try
-            ' Every code, stored or new, is stamped with this run's format and written back below.
-            viewObj.Code.LastExecutedCodeFormat = CurrentRunningCodeFormat
 
 
             ' A view with no property, or with text that does not deserialize, is treated as
@@ -104,6 +102,8 @@ Module DDNFunctions
         GenerateCodesForMissingViewObject(viewObjList, MissingViewObject)
 
         For Each viewObj In viewObjList
+            ' Every code, stored or new, is stamped with this run's format and written back.
+            viewObj.Code.LastExecutedCodeFormat = CurrentRunningCodeFormat
             swCustPropertyMgr.Add3(viewObj.CustomPropertyName, SolidWorks.Interop.swconst.swCustomInfoType_e.swCustomInfoText, JsonConvert.SerializeObject(viewObj.Code), SolidWorks.Interop.swconst.swCustomPropertyAddOption_e.swCustomPropertyReplaceValue)
         Next
 
@@ -348,6 +348,7 @@ Module DDNFunctions
                             Dim swDispDim As DisplayDimension = swSelectionMgr.GetSelectedObject6(1, 0)
                             If swDispDim Is Nothing Then
                                 _ConsoleView.AddMessage(String.Format("Display dimension {0} not found in the view {1}.", DispDimName, viewObj.ViewName))
+                                Continue For
                             End If
 
                             ' The next position is Position + 1, and the counter advances only
@@ -569,7 +570,7 @@ Module DDNFunctions
         ' Non-empty parts are appended in this order, each followed by a newline.
         For Each currentPart In DimensionPartsToCheck
             Dim VtextPart = swDispDim.GetText(CInt(currentPart))
-            If Not VtextPart = String.Empty Then VText &= $"${VtextPart}{Environment.NewLine}"
+            If Not VtextPart = String.Empty Then VText &= $"{VtextPart}{Environment.NewLine}"
         Next
 
         Return VText
