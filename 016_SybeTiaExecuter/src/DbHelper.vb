@@ -191,8 +191,10 @@ Public Class ConnectionModel
         If IntegratedSecurity Then
             sb.Append("Integrated Security=True;")
         Else
-            sb.Append($"User Id={UserId};")
-            sb.Append($"Password={Password};")
+            Data.Common.DbConnectionStringBuilder.AppendKeyValuePair(sb, "User Id", UserId)
+            sb.Append(";")
+            Data.Common.DbConnectionStringBuilder.AppendKeyValuePair(sb, "Password", Password)
+            sb.Append(";")
         End If
 
         ' Boolean.ToString writes "True" or "False", which ParseConnectionBoolean reads back on
@@ -211,8 +213,10 @@ Public Class ConnectionModel
             sb.Append($"Port={Port.Value};")
         End If
         sb.Append($"Database={Database};")
-        sb.Append($"User={UserId};")
-        sb.Append($"Password={Password};")
+        Data.Common.DbConnectionStringBuilder.AppendKeyValuePair(sb, "User", UserId)
+        sb.Append(";")
+        Data.Common.DbConnectionStringBuilder.AppendKeyValuePair(sb, "Password", Password)
+        sb.Append(";")
         ' The SSL mode goes in by its enum member name.
         sb.Append($"SslMode={SslMode.ToString()};")
 
@@ -480,11 +484,11 @@ Public Class DbHelper
             parts.Add("Integrated Security=SSPI")
         Else
             If Not String.IsNullOrWhiteSpace(userId) Then
-                parts.Add($"User ID={userId}")
+                parts.Add(FormatConnectionPair("User ID", userId))
             End If
 
             If Not String.IsNullOrWhiteSpace(password) Then
-                parts.Add($"Password={password}")
+                parts.Add(FormatConnectionPair("Password", password))
             End If
         End If
 
@@ -494,6 +498,12 @@ Public Class DbHelper
         End If
 
         Return String.Join(";", parts)
+    End Function
+
+    Private Shared Function FormatConnectionPair(key As String, value As String) As String
+        Dim sb As New StringBuilder()
+        Data.Common.DbConnectionStringBuilder.AppendKeyValuePair(sb, key, value)
+        Return sb.ToString()
     End Function
 
     ''' <summary>
@@ -633,6 +643,7 @@ Friend Class AdoComDbConnection
             Return
         End If
 
+        Close()
         _adoConnection = New Interop.ADODB.Connection()
         _adoConnection.ConnectionString = _connectionString
         ' -1 is ADO's unspecified connect option, so Open returns only once the connection is
