@@ -118,7 +118,11 @@ Public Class DeleteAllEquations
 
                         ' The traversal starts at the root, so the open document's own
                         ' equations are processed as well as its components'.
-                        TraverseComponent(swRootComp, 1)
+                        If swRootComp Is Nothing Then
+                            DeleteEquationsFromModel(swModel, hasDeleted)
+                        Else
+                            TraverseComponent(swRootComp, 1)
+                        End If
 
                     End If
             End Select
@@ -191,7 +195,9 @@ Public Class DeleteAllEquations
         swModel = swComp.GetModelDoc2
 
         ' delete equations
-        DeleteEquationsFromModel(swModel, hasDeletedEqs)
+        If Not swModel Is Nothing Then
+            DeleteEquationsFromModel(swModel, hasDeletedEqs)
+        End If
         ' This only ever sets the flag to True, so one deletion anywhere triggers the final
         ' rebuild.
         If hasDeletedEqs Then hasDeleted = True
