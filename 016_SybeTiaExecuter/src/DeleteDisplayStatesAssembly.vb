@@ -121,16 +121,18 @@ Public Class DeleteDisplayStatesAssembly
             For i = 0 To UBound(vChildComp)
                 swChildComp = vChildComp(i)
                 swModel = swChildComp.GetModelDoc2
-                Dim Vars As New Dictionary(Of String, String) From {{"TARGET_NAME", swModel.GetPathName}}
-                _ConsoleView.AddMessage(LocalesManager.InjectPropertyValues(LocalesManager.CurrentLocale.SECTIONS.TOOLS.TREATMENT_IN_PROGRESS, Vars), Color.Gray)
-                If swModel.GetType = swDocumentTypes_e.swDocPART Then
-                    swPart = swModel
-                    If Not swPart Is Nothing Then
-                        swPart.RemoveAllDisplayStates()
-                        ' Each part is saved immediately so the removal persists in its own
-                        ' file. The silent option avoids dialogs, and the error and warning
-                        ' outputs are discarded.
-                        swModel.Save3(swSaveAsOptions_e.swSaveAsOptions_Silent, 0, 0)
+                If Not swModel Is Nothing Then
+                    Dim Vars As New Dictionary(Of String, String) From {{"TARGET_NAME", swModel.GetPathName}}
+                    _ConsoleView.AddMessage(LocalesManager.InjectPropertyValues(LocalesManager.CurrentLocale.SECTIONS.TOOLS.TREATMENT_IN_PROGRESS, Vars), Color.Gray)
+                    If swModel.GetType = swDocumentTypes_e.swDocPART Then
+                        swPart = swModel
+                        If Not swPart Is Nothing Then
+                            swPart.RemoveAllDisplayStates()
+                            ' Each part is saved immediately so the removal persists in its own
+                            ' file. The silent option avoids dialogs, and the error and warning
+                            ' outputs are discarded.
+                            swModel.Save3(swSaveAsOptions_e.swSaveAsOptions_Silent, 0, 0)
+                        End If
                     End If
                 End If
                 TraverseComponent(swChildComp, nLevel + 1)
