@@ -750,8 +750,10 @@ Partial Public Class ECBFunctions
             Dim periodic As Boolean
             swCurve.GetEndParams(startParam, endParam, closed, periodic)
 
-            Dim startPtCoords() As Double = swCurve.Evaluate2(startParam, 0)
-            Dim endPtCoords() As Double = swCurve.Evaluate2(endParam, 0)
+            Dim startPtModel() As Double = swCurve.Evaluate2(startParam, 0)
+            Dim endPtModel() As Double = swCurve.Evaluate2(endParam, 0)
+            Dim startPtCoords() As Double = swMathUtils.CreatePoint(New Double() {startPtModel(0), startPtModel(1), startPtModel(2)}).MultiplyTransform(swViewTransform).ArrayData
+            Dim endPtCoords() As Double = swMathUtils.CreatePoint(New Double() {endPtModel(0), endPtModel(1), endPtModel(2)}).MultiplyTransform(swViewTransform).ArrayData
 
             Dim sheetDeltaX As Double = Math.Abs(endPtCoords(0) - startPtCoords(0))
             Dim sheetDeltaY As Double = Math.Abs(endPtCoords(1) - startPtCoords(1))
@@ -760,7 +762,7 @@ Partial Public Class ECBFunctions
             Dim isHorizontalSheet As Boolean = False
             Dim isVerticalSheet As Boolean = False
 
-            ' Orientation uses the coordinates from Evaluate2 with a 1e-6 tolerance, so only
+            ' Orientation uses the sheet coordinates of the end points with a 1e-6 tolerance, so only
             ' exactly axis-aligned bends qualify and slanted ones are ignored.
             If sheetDeltaX < 1e-06 And sheetDeltaY > 1e-06 Then
                 isVerticalSheet = True
