@@ -20,7 +20,7 @@ Public Class Executer
 
     Sub New()
         ToolsData = New List(Of MCEToolData)
-        loadedModules = New Dictionary(Of String, String)
+        loadedModules = New Dictionary(Of String, String)(System.StringComparer.OrdinalIgnoreCase)
         localAppDataFolderPath = Path.Combine(CGenerals.AppDataFolder, "ToolsConfigs")
         ExecuterSingleton.instance = Me
     End Sub
