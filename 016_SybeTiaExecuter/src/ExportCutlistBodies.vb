@@ -237,9 +237,9 @@ Public Class ExportCutlistBodies
         Dim cutlistFeatures As List(Of Feature) = IIf(treeNode.IsNonCutlistFolderPart, New List(Of Feature), SWFunctions.PartDoc_GetCutlistBodyFeatures(swModel, True, False))
 
         ' Cut-list path: each cut-list folder is matched to a checked child node by name.
-        ' Parts with no cut-list folders that are not flagged as non-cut-list use the
+        ' Parts with no cut-list folders, or flagged as non-cut-list, use the
         ' standard-body path below.
-        If cutlistFeatures.Count > 0 OrElse treeNode.IsNonCutlistFolderPart Then
+        If cutlistFeatures.Count > 0 Then
 
             For Each swCutlistBodyFeature As Feature In cutlistFeatures
 
@@ -755,7 +755,7 @@ Public Class ExportCutlistBodies
             0.0)
 
         If swFlatPattern Is Nothing Then
-            swApp.CloseDoc(swDrawing.GetPathName)
+            swApp.CloseDoc(CType(swDrawing, ModelDoc2).GetTitle)
             Return New PdfViewsResult()
         End If
 
@@ -1046,7 +1046,7 @@ Public Class ExportCutlistBodies
 
                         If tree Is Nothing Then
                             _ConsoleView.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.ExportCutlistBodies.INVALID_ROOT_NODE_ERROR_CONSOLE_MESSAGE, Color.Red)
-                            Return
+                            Exit Try
                         End If
 
                         Dim MCD_OriginalMC As IMCD_SW_Doc = MCD_ObjectHelper.GenerateDoc(swModel, Nothing, 1)
