@@ -105,6 +105,7 @@ Public Class ExportDrawingsDirMenu
         Dim errors As Integer
         Dim warnings As Integer
 
+        Dim wasOpen As Boolean = swApp.GetOpenDocumentByName(drawingPath) IsNot Nothing
         ' Opened silently. The error and warning codes aren't reported, only the Nothing result.
         Dim swModel As ModelDoc2 = swApp.OpenDoc6(drawingPath, CType(swDocumentTypes_e.swDocDRAWING, Integer), CType(swOpenDocOptions_e.swOpenDocOptions_Silent, Integer), "", errors, warnings)
         If swModel Is Nothing Then
@@ -153,8 +154,9 @@ Public Class ExportDrawingsDirMenu
         End If
         ' Runs once, after every sheet is exported. All decoders built above share
         ' DrawingDECODE_SUBOBJ, so whichever DecoderInstance is left still points at this
-        ' drawing's path. It is skipped when the open fails, because nothing was opened then.
-        swApp.QuitDoc(DecoderInstance.SW.DOC.Path)
+        ' drawing's path. It is skipped when the open fails, because nothing was opened then,
+        ' and when the drawing was already open before the export.
+        If Not wasOpen Then swApp.QuitDoc(DecoderInstance.SW.DOC.Path)
     End Sub
 
     ''' <summary>
@@ -226,7 +228,7 @@ Public Class ExportDrawingsDirMenu
         outputFileName = Path.GetFileNameWithoutExtension(outputFileName)
         ' Per-sheet mode gets a sheet suffix so files don't overwrite each other, e.g. "Bracket"
         ' with sheet "Sheet1" gives "Bracket_Sheet1.pdf".
-        If Not ALLSHEETS_ONEDOCUMENT AndAlso expSheets.Length = 1 Then outputFileName = outputFileName & "_" & ReplaceInvalidPathSymbols(expSheets(0))
+        If Not ALLSHEETS_ONEDOCUMENT AndAlso expSheets.Length = 1 Then outputFileName = outputFileName & "_" & ReplaceInvalidSheetSymbols(expSheets(0))
 
         Dim pdfFilePath As String = Path.Combine(outputFolder, outputFileName & ".pdf")
         CLib.Helpers.FolderHelper.EnsureDirectoryExists(pdfFilePath)
@@ -291,16 +293,23 @@ Public Class ExportDrawingsDirMenu
         outputFileName = Path.GetFileNameWithoutExtension(outputFileName)
         ' Mirrors the PDF naming rule, so all three formats give the same base name for the same
         ' sheet.
-        If Not ALLSHEETS_ONEDOCUMENT AndAlso expSheets.Length = 1 Then outputFileName = outputFileName & "_" & ReplaceInvalidPathSymbols(expSheets(0))
+        If Not ALLSHEETS_ONEDOCUMENT AndAlso expSheets.Length = 1 Then outputFileName = outputFileName & "_" & ReplaceInvalidSheetSymbols(expSheets(0))
 
         Dim CadFilePath As String = outputFolder & outputFileName & extension
 
         FolderHelper.EnsureDirectoryExists(CadFilePath)
-        ' No export data is passed, so expSheets only affects the file name here. Nothing tells
-        ' SaveAs which sheets to write.
+        ' No export data is passed. In per-sheet mode the sheet is activated and the active-sheet-only
+        ' option is used for this save, then the previous option is restored.
+        Dim swDrw As DrawingDoc = TryCast(swModel, DrawingDoc)
+        Dim oldDxfOpt As Integer = swApp.GetUserPreferenceIntegerValue(CInt(swUserPreferenceIntegerValue_e.swDxfMultiSheetOption))
+        If Not ALLSHEETS_ONEDOCUMENT AndAlso expSheets.Length = 1 AndAlso swDrw IsNot Nothing Then
+            swDrw.ActivateSheet(expSheets(0))
+            swApp.SetUserPreferenceIntegerValue(CInt(swUserPreferenceIntegerValue_e.swDxfMultiSheetOption), CInt(swDxfMultisheet_e.swDxfActiveSheetOnly))
+        End If
         If Not swModel.Extension.SaveAs(CadFilePath, CInt(swSaveAsVersion_e.swSaveAsCurrentVersion), CInt(swSaveAsOptions_e.swSaveAsOptions_Silent), Nothing, E, W) Then
             ConsoleView.AddMessage($"{LocalesManager.CurrentLocale.SECTIONS.TOOLS.ExportDrawingsDir.FAILED_TO_SAVE_CAD_FILE_CONSOLE_MESSAGE}: {CadFilePath}", Color.Red)
         End If
+        swApp.SetUserPreferenceIntegerValue(CInt(swUserPreferenceIntegerValue_e.swDxfMultiSheetOption), oldDxfOpt)
     End Sub
 
     ''' <summary>
@@ -316,6 +325,16 @@ Public Class ExportDrawingsDirMenu
             SubPath = Replace(SubPath, CStr(arr(i)), "_")
         Next i
         ReplaceInvalidPathSymbols = Start & SubPath
+    End Function
+
+    ''' <summary>
+    ''' Replaces every character not allowed in a file name with "_".
+    ''' </summary>
+    Private Function ReplaceInvalidSheetSymbols(name As String) As String
+        For Each c As Char In Path.GetInvalidFileNameChars()
+            name = name.Replace(c, "_"c)
+        Next
+        Return name
     End Function
 
     Public Sub CFG_DRWPathTextChanges(newPath As String)

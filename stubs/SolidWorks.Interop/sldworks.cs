@@ -49,6 +49,8 @@ namespace SolidWorks.Interop.sldworks
 
         public object GetDocuments() => Sw.Arr(Documents);
 
+        public object GetOpenDocumentByName(string name) => Find(name);
+
         /// <summary>The open document of that path, else the file opened as a new document of the type.</summary>
         public ModelDoc2 OpenDoc6(string fileName, int type, int options, string configuration, ref int errors, ref int warnings)
         {
@@ -465,7 +467,11 @@ namespace SolidWorks.Interop.sldworks
                     text.AppendLine($"  property {name} = {configuration.CustomPropertyManager.Value((string)name)}");
             }
             foreach (var (name, body) in NamedSolidBodies()) text.AppendLine($"body {name}").AppendLine($"  box {string.Join(" ", body.Box.Select(v => v.ToString("R", System.Globalization.CultureInfo.InvariantCulture)))}");
-            foreach (var sheet in (this as DrawingDoc)?.Sheets ?? new List<Sheet>()) text.AppendLine($"sheet {sheet.Name}");
+            var sheets = (this as DrawingDoc)?.Sheets ?? new List<Sheet>();
+            // A DXF or DWG holds the active sheet alone when the application's multi-sheet option says so.
+            if (new[] { ".DXF", ".DWG" }.Contains(Path.GetExtension(path).ToUpperInvariant()) && App?.GetUserPreferenceIntegerValue((int)swUserPreferenceIntegerValue_e.swDxfMultiSheetOption) == (int)swDxfMultisheet_e.swDxfActiveSheetOnly)
+                sheets = sheets.Where(s => s == (this as DrawingDoc).IGetCurrentSheet()).ToList();
+            foreach (var sheet in sheets) text.AppendLine($"sheet {sheet.Name}");
             foreach (var reference in References()) text.AppendLine($"reference {reference.GetPathName()}");
             var folder = Path.GetDirectoryName(Path.GetFullPath(path));
             Directory.CreateDirectory(folder);

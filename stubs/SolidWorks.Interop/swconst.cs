@@ -10,7 +10,7 @@ namespace SolidWorks.Interop.swconst
 
     public enum swInterfaceBrightnessTheme_e { swInterfaceBrightnessTheme_Light = 1, swInterfaceBrightnessTheme_Medium = 2, swInterfaceBrightnessTheme_Dark = 3 }
 
-    public enum swUserPreferenceIntegerValue_e { swInterfaceBrightnessTheme = 1, swStepAP = 2 }
+    public enum swUserPreferenceIntegerValue_e { swInterfaceBrightnessTheme = 1, swStepAP = 2, swDxfMultiSheetOption = 3 }
 
     public enum swVisibilityState_e { swVisibilityStateHide = 1, swVisibilityStateShown = 2 }
 
@@ -29,6 +29,7 @@ namespace SolidWorks.Interop.swconst
     public enum swDrawingViewTypes_e { swDrawingSheet = 1, swDrawingSectionView = 2, swDrawingDetailView = 3, swDrawingProjectedView = 4, swDrawingAuxiliaryView = 5, swDrawingStandardView = 6, swDrawingNamedView = 7, swDrawingRelativeView = 8 }
     public enum swDwgPaperSizes_e { }
     public enum swExportDataFileType_e { swExportPdfData = 1 }
+    public enum swDxfMultisheet_e { swDxfActiveSheetOnly = 1 }
     public enum swExportDataSheetsToExport_e { swExportData_ExportCurrentSheet = 1, swExportData_ExportAllSheets = 2, swExportData_ExportSpecifiedSheets = 3 }
     public enum swExportToDWG_e { swExportToDWG_ExportSheetMetal = 1, swExportToDWG_ExportSelectedFacesOrLoops = 2 }
     public enum swFeatureSuppressionAction_e { swSuppressFeature = 0, swUnSuppressFeature = 1 }
