@@ -206,13 +206,16 @@ EndOfFile:
 
         ' Dir returns the bare file name and the last 7 characters are dropped, which removes
         ' ".SLDPRT". Example: "Bracket.SLDPRT" becomes "Bracket".
+        If swModel.GetPathName = "" Then
+            Exit Sub
+        End If
         sPartName = Left(Dir(swModel.GetPathName, vbNormal), Len(Dir(swModel.GetPathName, vbNormal)) - 7)
 
         Dim nPath As String = CurrentConfig.GetPropertyValue("EXPORT_PATH", False)
 
-        ' EXPORT_PATH must be non-empty here, because Last throws on an empty string and the
-        ' default value is "".
-        If nPath.Last <> "\" Then
+        ' Last throws on an empty string and the default value of EXPORT_PATH is "", so an
+        ' empty path is left as it is.
+        If nPath <> "" AndAlso nPath.Last <> "\" Then
             nPath &= "\"
         End If
 
@@ -266,7 +269,7 @@ EndOfFile:
 
         sPartNewName = ReplaceInvalidPathSymbols(sPartNewName)
 
-        bRet = swPart.ExportToDWG2(sPartNewName, swModel.GetPathName, SolidWorks.Interop.swconst.swExportToDWG_e.swExportToDWG_ExportSheetMetal, True, SolidWorks.Interop.swconst.swExportToDWG_e.swExportToDWG_ExportSheetMetal, False, False, nOptions, Nothing)
+        bRet = swPart.ExportToDWG2(sPartNewName, swModel.GetPathName, SolidWorks.Interop.swconst.swExportToDWG_e.swExportToDWG_ExportSheetMetal, True, thePoint, False, False, nOptions, Nothing)
 
     End Sub
 
