@@ -48,11 +48,13 @@ Public Class Hole
     Public Sub SelectHoleFaces()
         Dim pvFace As Object = ObjData.GetFaces()
 
-        For i As Integer = 0 To UBound(pvFace)
-            Dim swFace As Face2 = pvFace(i)
-            ' Faces are selected through Entity with append on, so they add to the selection.
-            CType(swFace, Entity).Select2(True, 0)
-        Next
+        If Not pvFace Is Nothing Then
+            For i As Integer = 0 To UBound(pvFace)
+                Dim swFace As Face2 = pvFace(i)
+                ' Faces are selected through Entity with append on, so they add to the selection.
+                CType(swFace, Entity).Select2(True, 0)
+            Next
+        End If
 
         pvFace = ObjData.GetAffectedFaces
 
