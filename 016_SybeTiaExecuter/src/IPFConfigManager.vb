@@ -123,7 +123,7 @@ Public Class IPFConfigManager
             ' Write to a temp file first, then swap it in, so the target file is never left
             ' half-written.
             Dim filePath = GetConfigFilePath(configId)
-            Dim tempFile = Path.GetTempFileName()
+            Dim tempFile = Path.Combine(_storageFolder, Path.GetRandomFileName())
             ' Connection settings and connector are excluded by JsonIgnore, so only table,
             ' key, FK and link settings reach the file.
             Dim jsonContent = JsonConvert.SerializeObject(instance, Formatting.Indented)
@@ -159,7 +159,7 @@ Public Class IPFConfigManager
             File.Copy(filePath, tempFile, True)
             Dim jsonContent = File.ReadAllText(tempFile)
             File.Delete(tempFile)
-            Return JsonConvert.DeserializeObject(Of IPFConfigInstance)(jsonContent)
+            Return If(JsonConvert.DeserializeObject(Of IPFConfigInstance)(jsonContent), New IPFConfigInstance())
         Catch ex As Exception
 
             ' Any failure, including malformed JSON, falls back to defaults; the bad file
