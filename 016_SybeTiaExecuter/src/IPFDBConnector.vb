@@ -341,7 +341,6 @@ Public Class IPFDBConnector
         For Each rowDict In rootRows
             Dim visited As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {rootTable}
             Dim values = FlattenRow(schema, rowDict, visited, Integer.MaxValue, 0)
-            Console.WriteLine(Environment.NewLine)
             Console.WriteLine(String.Join(",", values.Select(Function(v) CsvEscape(v))))
         Next
     End Sub
