@@ -129,9 +129,8 @@ Public Class IRFInstance
             ' Sets Hidden as the only attribute, clearing any others such as ReadOnly.
             System.IO.File.SetAttributes(tagsFilePath, System.IO.FileAttributes.Hidden)
         Catch ex As Exception
-            ' _ConsoleView is shared by all instances and must be set before a save can fail, or
-            ' this handler itself throws; the caller is never told the save failed.
-            _ConsoleView.AddMessage(ex.Message, System.Drawing.Color.Red)
+            ' _ConsoleView is shared by all instances; the failure is shown there when it is set.
+            _ConsoleView?.AddMessage(ex.Message, System.Drawing.Color.Red)
         End Try
     End Sub
 
