@@ -204,9 +204,11 @@ Public Class IRFRegBatchExecutor
     End If
 
     ' Is it a new reg? (doesn't have Sub-KEYs)
-    If root.OpenSubKey(subKeyPath, writable:=False) Is Nothing Then
-      recoverInstance.CreatedKeys.Add(keyPath)
-    End If
+    Using existingKey As RegistryKey = root.OpenSubKey(subKeyPath, writable:=False)
+      If existingKey Is Nothing Then
+        recoverInstance.CreatedKeys.Add(keyPath)
+      End If
+    End Using
 
     ' 3) Create/Open the subkey
     Using regKey As RegistryKey = root.CreateSubKey(subKeyPath, True)
@@ -233,9 +235,14 @@ Public Class IRFRegBatchExecutor
 
       ' If valueData is quoted text (REG_SZ), remove the quotes.
       ' For other types, parse them
-      Dim kind As RegistryValueKind
-      Dim parsedData As Object = ParseValue(valueData, kind)
-      regKey.SetValue(nameForRegistry, parsedData, kind)
+      ' "=-" removes the value instead of writing it.
+      If valueData = "-" Then
+        regKey.DeleteValue(nameForRegistry, throwOnMissingValue:=False)
+      Else
+        Dim kind As RegistryValueKind
+        Dim parsedData As Object = ParseValue(valueData, kind)
+        regKey.SetValue(nameForRegistry, parsedData, kind)
+      End If
     End Using
   End Sub
 
@@ -250,7 +257,9 @@ Public Class IRFRegBatchExecutor
     ' If this is a string, e.g. "C:\192_168_0_1", but the openRegistry auto converts
     If valueData.StartsWith("""") AndAlso valueData.EndsWith("""") Then
       kind = RegistryValueKind.String
-      Return valueData.Trim(""""c) ' Remove quotes
+      ' Remove the outer quotes, then decode \\ and \" escapes
+      Dim inner = If(valueData.Length >= 2, valueData.Substring(1, valueData.Length - 2), String.Empty)
+      Return System.Text.RegularExpressions.Regex.Replace(inner, "\\([\\""])", "$1")
     End If
 
     ' Format: "dword:0000000f"
