@@ -116,8 +116,8 @@ Partial Class ImportPropertiesDialog
     Me.AutoScaleDimensions = New System.Drawing.SizeF(7.0!, 15.0!)
     Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
     Me.ClientSize = New System.Drawing.Size(600, 400)
-    Me.Controls.Add(Me.pnlButtons)
     Me.Controls.Add(Me.dgvProperties)
+    Me.Controls.Add(Me.pnlButtons)
     Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
     Me.MaximizeBox = False
     Me.MinimizeBox = False
