@@ -294,10 +294,9 @@ Public Class ImportPropertiesFromDBMainView
         LoadTargetTables()
 
         If Not String.IsNullOrEmpty(currentConfig.SelectedTableName) Then
-            ' If LoadSchemaHeaders got as far as merging fields, its Finally has already set
-            ' _isUpdatingFromCode back to False. Setting txtUniqueValue.Text below then runs
-            ' txtUniqueValue_TextChanged, which loads the preview row and saves. If it returned
-            ' early, the flag set by OnConfigChanged still holds those handlers back.
+            ' LoadSchemaHeaders gives _isUpdatingFromCode back the value it found, so the flag
+            ' set by OnConfigChanged still holds the change handlers back here. The preview row
+            ' is therefore loaded directly once the unique value is restored.
             cbTargetTable.Text = currentConfig.SelectedTableName
             LoadSchemaHeaders(currentConfig.SelectedTableName)
             LoadColumnNames(currentConfig.SelectedTableName)
@@ -308,6 +307,7 @@ Public Class ImportPropertiesFromDBMainView
 
             If Not String.IsNullOrEmpty(currentConfig.SelectedUniqueValue) Then
                 txtUniqueValue.Text = currentConfig.SelectedUniqueValue
+                LoadDatabaseRow()
             End If
         End If
 
@@ -347,6 +347,7 @@ Public Class ImportPropertiesFromDBMainView
                                     }), Color.Orange)
                 Return
             End If
+            Dim wasUpdatingFromCode As Boolean = _isUpdatingFromCode
             _isUpdatingFromCode = True
             Try
 
@@ -428,7 +429,7 @@ Public Class ImportPropertiesFromDBMainView
                     Call UpdateSelectAllCheckboxes()
                 End If
             Finally
-                _isUpdatingFromCode = False
+                _isUpdatingFromCode = wasUpdatingFromCode
             End Try
 
         Catch ex As Exception
