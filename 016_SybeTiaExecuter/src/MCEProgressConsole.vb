@@ -33,6 +33,8 @@ Public Class MCEProgressConsole
             forecolor = Drawing.Color.Black
         End If
         Dim msg As String = $"{Environment.NewLine}[{DateTime.Now:dd-MM HH:mm:ss}] {message}"
+        RichTextBoxData.SelectionStart = RichTextBoxData.TextLength
+        RichTextBoxData.SelectionLength = 0
         RichTextBoxData.SelectionColor = forecolor
         RichTextBoxData.AppendText(msg)
         RichTextBoxData.SelectionStart = RichTextBoxData.TextLength
