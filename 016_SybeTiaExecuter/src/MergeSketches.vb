@@ -108,6 +108,12 @@ Public Class MergeSketches
         ' Segments are collected before the selection is cleared, because ClearSelection2 below
         ' would discard the user's picks.
         Dim vSketchSegments = GetSelectedSketchSegments(model, sketches)
+        Dim merged As Boolean = False
+
+        If vSketchSegments Is Nothing Then
+            _ConsoleView.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.MergeSketches.SELECTING_SKETCHES_FAILURE_ERROR_CONSOLE_MESSAGE, Color.Red)
+            Exit Sub
+        End If
 
         If model.SketchManager.ActiveSketch Is Nothing Then
             model.ClearSelection2(True)
@@ -118,6 +124,7 @@ Public Class MergeSketches
         ' are selected; for example, three segments give UBound 2, so the call must return 3.
         If model.Extension.MultiSelect2(vSketchSegments, False, Nothing) = UBound(vSketchSegments) + 1 Then
             model.SketchManager.SketchUseEdge3(False, False)
+            merged = True
 
             ' The target is kept so it can be renamed after the sketch is closed.
             feat = model.SketchManager.ActiveSketch
@@ -132,9 +139,9 @@ Public Class MergeSketches
             _ConsoleView.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.MergeSketches.SELECTING_SKETCHES_FAILURE_ERROR_CONSOLE_MESSAGE, Color.Red)
         End If
 
-        ' This step runs whether or not the merge above succeeded. swDelete_Children also deletes
+        ' This step runs only if the merge above succeeded. swDelete_Children also deletes
         ' features that depend on the source sketches.
-        If DELETE_SOURCE_SKETCHES Then
+        If DELETE_SOURCE_SKETCHES AndAlso merged Then
             If model.Extension.MultiSelect2(sketches, False, Nothing) = UBound(sketches) + 1 Then
                 model.Extension.DeleteSelection2(swDeleteSelectionOptions_e.swDelete_Children)
 
