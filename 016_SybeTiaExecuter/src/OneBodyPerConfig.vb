@@ -73,7 +73,7 @@ Public Class OneBodyPerConfig
                 Else
                     ' The first loop adds one step per body, and the second adds one step per body
                     ' per configuration.
-                    _ConsoleView.Reset((UBound(vBodies) + 1) * 3)
+                    _ConsoleView.Reset((UBound(vBodies) + 1) * (UBound(vBodies) + 2))
 
                     For bodyIndex As Integer = 0 To UBound(vBodies)
                         swBody = vBodies(bodyIndex)
@@ -83,6 +83,14 @@ Public Class OneBodyPerConfig
                         ' becomes "CutBody1".
                         CFGname = CFGname.Replace("@", "")
                         CFGname = CFGname.Replace("/", "")
+                        ' A configuration with this name may already exist, so a numbered suffix
+                        ' is added until the name is free.
+                        Dim baseCfgName As String = CFGname
+                        Dim cfgSuffix As Integer = 1
+                        Do While oModel.GetConfigurationByName(CFGname) IsNot Nothing
+                            cfgSuffix += 1
+                            CFGname = baseCfgName & "_" & cfgSuffix
+                        Loop
                         swNewCfg = oModel.AddConfiguration3(CFGname, Nothing, Nothing, 0)
                         ' The name the configuration actually got is stored, because
                         ' ShowConfiguration2 looks it up later.

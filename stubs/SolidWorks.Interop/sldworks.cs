@@ -225,6 +225,8 @@ namespace SolidWorks.Interop.sldworks
 
         public object GetConfigurationNames() => ConfigurationManager.Configurations.Select(c => c.Name).ToArray();
 
+        public object GetConfigurationByName(string name) => ConfigurationManager.Configurations.FirstOrDefault(c => c.Name == name);
+
         public bool ShowConfiguration2(string name)
         {
             var configuration = ConfigurationManager.Configurations.FirstOrDefault(c => c.Name == name);
