@@ -400,6 +400,7 @@ Public Class PartsCountToProperties
 
                     If treeNode Is Nothing Then
                         _ConsoleView.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.PartsCountToProperties.INVALID_ROOT_NODE_ERROR_CONSOLE_MESSAGE, Drawing.Color.Red)
+                        _ConsoleView.Finish()
                         Exit Sub
                     End If
 
