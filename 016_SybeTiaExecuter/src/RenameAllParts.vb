@@ -176,12 +176,13 @@ Class RenameAllParts
                         ' Activation makes ActiveDoc point to the subassembly during the recursive
                         ' call.
                         swApplication.ActivateDoc(swModelTarg.GetTitle)
-                        ' Any exception inside a subassembly is swallowed and the document is
-                        ' still closed, so traversal moves on to the next sibling.
+                        ' Any exception inside a subassembly is reported on the console and the
+                        ' document is still closed, so traversal moves on to the next sibling.
                         Try
                             Dim swRootComp As Component2 = CType(swModelTarg.GetActiveConfiguration, Configuration).GetRootComponent3(True)
                             TraverseComponent(swRootComp, nLevel + 1)
                         Catch ex As Exception
+                            _ConsoleView.AddMessage($"{ExecutionCommonErrorMessagesGenerator.DefaultExceptionError(ex.Message)} : {path}", Color.Red)
                         Finally
                             swApplication.CloseDoc(swModelTarg.GetTitle)
                         End Try
