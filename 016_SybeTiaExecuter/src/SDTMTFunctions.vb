@@ -5,14 +5,14 @@ Imports SolidWorks.Interop.swconst
 Module SDTMTFunctions
 
     ''' <summary>
-    ''' Converts system values for display: type 0 is scaled as metres to mm, type 1 as radians to
+    ''' Converts system values for display: linear (type 1) is scaled as metres to mm, angular (type 2) as radians to
     ''' degrees; any other type returns 0, so its logged values print as 0.
     ''' </summary>
     Function GetDimFactor(swApp As SldWorks, swModel As ModelDoc2, swDim As Dimension) As Double
         Select Case swDim.GetType
-            Case 0
+            Case swDimensionParamType_e.swDimensionParamTypeDoubleLinear
                 Return 1000
-            Case 1
+            Case swDimensionParamType_e.swDimensionParamTypeDoubleAngular
                 Return (180 / Math.PI)
             Case Else
                 Return 0
@@ -24,9 +24,9 @@ Module SDTMTFunctions
     ''' </summary>
     Function GetDimString(swApp As SldWorks, swModel As ModelDoc2, swDim As Dimension) As String
         Select Case swDim.GetType
-            Case 0
+            Case swDimensionParamType_e.swDimensionParamTypeDoubleLinear
                 Return " mm"
-            Case 1
+            Case swDimensionParamType_e.swDimensionParamTypeDoubleAngular
                 Return " deg"
             Case Else
                 Return " undefined"

@@ -25,6 +25,7 @@ namespace SolidWorks.Interop.swconst
     public enum swCustomPropAddOption_e { swCustomPropertyOnlyIfNew = 0, swCustomPropertyDeleteAndAdd = 1, swCustomPropertyReplaceValue = 2 }
     public enum swCutListType_e { swSolidBodyCutList = 1, swSheetmetalCutlist = 2, swWeldmentCutlist = 3, swGenericCutlist = 4 }
     public enum swDeleteSelectionOptions_e { swDelete_Absorbed = 1, swDelete_Children = 2 }
+    public enum swDimensionParamType_e { swDimensionParamTypeDoubleLinear = 1, swDimensionParamTypeDoubleAngular = 2 }
     public enum swDimensionTextParts_e { swDimensionTextAll = 0, swDimensionTextPrefix = 1, swDimensionTextSuffix = 2, swDimensionTextCalloutAbove = 3, swDimensionTextCalloutBelow = 4 }
     public enum swDrawingViewTypes_e { swDrawingSheet = 1, swDrawingSectionView = 2, swDrawingDetailView = 3, swDrawingProjectedView = 4, swDrawingAuxiliaryView = 5, swDrawingStandardView = 6, swDrawingNamedView = 7, swDrawingRelativeView = 8 }
     public enum swDwgPaperSizes_e { }

@@ -269,7 +269,7 @@ Public Class ToolsModelTests
     <Fact>
     Public Sub DimensionsToMidToleranceSetsEachDimensionToItsMidToleranceInANewConfiguration()
         Dim part = OpenPart("Bracket", "Body1")
-        Dim dimension As New Dimension With {.Name = "D1@Sketch1", .SystemValue = 0.01}
+        Dim dimension As New Dimension With {.Name = "D1@Sketch1", .SystemValue = 0.01, .DimensionType = swDimensionParamType_e.swDimensionParamTypeDoubleLinear}
         dimension.Tolerance.Type = 2
         dimension.Tolerance.MinValue = -0.0001
         dimension.Tolerance.MaxValue = 0.0002
