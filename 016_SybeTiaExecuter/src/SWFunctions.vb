@@ -451,7 +451,7 @@ Module SWFunctions
       ' Post-order: a subfeature's own children are added before it.
       FillChildFeatures(Feat, Res)
       Res.Add(Feat)
-      Feat = CType(Feat.GetNextFeature, Feature)
+      Feat = CType(Feat.GetNextSubFeature, Feature)
     Loop
 
   End Sub
@@ -491,7 +491,7 @@ Module SWFunctions
 
     Dim mySortData As BomTableSortData = swSpecTable.GetBomTableSortData
 
-    mySortData.ColumnIndex(0) = 1
+    mySortData.ColumnIndex(0) = colindex
     mySortData.Ascending(0) = False
 
     Dim aGrouping(2) As Integer
