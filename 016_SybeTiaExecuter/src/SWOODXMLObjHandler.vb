@@ -41,10 +41,11 @@ Class SWOODXMLObjHandler
                 }
 
                 Dim serializer As New XmlSerializer(targetObject.GetType())
-                Dim writer As XmlWriter = XmlWriter.Create(filePath, settings)
-                serializer.Serialize(writer, targetObject)
-                ' Closing flushes the buffered XML to disk; success is reported only afterwards.
-                writer.Close()
+                Using writer As XmlWriter = XmlWriter.Create(filePath, settings)
+                    serializer.Serialize(writer, targetObject)
+                    ' Closing flushes the buffered XML to disk; success is reported only afterwards.
+                    writer.Close()
+                End Using
 
                 ' Success message
                 ConsoleView.AddMessage(Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.MaterialsAndEdgeBandsEditor.FILE_SAVING_SUCCESS_MESSAGE)
