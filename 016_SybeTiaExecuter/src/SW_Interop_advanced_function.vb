@@ -100,9 +100,6 @@ Friend Class SaveSTL
 
                     Me._ConsoleView.AddStep()
                     Dim fileInfo As New FileInfo(currentName)
-                    ' Strips the document's extension, e.g. "C:\work\bracket.SLDPRT" becomes
-                    ' "C:\work\bracket". The result seeds the dialog's starting location.
-                    Dim newname As String = currentName.Substring(0, currentName.Length - fileInfo.Extension.Length)
 
                     Dim operationCanceled As Boolean = False
                     Me._ConsoleView.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.SaveSTL.VERIFYING_FILE_LOCATION_TITLE)
@@ -114,7 +111,7 @@ Friend Class SaveSTL
                         isTemporaryValue = True
                         ' With a locale title of "File", the filter is " .STL File
                         ' (*.STL)|*.STL", so the dialog lists only STL files.
-                        Dim sfd = New SaveFileDialog With {.InitialDirectory = newname,
+                        Dim sfd = New SaveFileDialog With {.InitialDirectory = fileInfo.DirectoryName,
                             .Filter = " " & Extension & $" {LocalesManager.CurrentLocale.SECTIONS.TOOLS.FILE_TITLE} (*" & Extension & ")|*" & Extension & ""}
 
                         If sfd.ShowDialog() = DialogResult.OK Then
@@ -138,12 +135,18 @@ Friend Class SaveSTL
                         ' SOLIDWORKS picks the export format from the file extension, so the
                         ' path must end in .STL here. The Silent option keeps SaveAs from
                         ' opening its own dialogs.
-                        SwDoc.Extension.SaveAs(OUTPUT_FILE_PATH, swSaveAsVersion_e.swSaveAsCurrentVersion, swSaveAsOptions_e.swSaveAsOptions_Silent, Nothing, 0, 0)
-                        ' A path picked in the dialog is cleared after the export, so the next
-                        ' run asks again. A path that came from the configuration is kept. If
-                        ' SaveAs throws, this line is skipped and the picked path stays for
-                        ' the next run.
-                        If isTemporaryValue Then OUTPUT_FILE_PATH = String.Empty
+                        Dim saveErrors As Integer = 0
+                        Dim saveWarnings As Integer = 0
+                        Try
+                            If Not SwDoc.Extension.SaveAs(OUTPUT_FILE_PATH, swSaveAsVersion_e.swSaveAsCurrentVersion, swSaveAsOptions_e.swSaveAsOptions_Silent, Nothing, saveErrors, saveWarnings) Then
+                                Me._ConsoleView.AddMessage(ExecutionCommonErrorMessagesGenerator.DefaultExceptionError($"SaveAs returned errors {saveErrors}, warnings {saveWarnings}"), Color.Red)
+                            End If
+                        Finally
+                            ' A path picked in the dialog is cleared after the export, so the next
+                            ' run asks again. A path that came from the configuration is kept. If
+                            ' SaveAs throws, the picked path is still cleared.
+                            If isTemporaryValue Then OUTPUT_FILE_PATH = String.Empty
+                        End Try
 
                     Else
                         Me._ConsoleView.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.SaveSTL.OPERATION_CANCELED_TITLE, Color.Red)
@@ -267,7 +270,6 @@ Friend Class SaveXT
 
                     Me._ConsoleView.AddStep()
                     Dim fileInfo As New FileInfo(currentName)
-                    Dim newname As String = currentName.Substring(0, currentName.Length - fileInfo.Extension.Length)
 
                     Dim operationCanceled As Boolean = False
                     Me._ConsoleView.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.SaveXT.VERIFYING_FILE_LOCATION_TITLE)
@@ -277,7 +279,7 @@ Friend Class SaveXT
                     ' only.
                     If String.IsNullOrEmpty(OUTPUT_FILE_PATH) OrElse String.IsNullOrWhiteSpace(OUTPUT_FILE_PATH) Then
                         isTemporaryValue = True
-                        Dim sfd = New SaveFileDialog With {.InitialDirectory = newname,
+                        Dim sfd = New SaveFileDialog With {.InitialDirectory = fileInfo.DirectoryName,
                             .Filter = " " & Extension & $" {LocalesManager.CurrentLocale.SECTIONS.TOOLS.FILE_TITLE} (*" & Extension & ")|*" & Extension & ""}
 
                         If sfd.ShowDialog() = DialogResult.OK Then
@@ -297,10 +299,17 @@ Friend Class SaveXT
                         Me._ConsoleView.AddMessage(LocalesManager.InjectPropertyValues(LocalesManager.CurrentLocale.SECTIONS.TOOLS.TREATMENT_IN_PROGRESS, props))
 
                         ' The .X_T extension makes SOLIDWORKS write a Parasolid text file.
-                        SwDoc.Extension.SaveAs(OUTPUT_FILE_PATH, swSaveAsVersion_e.swSaveAsCurrentVersion, swSaveAsOptions_e.swSaveAsOptions_Silent, Nothing, 0, 0)
-                        ' Clears a dialog-picked path so the next run asks again. A configured
-                        ' path is kept.
-                        If isTemporaryValue Then OUTPUT_FILE_PATH = String.Empty
+                        Dim saveErrors As Integer = 0
+                        Dim saveWarnings As Integer = 0
+                        Try
+                            If Not SwDoc.Extension.SaveAs(OUTPUT_FILE_PATH, swSaveAsVersion_e.swSaveAsCurrentVersion, swSaveAsOptions_e.swSaveAsOptions_Silent, Nothing, saveErrors, saveWarnings) Then
+                                Me._ConsoleView.AddMessage(ExecutionCommonErrorMessagesGenerator.DefaultExceptionError($"SaveAs returned errors {saveErrors}, warnings {saveWarnings}"), Color.Red)
+                            End If
+                        Finally
+                            ' Clears a dialog-picked path so the next run asks again. A configured
+                            ' path is kept.
+                            If isTemporaryValue Then OUTPUT_FILE_PATH = String.Empty
+                        End Try
 
                     Else
                         Me._ConsoleView.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.SaveXT.OPERATION_CANCELED_TITLE, Color.Red)
