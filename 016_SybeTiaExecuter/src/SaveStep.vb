@@ -145,11 +145,8 @@ Class SaveSTEP : Implements IMCETool
                             Dim saveErrors, saveWarnings As Integer
                             ' SaveAs chooses the STEP exporter from the file extension, using the
                             ' AP value set just above.
-                            swdoc.Extension.SaveAs(OUTPUT_FILE_PATH, swSaveAsVersion_e.swSaveAsCurrentVersion, swSaveAsOptions_e.swSaveAsOptions_Silent, Nothing, saveErrors, saveWarnings)
-                            ' A dialog-chosen path is cleared so the next run asks again instead
-                            ' of silently overwriting the same file.
-                            If FileOptionFlag Then
-                                OUTPUT_FILE_PATH = String.Empty
+                            If Not swdoc.Extension.SaveAs(OUTPUT_FILE_PATH, swSaveAsVersion_e.swSaveAsCurrentVersion, swSaveAsOptions_e.swSaveAsOptions_Silent, Nothing, saveErrors, saveWarnings) OrElse saveErrors <> 0 Then
+                                _ConsoleView.AddMessage(ExecutionCommonErrorMessagesGenerator.DefaultExceptionError(CType(saveErrors, swFileSaveError_e).ToString()), Color.Red)
                             End If
                         Else
                             _ConsoleView.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.SaveSTEP.SETTING_SELECTED_FORMAT_ERROR_CONSOLE_MESSAGE, Color.Red)
@@ -157,6 +154,11 @@ Class SaveSTEP : Implements IMCETool
                         ' The restore sits outside the If, so it also runs when setting the new
                         ' format failed.
                         swApp.SetUserPreferenceIntegerValue(swUserPreferenceIntegerValue_e.swStepAP, OriginalConfiguration)
+                        ' A dialog-chosen path is cleared so the next run asks again instead
+                        ' of silently overwriting the same file.
+                        If FileOptionFlag Then
+                            OUTPUT_FILE_PATH = String.Empty
+                        End If
                     Else
                         _ConsoleView.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.SaveSTEP.OPERATION_CANCELED_TITLE, Color.Red)
                     End If

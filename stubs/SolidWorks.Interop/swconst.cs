@@ -33,6 +33,7 @@ namespace SolidWorks.Interop.swconst
     public enum swDxfMultisheet_e { swDxfActiveSheetOnly = 1 }
     public enum swExportDataSheetsToExport_e { swExportData_ExportCurrentSheet = 1, swExportData_ExportAllSheets = 2, swExportData_ExportSpecifiedSheets = 3 }
     public enum swExportToDWG_e { swExportToDWG_ExportSheetMetal = 1, swExportToDWG_ExportSelectedFacesOrLoops = 2 }
+    public enum swFileSaveError_e { }
     public enum swFeatureSuppressionAction_e { swSuppressFeature = 0, swUnSuppressFeature = 1 }
     public enum swInConfigurationOpts_e { swThisConfiguration = 1, swAllConfiguration = 2, swSpecifyConfiguration = 3 }
     public enum swLengthUnit_e { swMM = 0, swCM = 1, swMETER = 2, swINCHES = 3, swFEET = 4, swFEETINCHES = 5, swANGSTROM = 6, swNANOMETER = 7, swMICRON = 8, swMIL = 9, swUIN = 10 }
