@@ -130,7 +130,8 @@ Public Class SequentialMaskedIdentification
                         builder.Append("([A-Z]{1,").Append(block.Length()).Append("})")
                 End Select
             Else
-                builder.Append(System.Text.RegularExpressions.Regex.Escape(block.Text()))
+                ' The code is upper-cased before matching, so literal text is compared upper-cased too.
+                builder.Append(System.Text.RegularExpressions.Regex.Escape(block.Text().ToUpperInvariant()))
             End If
         Next
         builder.Append("$")
