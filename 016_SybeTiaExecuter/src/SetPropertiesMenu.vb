@@ -647,7 +647,11 @@ Public Class SetPropertiesMenu
                 Continue For
             End If
 
-            Dim propertyType As swCustomInfoType_e = CType(row.Cells("PropertyInfoType").Value, swCustomInfoType_e)
+            ' A hand-typed row with an empty Type cell is written as text.
+            Dim typeCellValue = row.Cells("PropertyInfoType").Value
+            Dim propertyType As swCustomInfoType_e = If(typeCellValue Is Nothing OrElse typeCellValue Is DBNull.Value,
+                                                        swCustomInfoType_e.swCustomInfoText,
+                                                        CType(typeCellValue, swCustomInfoType_e))
             Dim valueText As String = Convert.ToString(row.Cells("PropertyValue").Value)
 
             ' Yes/No values become "yes" or "no": "TRUE" or "1" gives "yes", and anything
@@ -1062,8 +1066,9 @@ Public Class SetPropertiesMenu
     End Sub
 
     ''' <summary>
-    ''' Toggles the value only when custom painting is active, and a click anywhere in the cell
-    ''' flips it. The Boolean written raises CellValueChanged, which updates the row's model object.
+    ''' Toggles the value only when custom painting is active, and a click in the cell outside the
+    ''' check box content flips it; a click on the content is left to the grid's own toggle. The
+    ''' Boolean written raises CellValueChanged, which updates the row's model object.
     ''' </summary>
     Private Sub dgvAssemblyComponents_CellClick(sender As DataGridView, e As DataGridViewCellEventArgs) Handles dgvAssemblyComponents.CellClick
         If e.RowIndex < 0 Then Exit Sub
@@ -1078,6 +1083,11 @@ Public Class SetPropertiesMenu
         If TypeOf grid.Columns(e.ColumnIndex) Is DataGridViewCheckBoxColumn Then
 
             Dim cell = grid.Rows(e.RowIndex).Cells(e.ColumnIndex)
+
+            Dim clickPoint As Point = grid.PointToClient(Control.MousePosition)
+            Dim contentRect As Rectangle = cell.ContentBounds
+            contentRect.Offset(grid.GetCellDisplayRectangle(e.ColumnIndex, e.RowIndex, False).Location)
+            If contentRect.Contains(clickPoint) Then Exit Sub
 
             Dim current As Boolean =
             cell.Value IsNot Nothing AndAlso
