@@ -150,7 +150,7 @@ Public Class SplitDrawing
                     Dim pureName = Path.GetFileName(DrawPath)
                     ' Example: "C:\Jobs\Frame.SLDDRW" gives "Frame", and sheet "Sheet2" then
                     ' gives OUTPUT_FOLDER & "Frame-Sheet2.SLDDRW".
-                    pureName = Replace(pureName, ".SLDDRW", "")
+                    pureName = Replace(pureName, ".SLDDRW", "", 1, -1, CompareMethod.Text)
 
                     ' Compose the new name preserving original name and adding sheet name
                     ' Target: OriginalBaseName + "-" + SheetName + ".SLDDRW"
@@ -198,7 +198,7 @@ Public Class SplitDrawing
                             ' copy is open at a time.
                             swApp.CloseDoc(NewDrawPAth)
 
-                            _ConsoleView.AddMessage($"{LocalesManager.CurrentLocale.SECTIONS.TOOLS.SplitDrawing.CREATING_DRAWING_FILE_SUCCESS_CONSOLE_MESSAGE}: {NewDrawPAth}")
+                            If Errors = 0 Then _ConsoleView.AddMessage($"{LocalesManager.CurrentLocale.SECTIONS.TOOLS.SplitDrawing.CREATING_DRAWING_FILE_SUCCESS_CONSOLE_MESSAGE}: {NewDrawPAth}")
                         End If
                     End If
 
