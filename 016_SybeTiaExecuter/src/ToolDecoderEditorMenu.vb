@@ -95,7 +95,17 @@ Public Class ToolDecoderEditorMenu
 
         ' Both lists are cleared first so calling this again rebuilds them instead of adding
         ' duplicates.
+        Dim oldControls(Me.flpAllowedSWObjects.Controls.Count - 1) As Control
+        Me.flpAllowedSWObjects.Controls.CopyTo(oldControls, 0)
         Me.flpAllowedSWObjects.Controls.Clear()
+        For Each oldControl In oldControls
+            Dim oldPic = TryCast(oldControl, PictureBox)
+            If oldPic IsNot Nothing AndAlso oldPic.Image IsNot Nothing Then
+                oldPic.Image.Dispose()
+                oldPic.Image = Nothing
+            End If
+            oldControl.Dispose()
+        Next
 
         For Each item In Me.Allowed_SWObjectInstances
 
