@@ -11,7 +11,7 @@ Public Class UserControlCheckAssembly
     ''' </summary>
     Dim ProcessedComponents As Dictionary(Of String, String)
     ''' <summary>
-    ''' ProcessBodiesArray labels each row with this value. ProcessPart never sets it.
+    ''' ProcessBodiesArray labels each row with this value. ProcessPart sets it to the document title.
     ''' </summary>
     Dim name_comp As String
 
@@ -77,8 +77,9 @@ Public Class UserControlCheckAssembly
     '''--------------------------------------------------------------------
     Public Sub ProcessPart(swApp As SldWorks, swModel As ModelDoc2)
         Dim vBodyArr As Object
+        name_comp = swModel.GetTitle()
         vBodyArr = CType(swModel, PartDoc).GetBodies2(CType(swBodyType_e.swAllBodies, Integer), True)
-        ProcessBodiesArray(swApp, swModel, vBodyArr)
+        If Not (vBodyArr Is Nothing) Then ProcessBodiesArray(swApp, swModel, vBodyArr)
     End Sub
 
     '''--------------------------------------------------------------------
