@@ -162,6 +162,7 @@ Partial Public Class UserControlEditor
 
 #Region "EdgeBands section"
     Private Sub adgvEdgeBands_SelectionChanged(sender As Object, e As EventArgs) Handles adgvEdgeBands.SelectionChanged
+        btnDragCellEdgeBands.Enabled = False
         If adgvEdgeBands.Rows.Count > 1 Then
             'gestione dell'enable della freccia di drag
             If adgvEdgeBands.SelectedRows.Count > 0 Then
@@ -183,7 +184,7 @@ Partial Public Class UserControlEditor
     Private Function FilterStringconverter(filter As String) As String
         Dim StringConverted As String = ""
         filter = filter.Replace("(", "").Replace(")", "")
-        Dim globalsClauses As String() = filter.Split(New String() {"AND"}, StringSplitOptions.None)
+        Dim globalsClauses As String() = filter.Split(New String() {" AND "}, StringSplitOptions.None)
         Dim tmpGlobalDivider As String = ""
         For Each global_clause As String In globalsClauses
             StringConverted = StringConverted & tmpGlobalDivider
@@ -247,7 +248,7 @@ Partial Public Class UserControlEditor
                 Me.adgvMaterials.DataSource = filteredMaterials
             End If
         Catch ex As Exception
-            ' Filter errors for materials go to the console. The edge band handler swallows them.
+            ' Filter errors for materials go to the console, as do those of the edge band handler.
             ConsoleView.AddMessage(ex.Message)
         End Try
     End Sub
@@ -285,7 +286,7 @@ Partial Public Class UserControlEditor
                 Me.adgvEdgeBands.DataSource = filteredEdgeBands
             End If
         Catch ex As Exception
-
+            ConsoleView.AddMessage(ex.Message)
         End Try
     End Sub
 
@@ -300,9 +301,10 @@ Partial Public Class UserControlEditor
 
         ' Verifica che ci siano esattamente tre parti (proprietà, operatore, valore)
         If parts.Length <> 3 Then
-            ' This check only logs the message. With fewer than three parts, reading parts(2)
-            ' below throws.
+            ' This check logs the message. With fewer than three parts, no expression is built
+            ' and Nothing is returned.
             ConsoleView.AddMessage(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.MaterialsAndEdgeBandsEditor.INVALID_FILTER_STRING_FORMAT_MESSAGE, Color.Red)
+            If parts.Length < 3 Then Return Nothing
         End If
 
         ' Ottieni le parti della stringa di filtro
