@@ -193,19 +193,19 @@ getdeleteApproval:
                                MessageBoxButtons.YesNo,
                                MessageBoxIcon.Warning) = vbYes Then
 
-                Dim ListOfDeletedEdgeBands As New List(Of String)
+                Dim ListOfDeletedEdgeBands As New List(Of SWOODMatEdgeBand)
 
                 For i As Integer = adgvEdgeBands.SelectedCells.Count - 1 To 0 Step -1
                     Dim rowIndex As Integer = adgvEdgeBands.SelectedCells(i).RowIndex
-                    ' Bands are collected by Name, so every band sharing a selected band's name is
-                    ' removed, not only the selected rows. A row with several selected cells adds
-                    ' its name more than once, which the Contains filter tolerates.
-                    ListOfDeletedEdgeBands.Add(CType(adgvEdgeBands.Rows(rowIndex).DataBoundItem, SWOODMatEdgeBand).Name)
+                    ' Bands are collected by reference, so only the selected rows are removed. A row
+                    ' with several selected cells adds its band more than once, which the filter
+                    ' tolerates.
+                    ListOfDeletedEdgeBands.Add(CType(adgvEdgeBands.Rows(rowIndex).DataBoundItem, SWOODMatEdgeBand))
                 Next
 
                 ' Where(...).ToArray makes a new array, so assigning it below rebinds the grid
                 ' without first setting DataSource to Nothing.
-                currentDoc.EdgeBands = currentDoc.EdgeBands.Where(Function(p) Not ListOfDeletedEdgeBands.Contains(p.Name)).ToArray
+                currentDoc.EdgeBands = currentDoc.EdgeBands.Where(Function(p) Not ListOfDeletedEdgeBands.Any(Function(s) s Is p)).ToArray
 
                 adgvEdgeBands.DataSource = currentDoc.EdgeBands
                 adgvEdgeBands_SelectionChanged(Nothing, Nothing)
@@ -444,9 +444,9 @@ getdeleteApproval:
 
                     rowIndex += 1
 
-                    ' From the second clipboard row on, the start column is that of
-                    ' SelectedCells(0), not the minimum found above.
-                    minColumnIndex = If(dataGridView.SelectedCells.Count > 0, dataGridView.SelectedCells(0).ColumnIndex, 0)
+                    ' From the second clipboard row on, the start column is again the minimum
+                    ' column of the selected cells.
+                    minColumnIndex = If(dataGridView.SelectedCells.Count > 0, dataGridView.SelectedCells.Cast(Of DataGridViewCell)().Min(Function(c) c.ColumnIndex), 0)
                 Next
 
                 ' Marks the key as handled so the grid does not also process Ctrl+V.
@@ -500,8 +500,8 @@ getdeleteApproval:
 
                     rowIndex += 1
 
-                    ' As with materials, later rows restart at the column of SelectedCells(0).
-                    minColumnIndex = If(dataGridView.SelectedCells.Count > 0, dataGridView.SelectedCells(0).ColumnIndex, 0)
+                    ' As with materials, later rows restart at the minimum selected column.
+                    minColumnIndex = If(dataGridView.SelectedCells.Count > 0, dataGridView.SelectedCells.Cast(Of DataGridViewCell)().Min(Function(c) c.ColumnIndex), 0)
                 Next
 
                 e.Handled = True
