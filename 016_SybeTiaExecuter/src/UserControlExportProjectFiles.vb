@@ -403,7 +403,7 @@ Partial Class UserControlExportProjectFiles
         Dim warnings As Integer
         '-----------------------------------------
 
-        Dim MainSwAsm As AssemblyDoc = DecoderInstance.MC.INITIALDOC.SwModel
+        Dim MainSwAsm As AssemblyDoc = TryCast(DecoderInstance.MC.INITIALDOC.SwModel, AssemblyDoc)
 
         Dim MainSwDoc As ModelDoc2 = MainSwAsm
 
@@ -413,9 +413,7 @@ Partial Class UserControlExportProjectFiles
         swModel.Extension.ForceRebuildAll()
 
 
-        If swComp IsNot Nothing Then
-
-            If CriarSistemaCoordenadas Then
+            If swComp IsNot Nothing AndAlso CriarSistemaCoordenadas Then
 
                 ConsoleView.AddMessage($"{LocalesManager.CurrentLocale.SECTIONS.TOOLS.ExportProjectFiles.CREATING_COORDENATE_SYSTEM_CONSOLE_MESSAGE} : {partName}")
                 ' The part is edited in the assembly context so the new coordinate system can
@@ -470,7 +468,6 @@ Partial Class UserControlExportProjectFiles
             If swComp IsNot Nothing Then
                 swApp.QuitDoc(swModel.GetPathName())
             End If
-        End If
     End Sub
     ''' <summary>
     ''' Writes Parasolid, IGES, STEP, JPEG and eDrawings in that order; IGES and JPEG paths also
@@ -790,7 +787,9 @@ Partial Class UserControlExportProjectFiles
             Select Case Model.GetType
                 Case swDocumentTypes_e.swDocPART
                     ' A single part has exactly one row, built by Load.
-                    SaveModelDoc(Model, False, _PartFiles.First, Nothing, Nothing)
+                    Dim MCD_PartDoc = MCD_ObjectHelper.GenerateDoc(Model, Nothing, 1)
+                    Dim PartDecoderInstance As New MCDInstance_Model(New MCD_SW(New SWVersion(swApp), MCD_PartDoc, Nothing, Nothing), New MCD_MC(MCD_PartDoc), New MCD_SYS)
+                    SaveModelDoc(Model, False, _PartFiles.First, Nothing, PartDecoderInstance)
 
                 Case swDocumentTypes_e.swDocASSEMBLY
                     Try
@@ -876,6 +875,8 @@ Partial Class UserControlExportProjectFiles
                     Catch ex As Exception
 
                         ConsoleView.AddMessage(ExecutionCommonErrorMessagesGenerator.DefaultExceptionError(ex.Message), Color.Red)
+                    Finally
+                        ExportInProgress = False
                     End Try
                 Case Else
                     ConsoleView.AddMessage(ExecutionCommonErrorMessagesGenerator.OnlyAvaiableOnSwDocuments({swDocumentTypes_e.swDocPART, swDocumentTypes_e.swDocASSEMBLY}), Color.Red)
