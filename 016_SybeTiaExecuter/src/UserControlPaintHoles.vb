@@ -305,18 +305,21 @@ Public Class UserControlPaintHoles
 
         ' Disable Feature Tree during detection process
         fMngr.EnableFeatureTree = False
+        Try
 
-        Dim vMaterialPropVals As Object = swModel.MaterialPropertyValues
-        If vMaterialPropVals Is Nothing Then
-            vMaterialPropVals = swComp.MaterialPropertyValues
-        End If
-        defaultBodyColor = Color.FromArgb(vMaterialPropVals(0), vMaterialPropVals(1), vMaterialPropVals(2))
+            Dim vMaterialPropVals As Object = swModel.MaterialPropertyValues
+            If vMaterialPropVals Is Nothing Then
+                vMaterialPropVals = swComp.MaterialPropertyValues
+            End If
+            defaultBodyColor = Color.FromArgb(vMaterialPropVals(0), vMaterialPropVals(1), vMaterialPropVals(2))
 
-        ' The level argument only affects indentation padding inside TraverseComponent.
-        TraverseComponent(swComp, 1, "list-feature")
+            ' The level argument only affects indentation padding inside TraverseComponent.
+            TraverseComponent(swComp, 1, "list-feature")
 
-        ' Enable Feature Tree just after the detection process
-        fMngr.EnableFeatureTree = True
+        Finally
+            ' Enable Feature Tree just after the detection process
+            fMngr.EnableFeatureTree = True
+        End Try
 
     End Sub
     ''' <summary>
@@ -526,7 +529,7 @@ Public Class UserControlPaintHoles
         Dim nWarnings As Integer
         Dim nErrors As Integer
         ' Saves after every feature of this component has been processed.
-        swModel.Save3(1, nErrors, nWarnings)
+        If swModel IsNot Nothing Then swModel.Save3(1, nErrors, nWarnings)
     End Sub
     'Recursive function
     Public Sub TraverseComponent(swComp As Component2, nLevel As Long, target As String)
@@ -607,8 +610,11 @@ Public Class UserControlPaintHoles
                     Dim fMngr As FeatureManager = swModel.FeatureManager
                     Dim swComp As Component2 = CType(swModel.GetActiveConfiguration, SolidWorks.Interop.sldworks.Configuration).GetRootComponent3(True)
                     fMngr.EnableFeatureTree = False
-                    TraverseComponent(swComp, 1, "paint-feature-faces")
-                    fMngr.EnableFeatureTree = True
+                    Try
+                        TraverseComponent(swComp, 1, "paint-feature-faces")
+                    Finally
+                        fMngr.EnableFeatureTree = True
+                    End Try
                     Return True
                 Else
                     ConsoleView.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.PaintAllHoles.NO_DETECTED_HOLES_ERROR_CONSOLE_MESSAGE, Color.Red)
@@ -636,8 +642,11 @@ Public Class UserControlPaintHoles
                 ' Clears any user selection first, since painting selects faces one at a time.
                 swModel.ClearSelection2(True)
                 fMngr.EnableFeatureTree = False
-                TraverseComponent(swComp, 1, "paint-feature-faces")
-                fMngr.EnableFeatureTree = True
+                Try
+                    TraverseComponent(swComp, 1, "paint-feature-faces")
+                Finally
+                    fMngr.EnableFeatureTree = True
+                End Try
                 holesFound = True
             End If
             ConsoleView.AddStep()
@@ -957,7 +966,7 @@ Public Class UserControlPaintHoles
 
                                 ElseIf result = swMessageBoxResult_e.swMbHitNo Then
                                     category.SetCategoryColor(colorDialog.Color)
-                                    applyToallNodesChildsColor(SelectedNode, colorDialog.Color)
+                                    SelectedNode.BackColor = colorDialog.Color
                                     buttonChangeColor.BackColor = SelectedNode.BackColor
                                 End If
 
@@ -1001,7 +1010,7 @@ Public Class UserControlPaintHoles
             For Each cat In DisplayCategoriesData
                 Dim CatNode As TreeNode = Nothing
                 If cat.Categories.Count > 0 Or cat.Holes.Count > 0 Then
-                    CatNode = New TreeNode(cat.Title, ListNodes(cat))
+                    CatNode = New TreeNode(cat.Title, ListNodesFromCategoryHoles(cat.Holes, cat.Color, ListNodes(cat)))
                 End If
 
                 If CatNode Is Nothing Then
