@@ -122,7 +122,7 @@ Public Module ViewObjectHelper
         ' Order the objects according to their priority
         ' in order to assign them the new code group number (automatically)
 
-        objects = (From obj In objects Where obj.HasPriority Order By obj.HasPriority).ToList
+        objects = (From obj In objects Order By obj.HasPriority Descending).ToList
 
         ' Get the maximum existing group number
         Dim maxExistingGroup As Double = If(existingGroups.Count > 0, existingGroups.Max, 0)
@@ -130,8 +130,8 @@ Public Module ViewObjectHelper
         ' Assign groups to objects with Group = 0
         ' NOTE: Group numbers are assigned incrementally starting from the maxExistingGroup + 1
         For Each viewObj In objects
-            ' The list was filtered to HasPriority objects above, so only those receive new
-            ' groups. Others keep Group 0.
+            ' The list was ordered with HasPriority objects first above, so those receive new
+            ' groups before the others.
             If viewObj.Code.Group = 0 Then
                 ' With existing groups {2, 4}, new groups are numbered 5, 6 and so on.
                 maxExistingGroup += 1 '(New Group number)
