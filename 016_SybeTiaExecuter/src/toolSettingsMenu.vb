@@ -118,19 +118,23 @@ Partial Public Class toolSettingsMenu
     Public Sub LoadPropertiesView(selectedConfig As MCEToolConfig)
         Try
             ' The view is rebuilt only when a different ID is selected. A config with zero
-            ' properties leaves the previous fields and currentLoadedCfgID in place.
+            ' properties clears the previous fields and records its own ID.
             If Not selectedConfig.ID = currentLoadedCfgID Then
+                ' Limpiar controles existentes
+                Dim oldControls = tlPanelCurrentConfigurationValues.Controls.Cast(Of Control)().ToArray()
+                tlPanelCurrentConfigurationValues.Controls.Clear()
+                For Each oldControl In oldControls
+                    oldControl.Dispose()
+                Next
+                PropertiesLink.Clear()
+                PropertyControls.Clear()
+                PropertyRows.Clear()
+
+                ' From here on the recorded ID matches the fields being built. Rename and
+                ' MouseLeave look the config up by this ID.
+                currentLoadedCfgID = selectedConfig.ID
+
                 If selectedConfig.Properties.Count > 0 Then
-                    ' Limpiar controles existentes
-                    tlPanelCurrentConfigurationValues.Controls.Clear()
-                    PropertiesLink.Clear()
-                    PropertyControls.Clear()
-                    PropertyRows.Clear()
-
-                    ' From here on the recorded ID matches the fields being built. Rename and
-                    ' MouseLeave look the config up by this ID.
-                    currentLoadedCfgID = selectedConfig.ID
-
                     ' Configurar la tabla para propiedades y separadores
                     Dim currentRow As Integer = 0
                     Dim currentColumn As Integer = 0
@@ -362,13 +366,14 @@ Partial Public Class toolSettingsMenu
                     Dim targetDecoderListToSet = editorInfo.PropertyInfo.DecoderAllowedSWObjects
                     Dim DecoderEditor = New ToolDecoderEditorMenu(targetDecoderListToSet, editorInfo.ComboBoxTargetValue.Text, mcetool.ToolData)
 
-                    Dim dernelWindow As New UserControlIntegrationForm(DecoderEditor, "MCD Editor")
-                    dernelWindow.MinimizeBox = False
-                    dernelWindow.MaximizeBox = False
-                    dernelWindow.AddCloseEventHandler(DecoderEditor.GetCloseButtons())
-                    dernelWindow.ShowDialog()
+                    Using dernelWindow As New UserControlIntegrationForm(DecoderEditor, "MCD Editor")
+                        dernelWindow.MinimizeBox = False
+                        dernelWindow.MaximizeBox = False
+                        dernelWindow.AddCloseEventHandler(DecoderEditor.GetCloseButtons())
+                        dernelWindow.ShowDialog()
 
-                    editorInfo.ComboBoxTargetValue.Text = DecoderEditor.ResultedCode
+                        editorInfo.ComboBoxTargetValue.Text = DecoderEditor.ResultedCode
+                    End Using
 
                 End If
             End If
@@ -632,7 +637,7 @@ Partial Public Class toolSettingsMenu
 
     Private Sub btnDeleteConfig_Click(sender As Object, e As EventArgs) Handles btnDeleteConfig.Click
         Dim selectedcfg As MCEToolConfig = CType(cbConfigs.SelectedItem, MCEToolConfig)
-        If Not selectedcfg Is Nothing Then
+        If Not selectedcfg Is Nothing AndAlso CONFIGS.Count > 1 Then
             Dim idx = CONFIGS.IndexOf(selectedcfg)
             CONFIGS.RemoveAt(idx)
 
@@ -642,7 +647,7 @@ Partial Public Class toolSettingsMenu
             cbConfigs.DataSource = Nothing
             cbConfigs.DataSource = CONFIGS
 
-            ' If the deleted config was the last one, First() throws here.
+            ' At least one config always remains, so First() finds one here.
             cbConfigs.SelectedItem = CONFIGS.First()
         End If
     End Sub
