@@ -107,15 +107,22 @@ Public Class ucImportRegistryFiles
                 ' Deferred so the message box opens after the grid has finished handling the
                 ' click.
                 BeginInvoke(Sub()
-                                If (MessageBox.Show($"{LocalesManager.InjectPropertyValues(LocalesManager.CurrentLocale.SECTIONS.TOOLS.ImportRegistryFiles.RECOVERY_START_CONFIRMATION_MESSAGE, New Dictionary(Of String, String) From {{"TARGET_ITEM_STARTTIME", TargetRecoveryItem.StartTime.ToString()}})}", LocalesManager.CurrentLocale.SECTIONS.TOOLS.ImportRegistryFiles.RECOVERY_START_CONFIRMATION_TITLE, MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = DialogResult.Yes) Then
-                                    ' The progress total is two steps per recovery action, so 5
-                                    ' actions give 10 steps.
-                                    _Console.Reset(TargetRecoveryItem.RecoveryActions.Count * 2)
-                                    IRFRegBatchExecutor.Rollback(TargetRecoveryItem)
-                                    _Console.Finish()
-                                Else
-                                    _Console.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.ImportRegistryFiles.RECOVERY_START_MANUALLY_CANCELED, Color.Red)
-                                End If
+                                Try
+                                    If (MessageBox.Show($"{LocalesManager.InjectPropertyValues(LocalesManager.CurrentLocale.SECTIONS.TOOLS.ImportRegistryFiles.RECOVERY_START_CONFIRMATION_MESSAGE, New Dictionary(Of String, String) From {{"TARGET_ITEM_STARTTIME", TargetRecoveryItem.StartTime.ToString()}})}", LocalesManager.CurrentLocale.SECTIONS.TOOLS.ImportRegistryFiles.RECOVERY_START_CONFIRMATION_TITLE, MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = DialogResult.Yes) Then
+                                        ' The progress total is two steps per recovery action, so 5
+                                        ' actions give 10 steps.
+                                        _Console.Reset(TargetRecoveryItem.RecoveryActions.Count * 2)
+                                        Try
+                                            IRFRegBatchExecutor.Rollback(TargetRecoveryItem)
+                                        Finally
+                                            _Console.Finish()
+                                        End Try
+                                    Else
+                                        _Console.AddMessage(LocalesManager.CurrentLocale.SECTIONS.TOOLS.ImportRegistryFiles.RECOVERY_START_MANUALLY_CANCELED, Color.Red)
+                                    End If
+                                Catch ex As Exception
+                                    _Console.AddMessage(ex.Message, Color.Red)
+                                End Try
                             End Sub)
             End If
         Catch ex As Exception
