@@ -33,6 +33,7 @@ Public Class ucSWTreeView
     Private _prevSolidBodyState As CheckState = CheckState.Unchecked
     Private SWAllowedNodeTypes As New List(Of SWTreeViewCompType_e)
     Private _sourceTreeNodesData As SWTreeViewNode
+    Private ReadOnly _clonedSourcePairs As New List(Of KeyValuePair(Of SWTreeViewNode, SWTreeViewNode))
     Private _rootNodeType As SWTreeViewCompType_e = SWTreeViewCompType_e.Assembly
     Private IsPartsOnly As Boolean = False
     Private ReadOnly StartupAllowedNodeTypes As New List(Of SWTreeViewCompType_e)
@@ -178,6 +179,10 @@ Public Class ucSWTreeView
             Return
         End If
 
+        For Each pair In _clonedSourcePairs
+            pair.Value.IsChecked = pair.Key.IsChecked
+        Next
+        _clonedSourcePairs.Clear()
         Dim filteredRoots = CloneAndFilterNode(_sourceTreeNodesData, True)
         If filteredRoots.Count > 0 Then
             Me.TreeNodesData = filteredRoots(0)
@@ -225,6 +230,7 @@ Public Class ucSWTreeView
                 currentNode.Childs.Add(filteredChild)
             Next
 
+            _clonedSourcePairs.Add(New KeyValuePair(Of SWTreeViewNode, SWTreeViewNode)(currentNode, sourceNode))
             Return New List(Of SWTreeViewNode) From {currentNode}
         End If
 
@@ -509,7 +515,11 @@ Public Class ucSWTreeView
 
         For Each sourceGrandChild As SWTreeViewNode In source.Childs
             If sourceGrandChild.Type = SWTreeViewCompType_e.Part OrElse sourceGrandChild.Type = SWTreeViewCompType_e.Assembly Then
-                MergeOrAddComponentChild(target, sourceGrandChild)
+                Dim grandChildType = sourceGrandChild.Type
+                Dim grandChildKey As String = GetComponentMergeKey(sourceGrandChild)
+                If Not target.Childs.Any(Function(tc) tc.Type = grandChildType AndAlso GetComponentMergeKey(tc) = grandChildKey) Then
+                    target.Childs.Add(sourceGrandChild)
+                End If
             Else
                 Dim sameType = sourceGrandChild.Type
                 Dim sameName = sourceGrandChild.Name
@@ -807,7 +817,9 @@ Public Class ucSWTreeView
 
         Select Case nodeType
             Case SWTreeViewCompType_e.Assembly, SWTreeViewCompType_e.Part
-                SetNodeCheckedState(node, isChecked)
+                If compNode IsNot Nothing AndAlso compNode.Type = nodeType Then
+                    SetNodeCheckedState(node, isChecked)
+                End If
 
                 For Each childNode As TreeNode In node.Nodes
                     SetNodeAndChildrenOfType(childNode, nodeType, isChecked)
