@@ -56,6 +56,13 @@ Public Class ExecuterTests
     End Sub
 
     <Fact>
+    Public Sub LoadsAToolWhoseIdDiffersInCaseFromItsClass()
+        Dim executer = LoadedExecuter(SaveStlId.ToLowerInvariant())
+
+        Assert.Single(executer.ToolsData)
+    End Sub
+
+    <Fact>
     Public Sub MergesASavedConfigurationWithChangedDefaults()
         ' A set saved by an older version: one property since removed, two newer ones missing.
         Dim saved As New MCEToolConfig With {.Name = "Mine", .Properties = New List(Of MCProperty) From {

@@ -366,7 +366,7 @@ Public Class ToolsExportTests
         tool.Execute()
         Assert.False(Directory.Exists(output))
 
-        SavedDrawing(Path.Combine(drawings, "Frame.SLDDRW"), "Sheet1", "Sheet2")
+        Dim frame = SavedDrawing(Path.Combine(drawings, "Frame.SLDDRW"), "Sheet1", "Sheet2")
         SavedDrawing(Path.Combine(drawings, "Cover.SLDDRW"), "Sheet1")
         tool = LoadTool("A94BAD06-5202-4F5C-AE53-A9572A46BE60", {swDocumentTypes_e.swDocDRAWING}, configure)
         tool.Execute()
@@ -376,7 +376,8 @@ Public Class ToolsExportTests
         Assert.True(File.Exists(Path.Combine(output, "Cover.pdf")))
         Assert.Empty(app.Documents)
 
-        ' One DXF per sheet.
+        ' One DXF per sheet, each holding its own sheet. A drawing the user has open stays open.
+        app.AddDocument(frame)
         tool = LoadTool("A94BAD06-5202-4F5C-AE53-A9572A46BE60", {swDocumentTypes_e.swDocDRAWING},
             Sub(c)
                 configure(c)
@@ -385,7 +386,9 @@ Public Class ToolsExportTests
             End Sub)
         tool.Execute()
         Assert.True(File.Exists(Path.Combine(output, "Frame_Sheet2.dxf")))
+        Assert.DoesNotContain("sheet Sheet1", File.ReadAllText(Path.Combine(output, "Frame_Sheet2.dxf")))
         Assert.True(File.Exists(Path.Combine(output, "Cover_Sheet1.dxf")))
+        Assert.Contains(frame, app.Documents)
         Assert.DoesNotContain(ErrorMark, ConsoleText(tool))
     End Sub
 
@@ -413,6 +416,18 @@ Public Class ToolsExportTests
         Assert.Equal({"Axle.stp", "Axle.x_t", "Wheel.stp", "Wheel.x_t"}, Directory.GetFiles(output).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n))
         Assert.Contains("body Rod", File.ReadAllText(Path.Combine(output, "Axle.stp")))
         Assert.DoesNotContain(assembly.Features, Function(f) f.Name = "SketchDummy")
+        Assert.DoesNotContain(ErrorMark, ConsoleText(tool))
+
+        ' A part alone is exported as itself.
+        SavedPart("Pin", Box("Pin", 0.05, 0.01, 0.01))
+        tool = LoadTool("B1FA0A31-727D-4F7A-93EE-25C954D5947B", {swDocumentTypes_e.swDocPART},
+            Sub(c)
+                c.SetPropertyValue("EXPORT_PATH", output)
+                c.SetPropertyValue("SAVE_STEP_ENABLED", True)
+                c.SetPropertyValue("OUTPUT_FILE_NAME_CODE", Code("SW", "DOC", "Name"))
+            End Sub)
+        tool.Execute()
+        Assert.Contains("body Pin", File.ReadAllText(Path.Combine(output, "Pin.stp")))
         Assert.DoesNotContain(ErrorMark, ConsoleText(tool))
     End Sub
 
@@ -564,6 +579,12 @@ Public Class ToolsExportTests
         Assert.Equal("AISI 304", value)
         Assert.DoesNotContain(ErrorMark, ConsoleText(tool))
 
+        ' The chosen row is kept for the next run.
+        properties.Delete2("material")
+        ImportPropertiesTool("DB_SERVER_TYPE_MYSQL", "sybetia_test").Execute()
+        properties.Get5("material", False, Nothing, value, Nothing)
+        Assert.Equal("AISI 304", value)
+
         ' A wrong password, then SQL Server, which goes through ADODB and so only on Windows: no
         ' row, nothing written.
         properties.Delete2("material")
@@ -581,7 +602,7 @@ Public Class ToolsExportTests
         Dim keyPath = "Software\SybeTiaTests\" & Guid.NewGuid().ToString("N")
         Dim storage = Directory.CreateDirectory(Path.Combine(folder, "regs")).FullName
         File.WriteAllText(Path.Combine(storage, "Viewer.reg"), String.Join(vbCrLf, "Windows Registry Editor Version 5.00", "",
-            $"[HKEY_CURRENT_USER\{keyPath}]", """Mode""=""fast""", """Count""=dword:00000007", ""), Text.Encoding.Unicode)
+            $"[HKEY_CURRENT_USER\{keyPath}]", """Mode""=""fast""", """Count""=dword:00000007", """Folder""=""C:\\Tools""", ""), Text.Encoding.Unicode)
         Dim tool = LoadTool("AF48F7C8-EE32-43DD-BEE9-D8E10F84F7ED", {swDocumentTypes_e.swDocPART}, Sub(c) c.SetPropertyValue("FILES_STORAGE_PATH", storage))
         Dim view = CType(tool.GetMainView(), Control)
         Find(Of CheckedListBox)(view, "clbRegs").SetItemChecked(0, True)
@@ -591,6 +612,7 @@ Public Class ToolsExportTests
         Using key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(keyPath)
             Assert.Equal("fast", key.GetValue("Mode"))
             Assert.Equal(7, key.GetValue("Count"))
+            Assert.Equal("C:\Tools", key.GetValue("Folder"))
         End Using
         Assert.Single(Directory.GetFiles(Path.Combine(storage, "Rollback"), "*.reg"))
 
