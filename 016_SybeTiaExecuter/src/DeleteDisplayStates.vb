@@ -117,12 +117,12 @@ Public NotInheritable Class DDSFunctions
             sSpace = sSpace & "  "
         Next i
 
-        Dim fffff = swComp.GetPathName()
-        _ConsoleView.AddMessage(fffff)
+        Dim componentPath = swComp.GetPathName()
+        _ConsoleView.AddMessage(componentPath)
         ' The path is logged even when it is skipped. A repeated file also skips its children,
         ' because they were handled at its first occurrence.
-        If AlreadyDoneFiles.Contains(fffff) Then Exit Sub
-        AlreadyDoneFiles.Add(fffff)
+        If AlreadyDoneFiles.Contains(componentPath) Then Exit Sub
+        AlreadyDoneFiles.Add(componentPath)
 
         RemoveCompAppearance(swComp, configOpts, REMOVE_MATERIALS_ENABLED)
 
