@@ -276,16 +276,16 @@ EndOfFile:
     Function ReplaceInvalidPathSymbols(path As String) As String
         ' The path root, such as "D:\", is kept out of the replacement so the drive colon
         ' survives. The folder separators are not replaced either.
-        Dim nomina As String = Right(path, Len(path) - Len(IO.Path.GetPathRoot(path)))
-        Dim oesa As String = Left(path, Len(IO.Path.GetPathRoot(path)))
+        Dim pathRest As String = Right(path, Len(path) - Len(IO.Path.GetPathRoot(path)))
+        Dim pathRoot As String = Left(path, Len(IO.Path.GetPathRoot(path)))
 
-        Dim simboles() As String = {"/", ":", "*", "?", Chr(34), "<", ">", "|"}
+        Dim invalidSymbols() As String = {"/", ":", "*", "?", Chr(34), "<", ">", "|"}
 
-        For Each simbol In simboles.Where(Function(s) s <> IO.Path.DirectorySeparatorChar)
-            nomina = Replace(nomina, simbol, "_")
+        For Each invalidSymbol In invalidSymbols.Where(Function(s) s <> IO.Path.DirectorySeparatorChar)
+            pathRest = Replace(pathRest, invalidSymbol, "_")
         Next
 
-        Return oesa & nomina
+        Return pathRoot & pathRest
     End Function
 
     Function GetLocale() As Object Implements CCLib.Interface.IMCETool.GetLocale
