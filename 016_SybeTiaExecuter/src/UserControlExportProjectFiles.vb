@@ -436,11 +436,11 @@ Partial Class UserControlExportProjectFiles
                 swFeat = MainSwDoc.FeatureManager.InsertCoordinateSystem(False, False, False)
 
                 If swFeat IsNot Nothing Then
-                    Dim yy As String = swModel.GetEntityName(swFeat)
+                    Dim coordinateSystemName As String = swModel.GetEntityName(swFeat)
                     ' If the first selection attempt fails it is tried once more before renaming.
-                    If swModel.Extension.SelectByID2(yy, "COORDSYS", 0, 0, 0, False, 0, Nothing, 0) = False Then
+                    If swModel.Extension.SelectByID2(coordinateSystemName, "COORDSYS", 0, 0, 0, False, 0, Nothing, 0) = False Then
 
-                        swModel.Extension.SelectByID2(yy, "COORDSYS", 0, 0, 0, False, 0, Nothing, 0)
+                        swModel.Extension.SelectByID2(coordinateSystemName, "COORDSYS", 0, 0, 0, False, 0, Nothing, 0)
                     End If
                     ' "AssemblyOrigin" is the name DeleteAssemblyCoordenateSystem and the
                     ' preference below look up, so all three must change together.
@@ -806,8 +806,8 @@ Partial Class UserControlExportProjectFiles
                         If bRet = False Then
                             Model.SketchManager.Insert3DSketch(True)
                             Dim swFeat As Feature = Model.Extension.GetLastFeatureAdded()
-                            Dim yy As String = Model.GetEntityName(swFeat)
-                            Model.Extension.SelectByID2(yy, "SKETCH", 0, 0, 0, False, 0, Nothing, 0)
+                            Dim sketchName As String = Model.GetEntityName(swFeat)
+                            Model.Extension.SelectByID2(sketchName, "SKETCH", 0, 0, 0, False, 0, Nothing, 0)
                             Model.SelectedFeatureProperties(0, 0, 0, 0, 0, 0, 0, True, False, "SketchDummy")
 
                             ' In a fresh sketch these become Line1, Line2 and Line3 by creation
