@@ -366,11 +366,11 @@ Partial Public Class toolSettingsMenu
                     Dim targetDecoderListToSet = editorInfo.PropertyInfo.DecoderAllowedSWObjects
                     Dim DecoderEditor = New ToolDecoderEditorMenu(targetDecoderListToSet, editorInfo.ComboBoxTargetValue.Text, mcetool.ToolData)
 
-                    Using dernelWindow As New UserControlIntegrationForm(DecoderEditor, "MCD Editor")
-                        dernelWindow.MinimizeBox = False
-                        dernelWindow.MaximizeBox = False
-                        dernelWindow.AddCloseEventHandler(DecoderEditor.GetCloseButtons())
-                        dernelWindow.ShowDialog()
+                    Using decoderEditorWindow As New UserControlIntegrationForm(DecoderEditor, "MCD Editor")
+                        decoderEditorWindow.MinimizeBox = False
+                        decoderEditorWindow.MaximizeBox = False
+                        decoderEditorWindow.AddCloseEventHandler(DecoderEditor.GetCloseButtons())
+                        decoderEditorWindow.ShowDialog()
 
                         editorInfo.ComboBoxTargetValue.Text = DecoderEditor.ResultedCode
                     End Using
