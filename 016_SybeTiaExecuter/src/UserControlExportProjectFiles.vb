@@ -413,61 +413,61 @@ Partial Class UserControlExportProjectFiles
         swModel.Extension.ForceRebuildAll()
 
 
-            If swComp IsNot Nothing AndAlso CriarSistemaCoordenadas Then
+        If swComp IsNot Nothing AndAlso CriarSistemaCoordenadas Then
 
-                ConsoleView.AddMessage($"{LocalesManager.CurrentLocale.SECTIONS.TOOLS.ExportProjectFiles.CREATING_COORDENATE_SYSTEM_CONSOLE_MESSAGE} : {partName}")
-                ' The part is edited in the assembly context so the new coordinate system can
-                ' reference assembly sketch entities.
-                MainSwDoc.Extension.SelectByID2(swComp.GetSelectByIDString, "COMPONENT", 0, 0, 0, False, 0, Nothing, 0)
-                MainSwAsm.EditPart2(True, True, errors)
+            ConsoleView.AddMessage($"{LocalesManager.CurrentLocale.SECTIONS.TOOLS.ExportProjectFiles.CREATING_COORDENATE_SYSTEM_CONSOLE_MESSAGE} : {partName}")
+            ' The part is edited in the assembly context so the new coordinate system can
+            ' reference assembly sketch entities.
+            MainSwDoc.Extension.SelectByID2(swComp.GetSelectByIDString, "COMPONENT", 0, 0, 0, False, 0, Nothing, 0)
+            MainSwAsm.EditPart2(True, True, errors)
 
-                ' Selection marks feed InsertCoordinateSystem: origin point 1, X axis 2, Y axis 4,
-                ' Z axis 8.
-                MainSwDoc.Extension.SelectByID2("Point1@" & Geral.DefOriginSW, "EXTSKETCHPOINT", 0, 0, 0, False, 1, Nothing, 0)
+            ' Selection marks feed InsertCoordinateSystem: origin point 1, X axis 2, Y axis 4,
+            ' Z axis 8.
+            MainSwDoc.Extension.SelectByID2("Point1@" & Geral.DefOriginSW, "EXTSKETCHPOINT", 0, 0, 0, False, 1, Nothing, 0)
 
-                ' Export draws the SketchDummy lines in the order Z, Y, X, so Line3 lies along X
-                ' (mark 2), Line2 along Y (mark 4) and Line1 along Z (mark 8); reordering that
-                ' sketch breaks these axes.
-                MainSwDoc.Extension.SelectByID2("Line3@SketchDummy", "EXTSKETCHSEGMENT", 0, 0, 0, True, 2, Nothing, 0)
-                MainSwDoc.Extension.SelectByID2("Line2@SketchDummy", "EXTSKETCHSEGMENT", 0, 0, 0, True, 4, Nothing, 0)
-                MainSwDoc.Extension.SelectByID2("Line1@SketchDummy", "EXTSKETCHSEGMENT", 0, 0, 0, True, 8, Nothing, 0)
+            ' Export draws the SketchDummy lines in the order Z, Y, X, so Line3 lies along X
+            ' (mark 2), Line2 along Y (mark 4) and Line1 along Z (mark 8); reordering that
+            ' sketch breaks these axes.
+            MainSwDoc.Extension.SelectByID2("Line3@SketchDummy", "EXTSKETCHSEGMENT", 0, 0, 0, True, 2, Nothing, 0)
+            MainSwDoc.Extension.SelectByID2("Line2@SketchDummy", "EXTSKETCHSEGMENT", 0, 0, 0, True, 4, Nothing, 0)
+            MainSwDoc.Extension.SelectByID2("Line1@SketchDummy", "EXTSKETCHSEGMENT", 0, 0, 0, True, 8, Nothing, 0)
 
 
-                swFeat = MainSwDoc.FeatureManager.InsertCoordinateSystem(False, False, False)
+            swFeat = MainSwDoc.FeatureManager.InsertCoordinateSystem(False, False, False)
 
-                If swFeat IsNot Nothing Then
-                    Dim coordinateSystemName As String = swModel.GetEntityName(swFeat)
-                    ' If the first selection attempt fails it is tried once more before renaming.
-                    If swModel.Extension.SelectByID2(coordinateSystemName, "COORDSYS", 0, 0, 0, False, 0, Nothing, 0) = False Then
+            If swFeat IsNot Nothing Then
+                Dim coordinateSystemName As String = swModel.GetEntityName(swFeat)
+                ' If the first selection attempt fails it is tried once more before renaming.
+                If swModel.Extension.SelectByID2(coordinateSystemName, "COORDSYS", 0, 0, 0, False, 0, Nothing, 0) = False Then
 
-                        swModel.Extension.SelectByID2(coordinateSystemName, "COORDSYS", 0, 0, 0, False, 0, Nothing, 0)
-                    End If
-                    ' "AssemblyOrigin" is the name DeleteAssemblyCoordenateSystem and the
-                    ' preference below look up, so all three must change together.
-                    swModel.SelectedFeatureProperties(0, 0, 0, 0, 0, 0, 0, True, False, "AssemblyOrigin")
+                    swModel.Extension.SelectByID2(coordinateSystemName, "COORDSYS", 0, 0, 0, False, 0, Nothing, 0)
                 End If
-                MainSwDoc.ClearSelection2(True)
-                ' Leaves in-context editing before any file is written.
-                MainSwAsm.EditAssembly()
+                ' "AssemblyOrigin" is the name DeleteAssemblyCoordenateSystem and the
+                ' preference below look up, so all three must change together.
+                swModel.SelectedFeatureProperties(0, 0, 0, 0, 0, 0, 0, True, False, "AssemblyOrigin")
             End If
-            ' Example: decoded name "ABC" with Instance 3 gives "ABC-3" unless
-            ' CustomInstance_Enabled is set, in which case it stays "ABC".
-            Dim PartInstance As String = MCD_ObjectHelper.Get_Decoded_Value(OUTPUT_FILE_NAME_CODE, DecoderInstance)
-            If Not CustomInstance_Enabled Then
-                PartInstance = $"{PartInstance}-{EPFile.Instance}"
-            End If
-            Dim pathNoExt = System.IO.Path.Combine(ExportPath, PartInstance)
+            MainSwDoc.ClearSelection2(True)
+            ' Leaves in-context editing before any file is written.
+            MainSwAsm.EditAssembly()
+        End If
+        ' Example: decoded name "ABC" with Instance 3 gives "ABC-3" unless
+        ' CustomInstance_Enabled is set, in which case it stays "ABC".
+        Dim PartInstance As String = MCD_ObjectHelper.Get_Decoded_Value(OUTPUT_FILE_NAME_CODE, DecoderInstance)
+        If Not CustomInstance_Enabled Then
+            PartInstance = $"{PartInstance}-{EPFile.Instance}"
+        End If
+        Dim pathNoExt = System.IO.Path.Combine(ExportPath, PartInstance)
 
-            FolderHelper.EnsureDirectoryExists(pathNoExt & ".bin")
-            If CriarSistemaCoordenadas Then
-                swModel.SetUserPreferenceStringValue(16, "AssemblyOrigin")
-            End If
-            Call Exportar(partName, pathNoExt, swModel, swComp)
+        FolderHelper.EnsureDirectoryExists(pathNoExt & ".bin")
+        If CriarSistemaCoordenadas Then
+            swModel.SetUserPreferenceStringValue(16, "AssemblyOrigin")
+        End If
+        Call Exportar(partName, pathNoExt, swModel, swComp)
 
-            ' Only component parts were opened by the export, so only those are closed here.
-            If swComp IsNot Nothing Then
-                swApp.QuitDoc(swModel.GetPathName())
-            End If
+        ' Only component parts were opened by the export, so only those are closed here.
+        If swComp IsNot Nothing Then
+            swApp.QuitDoc(swModel.GetPathName())
+        End If
     End Sub
     ''' <summary>
     ''' Writes Parasolid, IGES, STEP, JPEG and eDrawings in that order; IGES and JPEG paths also
