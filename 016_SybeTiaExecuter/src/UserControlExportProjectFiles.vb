@@ -870,7 +870,6 @@ Partial Class UserControlExportProjectFiles
                         End If
 
                         System.Threading.Thread.Sleep(50)
-                        ExportInProgress = False
 
                     Catch ex As Exception
 
