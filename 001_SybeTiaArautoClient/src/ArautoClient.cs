@@ -113,8 +113,9 @@ public class ArautoClient : IAsyncDisposable
             }
         }
 
-        // 401 Unauthorized / Session Expired check
-        if (error is HttpRequestException httpEx && httpEx.Message.Contains("401"))
+        // 401 Unauthorized / Session Expired check. A reconnect refused with 401 ends the
+        // retries, and SignalR then closes with an OperationCanceledException.
+        if (error is HttpRequestException httpEx && httpEx.Message.Contains("401") || error is OperationCanceledException)
         {
             Console.WriteLine("Connection closed due to possible expired session. Attempting to renew session...");
 
@@ -473,14 +474,21 @@ public class ArautoClient : IAsyncDisposable
 
     private async void DefaultEventsResponseEvent(ArautoMessage message)
     {
-        if (InstanceTargetMessageReceived is not null)
+        try
         {
-            await InstanceTargetMessageReceived.Invoke(message.ContextReference, message);
-        }
+            if (InstanceTargetMessageReceived is not null)
+            {
+                await InstanceTargetMessageReceived.Invoke(message.ContextReference, message);
+            }
 
-        if (DefaultMethod is not null)
+            if (DefaultMethod is not null)
+            {
+                await DefaultMethod.Invoke(message);
+            }
+        }
+        catch (Exception ex)
         {
-            await DefaultMethod.Invoke(message);
+            Console.WriteLine($"Error in server message handler: {ex}");
         }
     }
 
@@ -638,6 +646,9 @@ public class ArautoClient : IAsyncDisposable
     {
         public TimeSpan? NextRetryDelay(RetryContext retryContext)
         {
+            // A refused token is refused on every retry: giving up closes the connection, and
+            // OnConnectionClosedAsync renews the session.
+            if (retryContext.RetryReason is HttpRequestException httpEx && httpEx.Message.Contains("401")) return null;
             return TimeSpan.FromSeconds(Math.Min(Math.Pow(2, retryContext.PreviousRetryCount), 30));
         }
     }
