@@ -248,7 +248,9 @@ Public Class ExportBOMToExcel
                 Me._ConsoleView.AddStep()
                 Dim file As String = dialogo.FileName
 
-                swBomTableAnnotation.SaveAsExcel(file, INCLUDE_HIDDEN, INCLUDE_THUMBNAILS)
+                If Not swBomTableAnnotation.SaveAsExcel(file, INCLUDE_HIDDEN, INCLUDE_THUMBNAILS) Then
+                    Me._ConsoleView.AddMessage(CCLib.Helpers.ExecutionCommonErrorMessagesGenerator.DefaultExceptionError(file), Color.Red)
+                End If
             Else
                 Me._ConsoleView.AddMessage(CCLib.Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.ExportBOMToExcel.CANCELED_WHEN_SAVING_MESSAGE)
             End If

@@ -331,13 +331,17 @@ namespace SolidWorks.Interop.sldworks
             return true;
         }
 
-        /// <summary>Writes the visible cells as tab-separated rows.</summary>
+        /// <summary>Writes the visible cells as tab-separated rows; false when the file can't be written.</summary>
         public bool SaveAsExcel(string fileName, bool includeHidden, bool includeImages)
         {
-            Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(fileName)));
-            File.WriteAllLines(fileName, Cells.Where((row, i) => includeHidden || !HiddenRows.Contains(i))
-                .Select(row => string.Join("\t", row.Where((cell, j) => includeHidden || !HiddenColumns.Contains(j)))));
-            return true;
+            try
+            {
+                Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(fileName)));
+                File.WriteAllLines(fileName, Cells.Where((row, i) => includeHidden || !HiddenRows.Contains(i))
+                    .Select(row => string.Join("\t", row.Where((cell, j) => includeHidden || !HiddenColumns.Contains(j)))));
+                return true;
+            }
+            catch (Exception e) when (e is IOException || e is UnauthorizedAccessException) { return false; }
         }
     }
 }

@@ -297,6 +297,12 @@ Public Class ToolsExportTests
         ' Parts only: the sub-assembly's part is listed, the sub-assembly is not.
         Assert.Equal({"Wheel", "Pin"}, File.ReadAllLines(target).Skip(1).Select(Function(l) l.Split(vbTab)(1)))
         Assert.DoesNotContain(assembly.Features, Function(f) f.TypeName = "BomFeat")
+
+        ' A file that can't be written, its name being too long: the failed save is reported.
+        Dim unwritable = Path.Combine(folder, New String("x"c, 300) & ".xls")
+        AnswerDialog(unwritable)
+        tool.Execute()
+        Assert.Contains($"{ErrorMark} {unwritable}", ConsoleText(tool))
     End Sub
 
     <Fact>
