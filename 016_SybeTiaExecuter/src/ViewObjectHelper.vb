@@ -41,10 +41,9 @@ Public Module ViewObjectHelper
         End Sub
 
         ' Get the formatted string representation of the ViewObjCode
-        Public Function ToFormatted(Optional codeFormat As CodeFormat_e = CodeFormat_e.NumericStep) As String
-            ' Nothing for an enum is its zero value, NumericStep, so an explicit NumericStep
-            ' request also falls back to LastExecutedCodeFormat.
-            If codeFormat = Nothing Then codeFormat = LastExecutedCodeFormat
+        Public Function ToFormatted(Optional codeFormat As CodeFormat_e? = Nothing) As String
+            ' Only a call without a format falls back to LastExecutedCodeFormat.
+            If codeFormat Is Nothing Then codeFormat = LastExecutedCodeFormat
             Select Case codeFormat
                 Case CodeFormat_e.NumericStep
                     ' Group 2, Position 5 gives "N.205". PadLeft never truncates, so Position 123

@@ -242,6 +242,8 @@ Public Class ToolsExportTests
         Dim stored As String = Nothing
         drawing.Extension.CustomPropertyManager("").Get5("MCDDN_Drawing View1", False, Nothing, stored, Nothing)
         Assert.Contains("""Position"":2", stored)
+        ' A numeric code asked for after a run in letters is numeric.
+        Assert.Equal("N.205", New ViewObjectHelper.ViewObjCode(2, 5) With {.LastExecutedCodeFormat = ViewObjectHelper.CodeFormat_e.AlphaGroup}.ToFormatted(ViewObjectHelper.CodeFormat_e.NumericStep))
 
         Find(Of RadioButton)(CType(tool.GetMainView(), Control), "rbClearAllSheets").Checked = True
         tool.Execute()
