@@ -111,6 +111,7 @@ Public Class PartsCountSubAssembly : Implements IMCETool
                         ' These fields persist between runs, so they are reset before each table
                         ' is scanned.
                         AlreadyColumn = False
+                        PosQTY = -1
                         CountHiddenColumn = 0
                         CountHiddenRow = 0
                         _ConsoleView.AddMessage(Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.PartsCountSubAssembly.SELECTED_BOM_SUCCEED_CONSOLE_MESSAGE)
@@ -120,6 +121,8 @@ Public Class PartsCountSubAssembly : Implements IMCETool
                         ' every hidden row, so the RowCount used there also covers rows that were
                         ' hidden.
                         DisplayTableColumnProps(theTableAnnotation)
+                        ' A table without the configured quantity column has nothing to accumulate.
+                        If PosQTY < 0 Then Throw New ArgumentException($"{Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.PartsCountSubAssembly.CONFIG_COLUMN_QUANTITY_NAME_TITLE} '{ColumnQTYName}' {Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.INVALID_TITLE}")
 
                         _ConsoleView.AddStep()
                         _ConsoleView.AddMessage(Helpers.LocalesManager.CurrentLocale.SECTIONS.TOOLS.PartsCountSubAssembly.ADDING_A_NEW_COLUMN_IF_NOT_EXISTS_CONSOLE_MESSAGE)

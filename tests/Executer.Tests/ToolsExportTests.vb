@@ -323,6 +323,15 @@ Public Class ToolsExportTests
         tool.Execute()
         Assert.Equal(3, bom.ColumnCount)
 
+        ' A table without the configured quantity column: refused, and left as it was.
+        Dim other As New BomTableAnnotation(2, 2)
+        other.Cells.Clear()
+        other.Cells.AddRange({({"ITEM NO.", "AMOUNT"}), ({"1", "2"})}.Select(Function(r) r.ToList()))
+        drawing.Extension.MultiSelect2({other}, False, Nothing)
+        tool.Execute()
+        Assert.Equal(2, other.ColumnCount)
+        Assert.Contains("'QTY.'", ConsoleText(tool))
+
         drawing.Extension.MultiSelect2({bom}, False, Nothing)
         tool.Execute()
         Assert.Equal({"QTY ACU", "2", "4", "16", "1"}, bom.Cells.Select(Function(r) r(3)))
