@@ -123,10 +123,6 @@ Public NotInheritable Class PVGSFunctions
                                 'Comprobación de propiedades
                                 VerifyHasCutAngleProperty(swFeature, doc, insertProjectedView_Enabled)
                             End If
-                            ' The flag is True before ComputeOrientationFaces runs, so that method
-                            ' leaves it unchanged at its early check. Every weldment or generic
-                            ' body whose main view succeeds also gets a projected view.
-                            insertProjectedView_Enabled = True
                             ComputeOrientationFaces(swBody, swFaceFront, swFaceTop, cutListType, insertProjectedView_Enabled)
                             ' Without both a front and a top face, the body falls back to a plain
                             ' "*Front" view.

@@ -456,6 +456,13 @@ Public Class ToolsExportTests
         tube.AddFace(New Face2 With {.FaceId = 1, .Area = 0.02, .Normal = {0, 0, 1}})
         tube.AddFace(New Face2 With {.FaceId = 2, .Area = 0.02, .Normal = {0, 1, 0}})
         CutList(part, "Tube<1>", swCutListType_e.swWeldmentCutlist, tube)
+        ' A generic body with no cut angles and no four equal sides gets no projected view.
+        Dim block = Box("Block", 0.05, 0.04, 0.03)
+        block.AddFace(New Face2 With {.FaceId = 3, .Area = 0.002, .Normal = {0, 0, 1}})
+        block.AddFace(New Face2 With {.FaceId = 4, .Area = 0.0015, .Normal = {0, 0, -1}})
+        Dim blockList = CutList(part, "Block<1>", swCutListType_e.swGenericCutlist, block)
+        blockList.CustomPropertyManager.Add3("ANGLE1", swCustomInfoType_e.swCustomInfoText, "0", swCustomPropertyAddOption_e.swCustomPropertyReplaceValue)
+        blockList.CustomPropertyManager.Add3("ANGLE2", swCustomInfoType_e.swCustomInfoText, "0", swCustomPropertyAddOption_e.swCustomPropertyReplaceValue)
         Dim drawing As New DrawingDoc(Path.Combine(folder, "Rack.SLDDRW"))
         drawing.Sheets.Add(New Sheet With {.Name = "Sheet1"})
         Dim view = drawing.IGetCurrentSheet().AddView(New View With {.Name = "Drawing View1", .ReferencedDocument = part, .Position = {0.1, 0.1}})
