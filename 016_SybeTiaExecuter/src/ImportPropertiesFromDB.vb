@@ -108,7 +108,7 @@ Public Class ImportPropertiesFromDB
         ' The document type is read once, before the loop, and decides the target for every
         ' property.
         Dim isDrawingDoc As Boolean = swModel.GetType = swDocumentTypes_e.swDocDRAWING
-        Dim configSpecificCustomProperties As CustomPropertyManager = swModel.ConfigurationManager.ActiveConfiguration.CustomPropertyManager()
+        Dim configSpecificCustomProperties As CustomPropertyManager = swModel.ConfigurationManager.ActiveConfiguration?.CustomPropertyManager()
         Dim globalCustomProperties As CustomPropertyManager = swModel.Extension.CustomPropertyManager("")
         If isDrawingDoc Then
             _ConsoleView.AddMessage(Locale.WARNING_DRAWINGS_NO_CONFIG_PROPERTIES, Color.LightGoldenrodYellow)

@@ -170,7 +170,8 @@ namespace SolidWorks.Interop.sldworks
             FeatureManager = new FeatureManager(this);
             SketchManager = new SketchManager(this);
             SelectionManager = new SelectionMgr(this);
-            ConfigurationManager.AddConfiguration("Default");
+            // A drawing has no configurations.
+            if (type != swDocumentTypes_e.swDocDRAWING) ConfigurationManager.AddConfiguration("Default");
         }
 
         internal static swDocumentTypes_e TypeOf(string path)

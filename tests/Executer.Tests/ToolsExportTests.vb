@@ -557,7 +557,7 @@ Public Class ToolsExportTests
     ''' password.
     ''' </summary>
     Private Function ImportPropertiesTool(serverType As String, password As String) As IMCETool
-        Return LoadTool("0CE0805E-0091-4CFA-924D-419CD54590EB", {swDocumentTypes_e.swDocPART, swDocumentTypes_e.swDocASSEMBLY},
+        Return LoadTool("0CE0805E-0091-4CFA-924D-419CD54590EB", {swDocumentTypes_e.swDocPART, swDocumentTypes_e.swDocASSEMBLY, swDocumentTypes_e.swDocDRAWING},
             Sub(c)
                 SetOption(c, "DB_SERVER_TYPE", serverType)
                 SetOption(c, "DB_SSL_MODE", "DB_SSL_MODE_NONE")
@@ -608,6 +608,15 @@ Public Class ToolsExportTests
         ImportPropertiesTool("DB_SERVER_TYPE_MYSQL", "sybetia_test").Execute()
         properties.Get5("material", False, Nothing, value, Nothing)
         Assert.Equal("AISI 304", value)
+
+        ' A drawing has no configuration: the fields go to its file properties.
+        Dim drawing As New DrawingDoc(Path.Combine(folder, "Hinge.SLDDRW"))
+        app.AddDocument(drawing)
+        tool = ImportPropertiesTool("DB_SERVER_TYPE_MYSQL", "sybetia_test")
+        tool.Execute()
+        drawing.Extension.CustomPropertyManager("").Get5("material", False, Nothing, value, Nothing)
+        Assert.Equal("AISI 304", value)
+        app.CloseDoc(drawing.GetPathName())
 
         ' A wrong password, then SQL Server, which goes through ADODB and so only on Windows: no
         ' row, nothing written.
