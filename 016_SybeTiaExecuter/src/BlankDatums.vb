@@ -53,6 +53,11 @@ Public Class BlankDatums
 
     Public Sub Execute() Implements IMCETool.Execute
         _ConsoleView.Reset()
+        ' The collections hold the last run's features and released components: each run starts
+        ' empty.
+        colCompList.Clear()
+        colComponents.Clear()
+        colFeatures.Clear()
         ' The selection sum is read on every run, before the OK check, so a later filter test
         ' always uses the latest choice.
         SelFilter = userControlFeatSelection.SelectSum

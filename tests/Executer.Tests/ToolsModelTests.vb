@@ -168,11 +168,26 @@ Public Class ToolsModelTests
         Dim boss = part.AddFeature(New Feature With {.Name = "Boss-Extrude1", .TypeName = "Extrusion"})
         Dim axis = OpenAssembly(part).AddFeature(New Feature With {.Name = "Axis1", .TypeName = "RefAxis"})
 
-        Run(BlankDatumsId, PartOrAssembly)
+        Dim tool = Run(BlankDatumsId, PartOrAssembly)
 
         Dim hidden = CInt(swVisibilityState_e.swVisibilityStateHide)
         Assert.Equal({hidden, hidden, hidden}, {plane.Visible, sketch.Visible, axis.Visible})
         Assert.Equal(CInt(swVisibilityState_e.swVisibilityStateShown), boss.Visible)
+
+        ' Run again in the session, on the assembly closed and opened anew, then on a part: each
+        ' run hides its own document's features and leaves nothing selected.
+        app.CloseDoc(Path.Combine(folder, "Top.SLDASM"))
+        app.CloseDoc(part.GetPathName())
+        Dim reopened = OpenPart("Bracket")
+        Dim reopenedPlane = reopened.AddFeature(New RefPlane With {.Name = "Front Plane", .TypeName = "RefPlane"})
+        OpenAssembly(reopened)
+        tool.Execute()
+        Assert.Equal(hidden, reopenedPlane.Visible)
+        Dim cover = OpenPart("Cover")
+        Dim coverSketch = cover.AddFeature(New Sketch With {.Name = "Sketch1", .TypeName = "ProfileFeature"})
+        tool.Execute()
+        Assert.Equal(hidden, coverSketch.Visible)
+        Assert.Equal(0, cover.SelectionManager.GetSelectedObjectCount2(-1))
     End Sub
 
     <Fact>
