@@ -99,9 +99,12 @@ Public Class PVGGrid
             Dim cellmid = lastCellPosition.Midpoint(nextCellPosition)
             If lastSheetId > 0 Then
                 ' Only cells assigned past the template sheet are moved, by cut and paste. This
-                ' replaces cell.View, so the positioning below acts on the pasted view.
+                ' replaces cell.View, so the positioning below acts on the pasted view. Each move
+                ' starts from the template sheet, where the views are selected by name.
+                swDrawing.ActivateSheet(TemplateSheetName)
                 MoveDrawingViewsToSheet(swDrawing, swModel, cell.View, Sheets(lastSheetId))
                 If cell.ViewProjected IsNot Nothing Then
+                    swDrawing.ActivateSheet(TemplateSheetName)
                     MoveDrawingViewsToSheet(swDrawing, swModel, cell.ViewProjected, Sheets(lastSheetId))
                 End If
             End If
@@ -171,6 +174,7 @@ Public Class PVGGrid
             Dim maxym As New MCVector(0, Double.MaxValue)
             For Each diComponent As DrawingComponent In visibleCompoents
                 Dim allvisibleEdges = swView.GetVisibleEntities2(diComponent.Component, swViewEntityType_e.swViewEntityType_Edge)
+                If allvisibleEdges Is Nothing Then Continue For
                 For Each swEdge As Edge In allvisibleEdges
                     Dim loc As Double() = GetDimensionLocation(swEdge, swView, PVGSFunctions.SwApp)
                     Dim len = GetEdgeLength(swEdge)
