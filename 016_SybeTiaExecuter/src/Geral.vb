@@ -228,11 +228,11 @@ Module Geral
 
     End Sub
     Public Sub RotateHolder(MDoc As ModelDoc2, TargetAngle As Double, IsEletrode As Boolean)
+        ' A passed 500000 takes the stored HolderRot value; it is checked before the sign flip,
+        ' so the stored value is flipped for a part too.
+        If TargetAngle = 500000 Then TargetAngle = GetCustomInformation(MDoc, "", FieldHolderRotation, "0")
         ' Parts turn the holder the opposite way to electrodes.
         If Not IsEletrode Then TargetAngle = -TargetAngle
-        ' This check runs after the sign flip, so for a part only a passed -500000 takes the
-        ' stored HolderRot value, and that value is used without a flip.
-        If TargetAngle = 500000 Then TargetAngle = GetCustomInformation(MDoc, "", FieldHolderRotation, "0")
         Dim ErrorCode
         Dim bb As Feature = ModelDoc_GetFeatureByName(MDoc, EDM_PART_BBOX_CS_NAME, False, Nothing, "")
         Dim bbData As CoordinateSystemFeatureData
