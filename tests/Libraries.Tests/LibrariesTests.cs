@@ -115,11 +115,12 @@ public class CLibTests
     public void MergeCopiesChangedValuesAndForceCleanedNulls()
     {
         var target = new Issue { Title = "Old title", Description = "Old description text", RequesterName = "Ann", PhoneContact = "+351 1", RelatedProduct = Products_e.SOLIDWORKS, TaskOrTicketTitle = "kept" };
-        var source = new Issue { Title = "New title", Description = null!, RequesterName = "Bob", PhoneContact = "+351 1", RelatedProduct = Products_e.SOLIDWORKS, TaskOrTicketTitle = null! };
+        var source = new Issue { Title = "New title", Description = null!, RequesterName = "Bob", PhoneContact = "+351 1", RelatedProduct = Products_e.SOLIDWORKS, TaskOrTicketTitle = null!, EmailContact = "bob@example.com" };
 
         ObjectHelper.MergeDataToTarget(source, target);
 
         Assert.Equal("New title", target.Title);
+        Assert.Equal("bob@example.com", target.EmailContact); // the target held none
         Assert.Equal("Bob", target.RequesterName);
         Assert.Null(target.Description);          // [ForceClean]: a null clears it
         Assert.Equal("kept", target.TaskOrTicketTitle); // no ForceClean: a null leaves it

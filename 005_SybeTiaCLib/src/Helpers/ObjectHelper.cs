@@ -33,16 +33,16 @@ namespace SybeTia.CLib.Helpers
 			{
 				// Capturando os valores dos objetos origem e destino
 				object source_value = property_info.GetValue(source);
-				// A value is copied only when both values are non-null and unequal, or when the
-				// property carries ForceClean. A null in the source therefore clears the target
-				// only under ForceClean.
+				// A value is copied when the source value is non-null and differs from the target,
+				// or when the property carries ForceClean. A null in the source therefore clears
+				// the target only under ForceClean.
 				object target_value = property_info.GetValue(target);
 
 				// Garantir que o setter existe
 				if (property_info.CanWrite && property_info.GetSetMethod() != null)
 				{
 					// Atualiza o valor apenas se o valor da origem for DIFERENTE do destino
-					if ((source_value != null && target_value != null && source_value.Equals(target_value) == false)
+					if ((source_value != null && source_value.Equals(target_value) == false)
 						|| IsForceCleanSetted(property_info) == true)
 						property_info.SetValue(target, source_value);
 				}
