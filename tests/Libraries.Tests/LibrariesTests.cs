@@ -127,6 +127,30 @@ public class CLibTests
     }
 
     [Fact]
+    public void IntDistancesHoldPointsFarApart()
+    {
+        Assert.Equal(50000, MCIntVector3.Distance(new MCIntVector3(0, 0, 0), new MCIntVector3(50000, 0, 0)));
+        Assert.Equal(50000, MCIntVector4.Distance(new MCIntVector4(0, 0, 0, 0), new MCIntVector4(0, 0, 0, 50000)));
+    }
+
+    [Fact]
+    public void OverlayIsScaledIntoItsCorner()
+    {
+        // A 2x2 overlay, red on the left and blue on the right, enlarged to 3x3 in the 3x7
+        // top-right area of a 10x10 background.
+        byte[] red = [255, 0, 0, 255], blue = [0, 0, 255, 255];
+        var overlay = new ImageProcessor.ImageData { Width = 2, Height = 2, Pixels = [.. red, .. blue, .. red, .. blue] };
+        var background = new ImageProcessor.ImageData { Width = 10, Height = 10, Pixels = new byte[400] };
+
+        var result = ImageProcessor.OverlayImagesSimpleCorner(background, overlay);
+
+        // The result's alpha byte is the background's, so only the colour is compared.
+        IEnumerable<byte> Pixel(int x, int y) => result.Skip((y * 10 + x) * 4).Take(3);
+        Assert.Equal(red.Take(3), Pixel(7, 2));
+        Assert.Equal(blue.Take(3), Pixel(9, 2));
+    }
+
+    [Fact]
     public void ParallelIsWithinTheToleranceInDegrees()
     {
         var x = new MCVector3(1, 0, 0);

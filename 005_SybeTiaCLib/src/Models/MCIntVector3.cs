@@ -80,7 +80,7 @@ namespace SybeTia.CLib.Models
 
 
         /// <summary>
-        /// Differences and squares stay in int, so large coordinates can overflow before Sqrt. The
+        /// Differences and squares are taken in long, so they do not overflow before Sqrt. The
         /// result is rounded, for example (0,0,0) to (1,1,1) gives sqrt(3) ≈ 1.73, which becomes 2.
         /// </summary>
         public static int Distance(MCIntVector3 a, MCIntVector3 b)
@@ -91,9 +91,9 @@ namespace SybeTia.CLib.Models
             if (b == null)
                 throw new ArgumentNullException(nameof(b));
 
-            int num1 = a.X - b.X;
-            int num2 = a.Y - b.Y;
-            int num3 = a.Z - b.Z;
+            long num1 = (long)a.X - b.X;
+            long num2 = (long)a.Y - b.Y;
+            long num3 = (long)a.Z - b.Z;
             return (int)Math.Round(Math.Sqrt((double)(num1 * num1 + num2 * num2 + num3 * num3)));
         }
     }

@@ -63,8 +63,8 @@ namespace SybeTia.CLib.Models
 
 
         /// <summary>
-        /// Squares are summed in int before the square root, so large differences can overflow. The
-        /// result is rounded to the nearest integer.
+        /// Differences and squares are taken in long, so they do not overflow before the square
+        /// root. The result is rounded to the nearest integer.
         /// </summary>
         public static int Distance(MCIntVector4 a, MCIntVector4 b)
         {
@@ -74,10 +74,10 @@ namespace SybeTia.CLib.Models
             if (b == null)
                 throw new ArgumentNullException(nameof(b));
 
-            int num1 = a.X - b.X;
-            int num2 = a.Y - b.Y;
-            int num3 = a.Z - b.Z;
-            int num4 = a.H - b.H;
+            long num1 = (long)a.X - b.X;
+            long num2 = (long)a.Y - b.Y;
+            long num3 = (long)a.Z - b.Z;
+            long num4 = (long)a.H - b.H;
             return (int)Math.Round(Math.Sqrt((double)(num1 * num1 + num2 * num2 + num3 * num3 + num4 * num4)));
         }
     }
