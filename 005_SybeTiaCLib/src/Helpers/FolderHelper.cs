@@ -131,6 +131,10 @@ namespace SybeTia.CLib.Helpers
             {
                 return true; // file is locked
             }
+            catch (UnauthorizedAccessException)
+            {
+                return true; // read-only or denied: the folder can't be deleted either
+            }
         }
 
         public static string GetFolderName(string path)
