@@ -429,8 +429,8 @@ namespace SybeTia.UserInterface
                         if (item.Tag == null)
                         {
                             // The shared tab's tag carries Sections_e.Undefined, so search in
-                            // tbSearch_Change filters the Undefined controller while the browser tab is
-                            // selected.
+                            // tbSearch_Change filters the open section's controller while the
+                            // browser tab is selected.
                             item.Tag = new MCUIControlTag
                             {
                                 Data = Sections_e.Undefined, // Undefined indicates shared/neutral
@@ -512,7 +512,7 @@ namespace SybeTia.UserInterface
                         selectedTab.Tag is MCUIControlTag tag &&
                         tag.Data is Sections_e section)
                 {
-                    var targetController = CONTROLLERS_MANAGER.IGetSectionController(section);
+                    var targetController = CONTROLLERS_MANAGER.IGetSectionController(section == Sections_e.Undefined ? CurrentOpenedTab : section);
                     targetController?.ApplyFilter(query);
                 }
             }         
