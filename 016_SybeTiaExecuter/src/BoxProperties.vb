@@ -423,15 +423,15 @@ Public Class BoxProperties
         Me.SkSeg(11) = Doc.SketchManager.CreateLine(Me.SkPoint(7).X, Me.SkPoint(7).Y, Me.SkPoint(7).Z, Me.SkPoint(4).X, Me.SkPoint(4).Y, Me.SkPoint(4).Z)
         Doc.SetDisplayWhenAdded(True)
         Doc.SketchManager.AddToDB = False
+        Dim swFeature As SolidWorks.Interop.sldworks.Feature = Doc.SketchManager.ActiveSketch
         Doc.Insert3DSketch2(True)
-        Doc.Extension.SelectByID2("3DSketch9999", "SKETCH", 0, 0, 0, False, 0, Nothing, 0)
+        Doc.Extension.SelectByID2(swFeature.Name, "SKETCH", 0, 0, 0, False, 0, Nothing, 0)
         Doc.SetLineColor(&HFF0000)
         Doc.SetLineStyle("STITCH")
         Doc.SetLineWidth(0)
         ' Renames the closed sketch to Max_Stock_Block plus Num. The lookup below finds it only if
         ' the rename took effect.
         Doc.SelectedFeatureProperties(0, 0, 0, 0, 0, 0, 0, True, False, "Max_Stock_Block" & Num)
-        Dim swFeature As SolidWorks.Interop.sldworks.Feature
         swFeature = SWFunctions.ModelDoc_GetFeatureByName(Doc, "Max_Stock_Block" & Num, False, Nothing, "")
         If Not swFeature Is Nothing Then
             SWFunctions.ModelDoc_AddFeatureToFolder(Doc, swFeature, Folder)

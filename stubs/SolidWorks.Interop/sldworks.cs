@@ -752,7 +752,8 @@ namespace SolidWorks.Interop.sldworks
         public bool SelectByID2(string name, string type, double x, double y, double z, bool append, int mark, object callout, int selectOption)
         {
             var obj = _doc.SelectionManager.FindByName(name ?? "", (type ?? "").ToUpperInvariant());
-            if (obj == null) return false;
+            // A miss still replaces the selection when append is False: the list ends empty.
+            if (obj == null) { if (!append) _doc.SelectionManager.Clear(); return false; }
             _doc.SelectionManager.Add(obj, append, mark);
             return true;
         }
