@@ -54,6 +54,9 @@ public class MCSingletonClient : IMCSingletonClient
 
     private HttpClient HttpClient { get; set; } = new() { Timeout = TimeSpan.FromSeconds(120) };
     private SemaphoreSlim _requestLock = new(1, 1);
+    // The service's sign-in (login, then load) and the hub client's renewal after a refused token can run at
+    // once; both set the session header, the device status and the stored lists, so one step runs at a time.
+    internal SemaphoreSlim _sessionLock = new(1, 1);
     readonly Dictionary<string, string> commonUrlParameters = new()
         {
             { "User-Agent", $"SybeTia_CL/{CGenerals.AppVersion}" },

@@ -27,14 +27,22 @@ namespace SybeTia.SingletonClient.Controllers
         /// </summary>
         public async Task<bool> LogIn()
         {
-            var apiAuth = await _MCCLient.LogIn().ConfigureAwait(false);
-            AuthStatus = apiAuth;
+            await _MCCLient._sessionLock.WaitAsync().ConfigureAwait(false);
+            try
+            {
+                var apiAuth = await _MCCLient.LogIn().ConfigureAwait(false);
+                AuthStatus = apiAuth;
 
-            var locales = await _MCCLient.LoadLocales().ConfigureAwait(false);
-            AuthStatus = AuthStatus && locales;
+                var locales = await _MCCLient.LoadLocales().ConfigureAwait(false);
+                AuthStatus = AuthStatus && locales;
 
 
-            return AuthStatus;
+                return AuthStatus;
+            }
+            finally
+            {
+                _MCCLient._sessionLock.Release();
+            }
         }
 
         public async Task<bool> LogOut()

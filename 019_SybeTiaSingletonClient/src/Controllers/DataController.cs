@@ -26,6 +26,7 @@ namespace SybeTia.SingletonClient.Controllers {
         /// 加载数据
         /// </summary>
         public async Task<bool> Load() {
+            await _MCSingletonClient._sessionLock.WaitAsync();
             try {
                 await _MCSingletonClient.GetOrGenerateSupportPath();
 
@@ -35,6 +36,8 @@ namespace SybeTia.SingletonClient.Controllers {
                 return loadClientState;
             } catch {
                 return false;
+            } finally {
+                _MCSingletonClient._sessionLock.Release();
             }
         }
 
